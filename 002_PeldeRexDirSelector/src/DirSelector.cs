@@ -1,5 +1,4 @@
-using ConquestLicenseProvider;
-using RegNum;
+using static PeldeRex.ConquestLicenseProvider;
 using System;
 using System.ComponentModel;
 using System.Drawing;
@@ -10,7 +9,7 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 namespace PeldeRex.DirSelector
 {
-  [LicenseProvider(typeof (ConquestLicenseProvider.ConquestLicenseProvider))]
+  [LicenseProvider(typeof (PeldeRex.ConquestLicenseProvider))]
   public class DirSelector : VALTETIAControl
   {
     private const int BIF_DEFAULT = 0;
@@ -150,7 +149,7 @@ namespace PeldeRex.DirSelector
         IntPtr num = Marshal.AllocHGlobal(260 * Marshal.SystemDefaultCharSize);
         DirSelector.SHGetPathFromIDList(pidl, num);
         string stringAuto1 = Marshal.PtrToStringAuto(num);
-        string pathRoot = Path.GetPathRoot(stringAuto1);
+        string pathRoot = System.IO.Path.GetPathRoot(stringAuto1);
         string stringAuto2 = Marshal.PtrToStringAuto(bi.pszDisplayName);
         // The path and display name are copied into managed strings before their buffers are
         // freed.

@@ -29,7 +29,7 @@ namespace PeldeRex
 			// defaults set above.
 			RegNum.RN_Errors e_Error = RegNum.IsValidLicenceFile(AppNumber, ref RegAppNumber, 
 				CheckDate, ref ExpDate, ref SqncNum, LicFilename, ref RegNumber, ref LicText, ref DesignMode);
-			if (e_Error != RegNum.RN_Errors.NoError)
+			if (e_Error != RegNum.RN_Errors.RN_ERR_IsValid)
 			{
 				// With allowExceptions false, callers get null instead of an exception, for both
 				// refusal cases.

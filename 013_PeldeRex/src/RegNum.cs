@@ -4,7 +4,7 @@ using System.Windows.Forms;
 using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 using System.ComponentModel;
-using ConquestLicenseProvider;
+using static PeldeRex.ConquestLicenseProvider;
 using System.Xml;
 using AppFrame;
 
@@ -121,9 +121,9 @@ namespace PeldeRex
 		}
 
 		
-		private static int mi_MarkerLength;
+		private static int mi_MarkerLength = mcs_LTMarker.Length;
 		private static DateTime mct_StartDate;
-		private static Random me_Random;
+		private static Random me_Random = new Random();
 		private enum RN_VersionMatch
 		{
 			RN_VM_Lower,
