@@ -82,46 +82,46 @@ Friend Class DT_DAL
                 Cmd.CommandText = "SELECT ID, ParentID, Label, SqncNum, Generation, SubTree, Data FROM " & sPrefix & "DTNodes" & _
                  " WHERE TreeID = ? AND Generation <> 0" & _
                  " ORDER BY Subtree, SqncNum"
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
 
             Case DT_ProcessIdentifiers.DT_PI_Label_Update
                 Cmd.CommandText = "UPDATE " & sPrefix & "DTNodes SET Label = ? WHERE TreeID = ? AND ID = ? "
-                AddParameter(Cmd, "@Label", DA_DataTypes.DA_DT_string, GetXMLAttribute(xDoc.ChildNodes(0), "Label", "", ""))
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
-                AddParameter(Cmd, "@ID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "ID", "", ""))
+                AddParameter(Cmd, "@Label", DA_DataTypes.DA_DataType_VarChar, GetXMLAttribute(xDoc.ChildNodes(0), "Label", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@ID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "ID", "", ""))
 
             Case DT_ProcessIdentifiers.DT_PI_Node_DataUpdate
                 Cmd.CommandText = "UPDATE " & sPrefix & "DTNodes SET Data = ? WHERE TreeID = ? AND ID = ? "
-                AddParameter(Cmd, "@Data", DA_DataTypes.DA_DT_string, GetXMLAttribute(xDoc.ChildNodes(0), "Data", "", ""))
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
-                AddParameter(Cmd, "@ID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "ID", "", ""))
+                AddParameter(Cmd, "@Data", DA_DataTypes.DA_DataType_Text, GetXMLAttribute(xDoc.ChildNodes(0), "Data", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@ID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "ID", "", ""))
 
             Case DT_ProcessIdentifiers.DT_PI_Node_Delete
                 Cmd.CommandText = "DELETE * FROM " & sPrefix & "DTNodes WHERE " & GetXMLText(xDoc.ChildNodes(0), "BranchSQL", True, "", "")
 
             Case DT_ProcessIdentifiers.DT_PI_SubTree_Read
                 Cmd.CommandText = "SELECT SubTree FROM " & sPrefix & "DTNodes WHERE TreeID = ? AND ID = ? "
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
-                AddParameter(Cmd, "@ID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "ID", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@ID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "ID", "", ""))
 
             Case DT_ProcessIdentifiers.DT_PI_SubTrees_List
                 Cmd.CommandText = "SELECT ID, Label, SubTree FROM " & sPrefix & "DTNodes" & _
                  " WHERE TreeID = ? AND Generation = 0" & _
                  " ORDER BY Label"
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
 
             Case DT_ProcessIdentifiers.DT_PI_Tree_Delete
                 Cmd.CommandText = "DELETE * FROM " & sPrefix & "DTTrees WHERE TreeID = ?"
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
 
             Case DT_ProcessIdentifiers.DT_PI_TreeID_Read
                 Cmd.CommandText = "SELECT TreeID FROM " & sPrefix & "DTTrees WHERE Name = ?"
-                AddParameter(Cmd, "@Name", DA_DataTypes.DA_DT_string, GetXMLAttribute(xDoc.ChildNodes(0), "Name", "", ""))
+                AddParameter(Cmd, "@Name", DA_DataTypes.DA_DataType_VarChar, GetXMLAttribute(xDoc.ChildNodes(0), "Name", "", ""))
 
             Case DT_ProcessIdentifiers.DT_PI_Trees_List
                 Cmd.CommandText = "SELECT TreeID, Name, SubTreeName, NodeName, Category FROM " & sPrefix & "DTTrees" & _
                  " WHERE Category = ? ORDER BY Name"
-                AddParameter(Cmd, "Category", DA_DataTypes.DA_DT_string, GetXMLAttribute(xDoc.ChildNodes(0), "Category", "", ""))
+                AddParameter(Cmd, "Category", DA_DataTypes.DA_DataType_VarChar, GetXMLAttribute(xDoc.ChildNodes(0), "Category", "", ""))
 
             Case DT_SubProcessIdentifiers.DT_SPI_PassThrough
                 Cmd.CommandText = Vals
@@ -133,29 +133,29 @@ Friend Class DT_DAL
                    "?, ?, ?, ?, " & _
                    "IIF(ISNULL(MAX(SubTree)+1), 1, MAX(SubTree)+1), '' " & _
                    "FROM " & sPrefix & "DTNodes WHERE TreeID = ?"
-                AddParameter(Cmd, "@TreeID1", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
-                AddParameter(Cmd, "@ParentID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "ParentID", "", ""))
-                AddParameter(Cmd, "@Label", DA_DataTypes.DA_DT_string, GetXMLAttribute(xDoc.ChildNodes(0), "Label", "", ""))
-                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
-                AddParameter(Cmd, "@Generation", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "Generation", "", ""))
-                AddParameter(Cmd, "@TreeID2", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@TreeID1", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@ParentID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "ParentID", "", ""))
+                AddParameter(Cmd, "@Label", DA_DataTypes.DA_DataType_VarChar, GetXMLAttribute(xDoc.ChildNodes(0), "Label", "", ""))
+                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
+                AddParameter(Cmd, "@Generation", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "Generation", "", ""))
+                AddParameter(Cmd, "@TreeID2", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
 
             Case DT_SubProcessIdentifiers.DT_SPI_SubTree_Save_1
                 Cmd.CommandText = "UPDATE " & sPrefix & "DTNodes SET ParentID = ?, SqncNum = ?, Generation = ?" & _
                  " WHERE" & vbTab & "ID = ? AND TreeID = ?"
-                AddParameter(Cmd, "@ParentID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "ParentID", "", ""))
-                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
-                AddParameter(Cmd, "@Generation", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "Generation", "", ""))
-                AddParameter(Cmd, "@ID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "ID", "", ""))
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@ParentID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "ParentID", "", ""))
+                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
+                AddParameter(Cmd, "@Generation", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "Generation", "", ""))
+                AddParameter(Cmd, "@ID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "ID", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
 
             Case DT_SubProcessIdentifiers.DT_SPI_GetNewID
                 Cmd.CommandText = "SELECT ID, SubTree FROM " & sPrefix & "DTNodes" & _
                  " WHERE ParentID = ? AND SqncNum = ? AND Generation = ? AND TreeID = ?"
-                AddParameter(Cmd, "@ParentID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "ParentID", "", ""))
-                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
-                AddParameter(Cmd, "@Generation", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "Generation", "", ""))
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@ParentID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "ParentID", "", ""))
+                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
+                AddParameter(Cmd, "@Generation", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "Generation", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
 
             Case DT_SubProcessIdentifiers.DT_SPI_Node_Save_0
                 Cmd.CommandText = "INSERT INTO " & sPrefix & "DTNodes(TreeID, ID, ParentID, Label, SqncNum, Generation, SubTree, Data)" & _
@@ -164,30 +164,30 @@ Friend Class DT_DAL
                    "?, ?, ?, ?, " & _
                    "?, ? " & _
                    "FROM " & sPrefix & "DTNodes WHERE TreeID = ?"
-                AddParameter(Cmd, "@TreeID1", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
-                AddParameter(Cmd, "@ParentID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "ParentID", "", ""))
-                AddParameter(Cmd, "@Label", DA_DataTypes.DA_DT_string, GetXMLAttribute(xDoc.ChildNodes(0), "Label", "", ""))
-                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
-                AddParameter(Cmd, "@Generation", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "Generation", "", ""))
-                AddParameter(Cmd, "@SubTree", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "SubTree", "", ""))
-                AddParameter(Cmd, "@Data", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "Data", "", ""))
-                AddParameter(Cmd, "@TreeID2", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@TreeID1", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@ParentID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "ParentID", "", ""))
+                AddParameter(Cmd, "@Label", DA_DataTypes.DA_DataType_VarChar, GetXMLAttribute(xDoc.ChildNodes(0), "Label", "", ""))
+                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
+                AddParameter(Cmd, "@Generation", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "Generation", "", ""))
+                AddParameter(Cmd, "@SubTree", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "SubTree", "", ""))
+                AddParameter(Cmd, "@Data", DA_DataTypes.DA_DataType_Text, GetXMLAttribute(xDoc.ChildNodes(0), "Data", "", ""))
+                AddParameter(Cmd, "@TreeID2", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
 
             Case DT_SubProcessIdentifiers.DT_SPI_Resequence
                 Cmd.CommandText = "UPDATE " & sPrefix & "DTNodes SET SqncNum = SqncNum + 1" & _
                  " WHERE TreeID = ? AND SubTree = ? AND SqncNum >= ?"
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
-                AddParameter(Cmd, "@SubTree", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "SubTree", "", ""))
-                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DT_Int, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "TreeID", "", ""))
+                AddParameter(Cmd, "@SubTree", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "SubTree", "", ""))
+                AddParameter(Cmd, "@SqncNum", DA_DataTypes.DA_DataType_Integer, GetXMLAttribute(xDoc.ChildNodes(0), "SqncNum", "", ""))
 
             Case DT_SubProcessIdentifiers.DT_SPI_Tree_Update
                 Cmd.CommandText = "UPDATE " & sPrefix & "DTTrees SET Name = ?, SubTreeName = ?, NodeName = ?, Category = ?" & _
                  " WHERE TreeID = ?"
-                AddParameter(Cmd, "@Name", DA_DataTypes.DA_DT_string, GetXMLText(xDoc.ChildNodes(0), "Name", True, "", ""))
-                AddParameter(Cmd, "@SubTreeName", DA_DataTypes.DA_DT_string, GetXMLText(xDoc.ChildNodes(0), "SubTreeName", True, "", ""))
-                AddParameter(Cmd, "@NodeName", DA_DataTypes.DA_DT_string, GetXMLText(xDoc.ChildNodes(0), "NodeName", True, "", ""))
-                AddParameter(Cmd, "@Category", DA_DataTypes.DA_DT_string, GetXMLText(xDoc.ChildNodes(0), "Category", True, "", ""))
-                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DT_Int, GetXMLText(xDoc.ChildNodes(0), "TreeID", True, "", ""))
+                AddParameter(Cmd, "@Name", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xDoc.ChildNodes(0), "Name", True, "", ""))
+                AddParameter(Cmd, "@SubTreeName", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xDoc.ChildNodes(0), "SubTreeName", True, "", ""))
+                AddParameter(Cmd, "@NodeName", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xDoc.ChildNodes(0), "NodeName", True, "", ""))
+                AddParameter(Cmd, "@Category", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xDoc.ChildNodes(0), "Category", True, "", ""))
+                AddParameter(Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xDoc.ChildNodes(0), "TreeID", True, "", ""))
         End Select
 
         xDoc = Nothing

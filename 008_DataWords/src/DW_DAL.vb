@@ -32,6 +32,13 @@ Public Class DW_DAL
 
         SPIMax
     End Enum
+
+    ' A word's Exceptions value and Process, as p_ReIndex reads them.
+    Friend Const SWEXC_NOPREFERENCE As Integer = 0
+    Friend Const SWEXC_WORDTOSTOP As Integer = 1
+    Friend Const SWEXC_WORDTOINDEX As Integer = 2
+    Friend Const PROCESS_INDEX As String = "Index"
+    Friend Const PROCESS_STOP As String = "Remove"
 #End Region
 
     ''' <summary>
@@ -109,7 +116,7 @@ Public Class DW_DAL
                                   "WHERE OwnerID = ?"
                 ' The ? placeholders are positional. Parameters must be added in the order they
                 ' appear in CommandText, and their names are not used to bind them.
-                AddParameter(cmd, "@Owner", DA_DataTypes.da_Integer, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "OwnerID"))
+                AddParameter(cmd, "@Owner", DA_DataTypes.DA_DataType_Integer, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "OwnerID"))
 
             Case DW_ProcessIdentifiers.DW_PI_StopWords_List
 
@@ -121,21 +128,21 @@ Public Class DW_DAL
 
                 cmd.CommandText = "DELETE FROM " & s_TabPrefix & "DWKeywords " & _
                                     "WHERE IndexWord = ?"
-                AddParameter(cmd, "@IndexWord", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "IndexWord"))
+                AddParameter(cmd, "@IndexWord", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "IndexWord"))
 
             Case DW_SubProcessIdentifiers.DW_SPI_WordIndex_ExcDelete
 
                 cmd.CommandText = "DELETE FROM " & s_TabPrefix & "DWKeywordsExceptions " & _
                                     "WHERE OwnerID = ?"
-                AddParameter(cmd, "@OwnerID", DA_DataTypes.da_Integer, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "OwnerID"))
+                AddParameter(cmd, "@OwnerID", DA_DataTypes.DA_DataType_Integer, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "OwnerID"))
 
             Case DW_SubProcessIdentifiers.DW_SPI_WordIndex_ExcInsert
 
                 cmd.CommandText = "INSERT INTO " & s_TabPrefix & _
                                     "DWKeywordsExceptions(OwnerID, WordsToStop, StopWordsToIndex) VALUES(?,?,?)"
-                AddParameter(cmd, "@OwnerID", DA_DataTypes.da_Integer, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "OwnerID"))
-                AddParameter(cmd, "@WordsToStop", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "WordsToStop"))
-                AddParameter(cmd, "@StopWordsToIndex", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "StopWordsToIndex"))
+                AddParameter(cmd, "@OwnerID", DA_DataTypes.DA_DataType_Integer, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "OwnerID"))
+                AddParameter(cmd, "@WordsToStop", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "WordsToStop"))
+                AddParameter(cmd, "@StopWordsToIndex", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "StopWordsToIndex"))
 
             Case DW_SubProcessIdentifiers.DW_SPI_WordIndex_ExcUpdate
 
@@ -144,44 +151,44 @@ Public Class DW_DAL
                                     "WHERE OWnerID = ?"
                 ' The order follows the placeholders: the two lists first, then OwnerID for the
                 ' WHERE clause.
-                AddParameter(cmd, "@WordsToStop", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "WordsToStop"))
-                AddParameter(cmd, "@StopWordsToIndex", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "StopWordsToIndex"))
-                AddParameter(cmd, "@OwnerID", DA_DataTypes.da_Integer, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "OwnerID"))
+                AddParameter(cmd, "@WordsToStop", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "WordsToStop"))
+                AddParameter(cmd, "@StopWordsToIndex", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "StopWordsToIndex"))
+                AddParameter(cmd, "@OwnerID", DA_DataTypes.DA_DataType_Integer, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "OwnerID"))
 
             Case DW_SubProcessIdentifiers.DW_SPI_WordIndex_Insert
 
                 cmd.CommandText = "INSERT INTO " & s_TabPrefix & _
                                     "DWKeywords(IndexWord, MetaPhone, WordOwners) " & _
                                     "VALUES(?, ?, ?)"
-                AddParameter(cmd, "@IndexWord", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "IndexWord"))
-                AddParameter(cmd, "@MetaPhone", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "Metaphone"))
+                AddParameter(cmd, "@IndexWord", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "IndexWord"))
+                AddParameter(cmd, "@MetaPhone", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "Metaphone"))
 
 
                 Dim s_WordOwners As String = AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "WordOwners")
                 ' WordOwners travels through the XML as Base64 and is bound as binary. Text that
                 ' is not valid Base64 throws a FormatException.
                 Dim arr_WordOwners As Byte() = Convert.FromBase64String(s_WordOwners)
-                AddParameter(cmd, "@WordOwners", DA_DataTypes.da_Binary, arr_WordOwners)
+                AddParameter(cmd, "@WordOwners", DA_DataTypes.DA_DataType_Image, arr_WordOwners)
 
             Case DW_SubProcessIdentifiers.DW_SPI_WordIndex_Read
 
                 cmd.CommandText = "SELECT IndexWord, Metaphone, WordOwners FROM " & _
                                   s_TabPrefix & "DWKeywords WHERE IndexWord = ?"
-                AddParameter(cmd, "@IndexWord", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "IndexWord"))
+                AddParameter(cmd, "@IndexWord", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "IndexWord"))
 
 
             Case DW_SubProcessIdentifiers.DW_SPI_WordIndex_Update
 
                 cmd.CommandText = "UPDATE " & s_TabPrefix & "DWKeywords " & _
                                     "SET MetaPhone = ?, WordOwners = ? WHERE IndexWord = ?"
-                AddParameter(cmd, "@MetaPhone", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "Metaphone"))
+                AddParameter(cmd, "@MetaPhone", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "Metaphone"))
 
                 Dim s_WordOwners As String = AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "WordOwners")
                 Dim arr_WordOwners As Byte() = Convert.FromBase64String(s_WordOwners)
-                AddParameter(cmd, "@WordOwners", DA_DataTypes.da_Binary, arr_WordOwners)
+                AddParameter(cmd, "@WordOwners", DA_DataTypes.DA_DataType_Image, arr_WordOwners)
 
                 ' IndexWord is added last because its placeholder is in the WHERE clause.
-                AddParameter(cmd, "@IndexWord", DA_DataTypes.da_String, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "IndexWord"))
+                AddParameter(cmd, "@IndexWord", DA_DataTypes.DA_DataType_VarChar, AppFrame.AF_Utils.GetXMLAttribute(xmlIn.ChildNodes(0), "IndexWord"))
 
             ' An unknown ID returns a command with no CommandText.
             Case Else
@@ -259,9 +266,9 @@ Public Class DW_DAL
                 s_Return = GetData(cmd, ConnectionDetails)
                 xmlReturn.LoadXml(s_Return)
 
-                ' An empty result means the word is not indexed yet, so it is inserted with this
-                ' owner as its only entry.
-                If (xmlReturn.ChildNodes(0).ChildNodes.Count = 0) Then
+                ' An empty result means the word is not indexed yet, so a word to index is inserted
+                ' with this owner as its only entry; a word to remove is left alone.
+                If (xmlReturn.ChildNodes(0).ChildNodes.Count = 0) And s_Process = PROCESS_INDEX Then
                     ' Four bytes hold the single owner ID.
                     ReDim byteWordOwners(3)
                     AppFrame.AF_Utils.IntegerToBytes(byteWordOwners, owner_ID)
@@ -273,7 +280,7 @@ Public Class DW_DAL
                     s_SearchVal &= " WordOwners=" & """" & s_WordOwners & """ />"
                     cmd = GetCmd(DW_SubProcessIdentifiers.DW_SPI_WordIndex_Insert, s_SearchVal)
                     s_Return = GetData(cmd, ConnectionDetails)
-                Else
+                ElseIf xmlReturn.ChildNodes(0).ChildNodes.Count > 0 Then
                     Dim s_ExceptionsWordOwners As String = AppFrame.AF_Utils.GetXMLText(xmlReturn.ChildNodes(0).ChildNodes(0), "WordOwners", False)
                     byteWordOwners = Convert.FromBase64String(s_ExceptionsWordOwners)
                     ' Owners are stored as consecutive 4-byte integers, so 12 bytes give three

@@ -161,6 +161,8 @@ Partial Public Class DataWords
         For Each w_Word As Word In me_AllWords
             s_Value = CType(me_OriginalIndexedWords(w_Word.Text.ToUpper), String)
             If w_Word.IndexThis Then
+                ' A word still indexed is no word to remove.
+                dict_ToWriteIndex.Remove(w_Word.Text.ToUpper)
                 ' A word is written only the first time it is seen. It is added to
                 ' me_OriginalIndexedWords, so later copies of the same word find s_Value set and
                 ' are skipped.
@@ -204,7 +206,7 @@ Partial Public Class DataWords
         ' If DataWrite throws, me_OriginalIndexedWords has already been changed by the loops
         ' above, while mb_HadExceptions keeps its old value.
         Try
-            Call me_DAL.DataWrite(AF_DAL.DW_SAVEEXCEPTIONS, s_XML, "", ConnectionDetails)
+            Call me_DAL.DataWrite(DW_DAL.DW_ProcessIdentifiers.DW_PI_ReIndex, s_XML, "", ConnectionDetails)
         Catch e As Exception
             Throw e
         End Try
@@ -352,7 +354,7 @@ Partial Public Class DataWords
                 t_Word.Text = s_Word
                 Call p_SetWordAttributes(t_Word, i_Pos, i_Start)
                 me_AllWords.Add(t_Word)
-                If b_OriginalText And t_Word.IndexThis Then me_OriginalIndexedWords.Add(t_Word.Text.ToUpper, t_Word.Text)
+                If b_OriginalText And t_Word.IndexThis Then me_OriginalIndexedWords(t_Word.Text.ToUpper) = t_Word.Text
             End If
 
             ' i_Start + 1 is the separator after the word, so + 2 is the next candidate start.
@@ -389,7 +391,7 @@ Partial Public Class DataWords
         me_StopWordsToIndex.Clear()
 
         s_Select = "<Data Prefix=""" & ms_DBTablePrefix & """ OwnerID=""" & i_OwnerID & """ />"
-        s_Aws = me_DAL.DataRead(AF_DAL.DW_GETDICTIONARY, s_Select)
+        s_Aws = me_DAL.DataRead(DW_DAL.DW_ProcessIdentifiers.DW_PI_Exceptions_List, s_Select)
 
         doc_XML = New XmlDocument()
         Call doc_XML.LoadXml(s_Aws)
@@ -421,7 +423,8 @@ Partial Public Class DataWords
 
         '<Data Prefix="prefix" />
         s_Select = "<Data Prefix=""" & ms_DBTablePrefix & """ />"
-        s_Aws = me_DAL.DataRead(AF_DAL.DW_GETSTOPWORDDICTIONARY, s_Select)
+        s_Aws = me_DAL.DataRead(DW_DAL.DW_ProcessIdentifiers.DW_PI_StopWords_List, s_Select)
+        me_StopWords.Clear()
 
         doc_XML = New XmlDocument()
         Call doc_XML.LoadXml(s_Aws)

@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports System.Data
 Imports AppFrame.AF_Utils
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Xml
 Imports Microsoft.Win32
 Imports System.Security.Cryptography.CryptoStream
@@ -161,25 +161,25 @@ Public Class PC_DAL
 
 			Case PC_ProcessIdentifiers.PC_PI_Cameras_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_Cameras(CmrTypeID, SerialNo) VALUES(?, ?)"
-				AddParameter(m_Cmd, "@CmrTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeID", False, "", ""))
-				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
+				AddParameter(m_Cmd, "@CmrTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Cameras_Update
 				m_Cmd.CommandText = "UPDATE PC_Cameras SET CmrTypeID = ?, SerialNo = ? WHERE	CmrID = ? "
-				AddParameter(m_Cmd, "@CmrTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeID", False, "", ""))
-				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
-				AddParameter(m_Cmd, "@CmrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CmrID", False, "", ""))
+				AddParameter(m_Cmd, "@CmrTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
+				AddParameter(m_Cmd, "@CmrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CmrID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_CmrTypes_ForMfr_List
 				m_Cmd.CommandText = "SELECT CmrTypeID, CT.MfrID, MfrDsc, CmrTypeDsc " & _
 				"FROM PC_CameraTypes CT, PC_Manufacturers M WHERE	M.MfrID = CT.MfrID AND CT.MfrID = ?" & _
 				" ORDER BY CmrTypeDsc"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", True, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_CmrTypes_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_CameraTypes(MfrID, CmrTypeDsc) VALUES(?,?)"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
-				AddParameter(m_Cmd, "@CmrTypeDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeDsc", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@CmrTypeDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeDsc", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_CmrTypes_List
 				m_Cmd.CommandText = "SELECT CmrTypeID, CT.MfrID, MfrDsc, CmrTypeDsc " & _
@@ -188,48 +188,48 @@ Public Class PC_DAL
 			Case PC_ProcessIdentifiers.PC_PI_CmrTypes_Update
 				m_Cmd.CommandText = "UPDATE PC_CameraTypes SET MfrID = ?, CmrTypeDsc = ? " & _
 				"WHERE CmrTypeID = ?"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
-				AddParameter(m_Cmd, "@CmrTypeDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeDsc", False, "", ""))
-				AddParameter(m_Cmd, "@CmrTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@CmrTypeDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeDsc", False, "", ""))
+				AddParameter(m_Cmd, "@CmrTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CmrTypeID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Creators_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_ImageCreators(Name) VALUES(?)"
-				AddParameter(m_Cmd, "@Name", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Name", False, "", ""))
+				AddParameter(m_Cmd, "@Name", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Name", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Creators_List
 				m_Cmd.CommandText = "SELECT CreatorID, Name FROM PC_ImageCreators ORDER BY Name"
 
 			Case PC_ProcessIdentifiers.PC_PI_Creators_Update
 				m_Cmd.CommandText = "UPDATE PC_ImageCreators SET Name = ? WHERE CreatorID = ?"
-				AddParameter(m_Cmd, "@Name", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Name", False, "", ""))
-				AddParameter(m_Cmd, "@CreatorID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CreatorID", False, "", ""))
+				AddParameter(m_Cmd, "@Name", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Name", False, "", ""))
+				AddParameter(m_Cmd, "@CreatorID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CreatorID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_CustomData_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_CustomData(CDSID, DataValue) VALUES(?,?)"
-				AddParameter(m_Cmd, "@CDSID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CDSID", False, "", ""))
-				AddParameter(m_Cmd, "@DataValue", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "DataValue", False, "", ""))
+				AddParameter(m_Cmd, "@CDSID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CDSID", False, "", ""))
+				AddParameter(m_Cmd, "@DataValue", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "DataValue", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_CustomData_List
 				m_Cmd.CommandText = "SELECT CDID, CDSID, DataValue FROM PC_CustomData WHERE CDSID = ? ORDER BY DataValue"
-				AddParameter(m_Cmd, "@CDSID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CDSID", True, "", ""))
+				AddParameter(m_Cmd, "@CDSID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CDSID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_CustomData_Update
 				m_Cmd.CommandText = "UPDATE PC_CustomData SET DataValue = ? WHERE CDID = ?"
-				AddParameter(m_Cmd, "@DataValue", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "DataValue", False, "", ""))
-				AddParameter(m_Cmd, "@CDID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CDID", False, "", ""))
+				AddParameter(m_Cmd, "@DataValue", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "DataValue", False, "", ""))
+				AddParameter(m_Cmd, "@CDID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CDID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_CustomDataSets_List
 				m_Cmd.CommandText = "SELECT CDSID, Label, CDSTypeID FROM PC_CustomDatasets ORDER BY Label"
 
 			Case PC_ProcessIdentifiers.PC_PI_CustomImageData_Read
 				m_Cmd.CommandText = "SELECT CDSID, CID.CDID FROM PC_CustomImageData CID, PC_CustomData CD WHERE CD.CDID = CID.CDID AND ImageNum = ?"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Film_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_Films(MfrID, FilmDsc, FSpeedID) VALUES(?, ?, ?)"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
-				AddParameter(m_Cmd, "@FilmDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "FilmDsc", False, "", ""))
-				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@FilmDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "FilmDsc", False, "", ""))
+				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Film_List
 				m_Cmd.CommandText = "SELECT FilmID, F.MfrID, MfrDsc, FilmDsc, F.FSpeedID, FS.Description AS FSpeed" & _
@@ -237,41 +237,41 @@ Public Class PC_DAL
 
 			Case PC_ProcessIdentifiers.PC_PI_Film_Update
 				m_Cmd.CommandText = "UPDATE PC_Films SET MfrID = ?, FilmDsc = ?, FSpeedID = ? WHERE FilmID = ?"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
-				AddParameter(m_Cmd, "@FilmDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "FilmDsc", False, "", ""))
-				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", False, "", ""))
-				AddParameter(m_Cmd, "@FilmID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FilmID", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@FilmDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "FilmDsc", False, "", ""))
+				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", False, "", ""))
+				AddParameter(m_Cmd, "@FilmID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FilmID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_FilmRoll_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_FilmRolls(CmrID, FilmID, FSpeedID, FileName, RollDate) VALUES(?,?,?,?,?)"
-				AddParameter(m_Cmd, "@CmrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CmrID", True, "", ""))
-				AddParameter(m_Cmd, "@FilmID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FilmID", True, "", ""))
-				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", True, "", ""))
-				AddParameter(m_Cmd, "@FileName", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "FileName", True, "", ""))
-				AddParameter(m_Cmd, "@RollDate", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "RollDate", True, "", ""))
+				AddParameter(m_Cmd, "@CmrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CmrID", True, "", ""))
+				AddParameter(m_Cmd, "@FilmID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FilmID", True, "", ""))
+				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", True, "", ""))
+				AddParameter(m_Cmd, "@FileName", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "FileName", True, "", ""))
+				AddParameter(m_Cmd, "@RollDate", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "RollDate", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_FilmRoll_Read_ByFile
 				' AK_FileName makes FileName unique, so this returns at most one row.
 				m_Cmd.CommandText = "SELECT FRollID, CmrID, FilmID, FSpeedID, FileName, RollDate FROM PC_FilmRolls WHERE FileName = ?"
-				AddParameter(m_Cmd, "@FileName", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "FileName", True, "", ""))
+				AddParameter(m_Cmd, "@FileName", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "FileName", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_FilmRoll_Read_ByID
 				m_Cmd.CommandText = "SELECT FRollID, CmrID, FilmID, FSpeedID, FileName, RollDate FROM PC_FilmRolls WHERE FRollID = ?"
-				AddParameter(m_Cmd, "@FRollID", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "FRollID", True, "", ""))
+				AddParameter(m_Cmd, "@FRollID", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "FRollID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_FilmRoll_Update
 				m_Cmd.CommandText = "UPDATE PC_FilmRolls SET CmrID = ?, FilmID = ?, FSpeedID = ?, FileName = ?, RollDate = ? " & _
 				"WHERE FRollID = ?"
-				AddParameter(m_Cmd, "@CmrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CmrID", True, "", ""))
-				AddParameter(m_Cmd, "@FilmID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FilmID", True, "", ""))
-				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", True, "", ""))
-				AddParameter(m_Cmd, "@FileName", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "FileName", True, "", ""))
-				AddParameter(m_Cmd, "@RollDate", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "RollDate", True, "", ""))
-				AddParameter(m_Cmd, "@FRollID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FRollID", True, "", ""))
+				AddParameter(m_Cmd, "@CmrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CmrID", True, "", ""))
+				AddParameter(m_Cmd, "@FilmID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FilmID", True, "", ""))
+				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", True, "", ""))
+				AddParameter(m_Cmd, "@FileName", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "FileName", True, "", ""))
+				AddParameter(m_Cmd, "@RollDate", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "RollDate", True, "", ""))
+				AddParameter(m_Cmd, "@FRollID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FRollID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_FilmSpeed_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_FilmSpeeds(Description) VALUES(?)"
-				AddParameter(m_Cmd, "@Description", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
+				AddParameter(m_Cmd, "@Description", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_FilmSpeed_List
 				' Sorts numerically where the text is a number, so '200' comes before '1600'; a
@@ -281,32 +281,32 @@ Public Class PC_DAL
 
 			Case PC_ProcessIdentifiers.PC_PI_FilmSpeed_Update
 				m_Cmd.CommandText = "UPDATE PC_FilmSpeeds SET Description = ? WHERE FSpeedID = ?"
-				AddParameter(m_Cmd, "@Description", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
-				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", False, "", ""))
+				AddParameter(m_Cmd, "@Description", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
+				AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_FlashSync_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_FlashSync(Description) VALUES(?)"
-				AddParameter(m_Cmd, "@Description", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
+				AddParameter(m_Cmd, "@Description", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_FlashSync_List
 				m_Cmd.CommandText = "SELECT FSyncID, Description FROM PC_FlashSync ORDER BY Description"
 
 			Case PC_ProcessIdentifiers.PC_PI_FlashSync_Update
 				m_Cmd.CommandText = "UPDATE PC_FlashSync SET Description = ? WHERE FSyncID = ?"
-				AddParameter(m_Cmd, "@Description", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
-				AddParameter(m_Cmd, "@FSyncID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FSyncID", False, "", ""))
+				AddParameter(m_Cmd, "@Description", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
+				AddParameter(m_Cmd, "@FSyncID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FSyncID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_fStop_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_fStops(fSDsc) VALUES(?)"
-				AddParameter(m_Cmd, "@fSDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "fSDsc", False, "", ""))
+				AddParameter(m_Cmd, "@fSDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "fSDsc", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_fStop_List
 				m_Cmd.CommandText = "SELECT fSID, fSDsc FROM PC_fStops ORDER BY fSDsc"
 
 			Case PC_ProcessIdentifiers.PC_PI_fStop_Update
 				m_Cmd.CommandText = "UPDATE PC_fStops SET fSDsc = ? WHERE fSID = ?"
-				AddParameter(m_Cmd, "@fSDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "fSDsc", False, "", ""))
-				AddParameter(m_Cmd, "@fSID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "fSID", False, "", ""))
+				AddParameter(m_Cmd, "@fSDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "fSDsc", False, "", ""))
+				AddParameter(m_Cmd, "@fSID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "fSID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Image_Next
 				' The subquery picks the smallest ImageNum above the given one, so gaps are
@@ -314,19 +314,19 @@ Public Class PC_DAL
 				' NULL, and no row is returned.
 				m_Cmd.CommandText = "SELECT ImageNum, CmrID, LensID, FilmID,fSID, SSID, StrobeID, LcnID, ImageDate, DateIsEstimate, ImageTime, TimeIsEstimate, Title, Rating, Keywords, Notes, ImagePath, ImageVolume, Width, Height, XRes, YRes, ImageSize, CreatorID, FLength, RotationAngle, Thumbnail, EComp, FComp, MeterID, PModeID, FSyncID, FSpeedID, ExtraData FROM " & _
 				" PC_Images WHERE ImageNum = (SELECT	MIN(ImageNum) FROM PC_Images WHERE ImageNum > ?)"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Image_Previous
 				' Mirror of Next: picks the largest ImageNum below the given one. No row is
 				' returned before the first image.
 				m_Cmd.CommandText = "SELECT ImageNum, CmrID, LensID, FilmID,fSID, SSID, StrobeID, LcnID, ImageDate, DateIsEstimate, ImageTime, TimeIsEstimate, Title, Rating, Keywords, Notes, ImagePath, ImageVolume, Width, Height, XRes, YRes, ImageSize, CreatorID, FLength, RotationAngle, Thumbnail, EComp, FComp, MeterID, PModeID, FSyncID, FSpeedID, ExtraData FROM " & _
 				" PC_Images WHERE ImageNum = (SELECT	MAX(ImageNum) FROM PC_Images WHERE ImageNum < ?)"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Image_Read
 				m_Cmd.CommandText = "SELECT ImageNum, CmrID, LensID, FilmID,fSID, SSID, StrobeID, LcnID, ImageDate, DateIsEstimate, ImageTime, TimeIsEstimate, Title, Rating, Keywords, Notes, ImagePath, ImageVolume, Width, Height, XRes, YRes, ImageSize, CreatorID, FLength, RotationAngle, Thumbnail, EComp, FComp, MeterID, PModeID, FSyncID, FSpeedID, ExtraData FROM " & _
 				" PC_Images WHERE ImageNum = ?"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
 
 			' Update and insert share one parameter block, so the order has to suit both
 			' statements. The update needs the SET order with ImageNum bound last. The insert
@@ -349,58 +349,58 @@ Public Class PC_DAL
 				Else
 					m_Cmd.CommandText = "INSERT INTO PC_Images(ImageNum, LcnID, ImageDate, DateIsEstimate, ImageTime, TimeIsEstimate, Title, Rating, KeyWords, Notes, ImagePath, ImageVolume, Width, Height, XRes, YRes, ImageSize, CreatorID, RotationAngle, Thumbnail, ExtraData, CmrID, LensID, FilmID, fSID, SSID, StrobeID, FLength, EComp, FComp, MeterID, PModeID, FSyncID, FSpeedID) VALUES(?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?) "
 
-					AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", False, "", ""))
+					AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", False, "", ""))
 				End If
 
-				AddParameter(m_Cmd, "@LcnID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LcnID", False, "", ""))
-				AddParameter(m_Cmd, "@ImageDate", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageDate", False, "", ""))
-				AddParameter(m_Cmd, "@DateIsEstimate", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "DateIsEstimate", False, "", ""))
-				AddParameter(m_Cmd, "@ImageTime", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageTime", False, "", ""))
-				AddParameter(m_Cmd, "@TimeIsEstimate", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "TimeIsEstimate", False, "", ""))
-				AddParameter(m_Cmd, "@Title", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Title", False, "", ""))
-				AddParameter(m_Cmd, "@Rating", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "Rating", False, "", ""))
-				AddParameter(m_Cmd, "@Keywords", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Keywords", False, "", ""))
-				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", False, "", ""))
-				AddParameter(m_Cmd, "@ImagePath", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "ImagePath", False, "", ""))
-				AddParameter(m_Cmd, "@ImageVolume", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "ImageVolume", False, "", ""))
-				AddParameter(m_Cmd, "@Width", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "Width", False, "", ""))
-				AddParameter(m_Cmd, "@Height", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "Height", False, "", ""))
-				AddParameter(m_Cmd, "@XRes", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "XRes", False, "", ""))
-				AddParameter(m_Cmd, "@YRes", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "YRes", False, "", ""))
-				AddParameter(m_Cmd, "@ImageSize", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageSize", False, "", ""))
-				AddParameter(m_Cmd, "@CreatorID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CreatorID", False, "", ""))
-				AddParameter(m_Cmd, "@RotationAngle", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "RotationAngle", False, "", ""))
+				AddParameter(m_Cmd, "@LcnID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LcnID", False, "", ""))
+				AddParameter(m_Cmd, "@ImageDate", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageDate", False, "", ""))
+				AddParameter(m_Cmd, "@DateIsEstimate", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "DateIsEstimate", False, "", ""))
+				AddParameter(m_Cmd, "@ImageTime", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageTime", False, "", ""))
+				AddParameter(m_Cmd, "@TimeIsEstimate", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "TimeIsEstimate", False, "", ""))
+				AddParameter(m_Cmd, "@Title", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Title", False, "", ""))
+				AddParameter(m_Cmd, "@Rating", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "Rating", False, "", ""))
+				AddParameter(m_Cmd, "@Keywords", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Keywords", False, "", ""))
+				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", False, "", ""))
+				AddParameter(m_Cmd, "@ImagePath", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "ImagePath", False, "", ""))
+				AddParameter(m_Cmd, "@ImageVolume", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "ImageVolume", False, "", ""))
+				AddParameter(m_Cmd, "@Width", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "Width", False, "", ""))
+				AddParameter(m_Cmd, "@Height", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "Height", False, "", ""))
+				AddParameter(m_Cmd, "@XRes", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "XRes", False, "", ""))
+				AddParameter(m_Cmd, "@YRes", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "YRes", False, "", ""))
+				AddParameter(m_Cmd, "@ImageSize", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageSize", False, "", ""))
+				AddParameter(m_Cmd, "@CreatorID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CreatorID", False, "", ""))
+				AddParameter(m_Cmd, "@RotationAngle", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "RotationAngle", False, "", ""))
 				' An empty thumbnail is bound as an empty string. Otherwise the Base64 text is
 				' decoded and bound as binary. Convert.FromBase64String throws FormatException on
 				' malformed text, before the command exists.
 				Dim s_TNail As String = GetXMLText(xmlDoc.ChildNodes(0), "Thumbnail", False, "", "")
 				If s_TNail.Length = 0 Then
-					AddParameter(m_Cmd, "@Thumbnail", DA_DataTypes.DataTypeVarChar, s_TNail)
+					AddParameter(m_Cmd, "@Thumbnail", DA_DataTypes.DA_DataType_VarChar, s_TNail)
 				Else
 					Dim y_TNail() As Byte = Convert.FromBase64String(s_TNail)
-					AddParameter(m_Cmd, "@Thumbnail", DA_DataTypes.DataTypeLongVarBinary, y_TNail)
+					AddParameter(m_Cmd, "@Thumbnail", DA_DataTypes.DA_DataType_Image, y_TNail)
 				End If
-				AddParameter(m_Cmd, "@ExtraData", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "ExtraData", False, "", ""))
+				AddParameter(m_Cmd, "@ExtraData", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "ExtraData", False, "", ""))
 				If b_HasCameraData Then
-					AddParameter(m_Cmd, "@CmrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CmrID", False, "", ""))
-					AddParameter(m_Cmd, "@LensID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LensID", False, "", ""))
-					AddParameter(m_Cmd, "@FilmID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FilmID", False, "", ""))
-					AddParameter(m_Cmd, "@fSID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "fSID", False, "", ""))
-					AddParameter(m_Cmd, "@SSID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "SSID", False, "", ""))
-					AddParameter(m_Cmd, "@StrobeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "StrobeID", False, "", ""))
-					AddParameter(m_Cmd, "@FLength", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FLength", False, "", ""))
-					AddParameter(m_Cmd, "@EComp", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "EComp", False, "", ""))
-					AddParameter(m_Cmd, "@FComp", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "FComp", False, "", ""))
-					AddParameter(m_Cmd, "@MeterID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MeterID", False, "", ""))
-					AddParameter(m_Cmd, "@PModeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "PModeID", False, "", ""))
-					AddParameter(m_Cmd, "@FSyncID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FSyncID", False, "", ""))
-					AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", False, "", ""))
+					AddParameter(m_Cmd, "@CmrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CmrID", False, "", ""))
+					AddParameter(m_Cmd, "@LensID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LensID", False, "", ""))
+					AddParameter(m_Cmd, "@FilmID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FilmID", False, "", ""))
+					AddParameter(m_Cmd, "@fSID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "fSID", False, "", ""))
+					AddParameter(m_Cmd, "@SSID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "SSID", False, "", ""))
+					AddParameter(m_Cmd, "@StrobeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "StrobeID", False, "", ""))
+					AddParameter(m_Cmd, "@FLength", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FLength", False, "", ""))
+					AddParameter(m_Cmd, "@EComp", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "EComp", False, "", ""))
+					AddParameter(m_Cmd, "@FComp", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "FComp", False, "", ""))
+					AddParameter(m_Cmd, "@MeterID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MeterID", False, "", ""))
+					AddParameter(m_Cmd, "@PModeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "PModeID", False, "", ""))
+					AddParameter(m_Cmd, "@FSyncID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FSyncID", False, "", ""))
+					AddParameter(m_Cmd, "@FSpeedID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FSpeedID", False, "", ""))
 				End If
 
 				' ImageNum binds to the final ? of the WHERE clause, so for an update it must be
 				' added after every SET parameter.
 				If processID = PC_ProcessIdentifiers.PC_PI_Image_Update Then
-					AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", False, "", ""))
+					AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", False, "", ""))
 				End If
 
 			Case PC_ProcessIdentifiers.PC_PI_ImageCount_ForLocation
@@ -421,13 +421,13 @@ Public Class PC_DAL
 				' the tree ID.
 				m_Cmd.CommandText = "DELETE PC_ImageMVCD.* FROM PC_ImageMVCD, PC_DTNodes WHERE PC_ImageMVCD.TreeID = PC_DTNodes.TreeID AND PC_ImageMVCD.ID = PC_DTNodes.ID AND "
 				m_Cmd.CommandText &= GetXMLText(xmlDoc.ChildNodes(0), "BranchSQL", True, "", "")
-				AddParameter(m_Cmd, "@TreeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "TreeID", True, "", ""))
+				AddParameter(m_Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "TreeID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_ImageMVCD_Read
 				m_Cmd.CommandText = "SELECT ImageNum, MVCD.ID, Label, SubTree, SqncNum FROM PC_ImageMVCD MVCD, PC_DTNodes DTN WHERE MVCD.ImageNum = ? AND MVCD.TreeID = ?" & _
 				" AND DTN.TreeID = MVCD.TreeID AND DTN.ID = MVCD.ID ORDER BY Label"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
-				AddParameter(m_Cmd, "@TreeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "TreeID", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "TreeID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Images_Count
 				m_Cmd.CommandText = "SELECT Count(*) AS NumImages FROM PC_Images"
@@ -443,44 +443,44 @@ Public Class PC_DAL
 
 			Case PC_ProcessIdentifiers.PC_PI_KeywordOwners_List
 				m_Cmd.CommandText = "SELECT WordOwners FROM PC_DWKeywords WHERE IndexWord = ?"
-				AddParameter(m_Cmd, "@IndexWord", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "IndexWord", True, "", ""))
+				AddParameter(m_Cmd, "@IndexWord", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "IndexWord", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_LB_List
 				m_Cmd.CommandText = "SELECT LBID, Name FROM PC_LogBooks ORDER BY Name"
 
 			Case PC_ProcessIdentifiers.PC_PI_LB_Read
 				m_Cmd.CommandText = "SELECT LBID, Name, Notes FROM PC_LogBooks WHERE LBID = ?"
-				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
+				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_LBE_List
 				m_Cmd.CommandText = "SELECT LBID, EntryNum, Title, EntryDate, Notes FROM PC_LBEntries WHERE LBID = ? ORDER BY EntryDate, Title"
-				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
+				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_LBE_Image_Remove
 				m_Cmd.CommandText = "DELETE FROM PC_LBEImages WHERE LBID = ? AND EntryNum = ? AND ImageNum = ?"
-				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
-				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
+				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_LBE_Image_Save
 				' PK_LBEImages is (LBID, EntryNum, ImageNum), so adding the same image twice to
 				' one entry fails.
 				m_Cmd.CommandText = "INSERT INTO PC_LBEImages(LBID, EntryNum, ImageNum) VALUES(?, ?, ?)"
-				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
-				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
+				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_LBE_Images_List
 				m_Cmd.CommandText = "SELECT LBID, EntryNum, LBEI.ImageNum, Thumbnail, RotationAngle FROM PC_LBEImages LBEI, PC_Images IM" & _
 				" WHERE LBEI.LBID = ? AND LBEI.EntryNum = ?" & _
 				" AND IM.ImageNum = LBEI.ImageNum ORDER BY LBEI.ImageNum"
-				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
-				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
+				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
+				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Lens_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_Lenses(LensTypeID, SerialNo) VALUES(?, ?)"
-				AddParameter(m_Cmd, "@LensTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LensTypeID", False, "", ""))
-				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
+				AddParameter(m_Cmd, "@LensTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LensTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Lens_List
 				' FocalLength is a single value when min equals max, and "min-max" otherwise, for
@@ -493,70 +493,70 @@ Public Class PC_DAL
 
 			Case PC_ProcessIdentifiers.PC_PI_Lens_Update
 				m_Cmd.CommandText = "UPDATE PC_Lenses SET LensTypeID = ?, SerialNo = ? WHERE	LensID = ? "
-				AddParameter(m_Cmd, "@LensTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LensTypeID", False, "", ""))
-				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
-				AddParameter(m_Cmd, "@LensID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LensID", False, "", ""))
+				AddParameter(m_Cmd, "@LensTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LensTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
+				AddParameter(m_Cmd, "@LensID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LensID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_LensTypes_ForMfr_List
 				m_Cmd.CommandText = "SELECT LensTypeID, LT.MfrID, MfrDsc, FocalLengthMin, FocalLengthMax, IIF(FocalLengthMin = FocalLengthMax, FocalLengthMin, " & _
 				"FocalLengthMin & '-' & FocalLengthMax) AS FocalLength, fSIDMin, F1.fSDsc AS fSMin, fSIDMax, F2.fSDsc AS fSMax" & _
 				" FROM PC_LensTypes LT, PC_Manufacturers M, PC_fStops F1, PC_fStops F2 WHERE	M.MfrID = LT.MfrID AND LT.MfrID = ? AND F1.fSID = LT.fSIDMin AND F2.fSID = LT.fSIDMax ORDER BY FocalLengthMin, FocalLengthMax, F1.fSDsc, F2.fSDsc"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", True, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_LensTypes_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_LensTypes(MfrID, FocalLengthMin, FocalLengthMax, fSIDMin, fSIDMax) VALUES(?,?,?,?,?)"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
-				AddParameter(m_Cmd, "@FLengthMin", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FocalLengthMin", False, "", ""))
-				AddParameter(m_Cmd, "@FLengthMax", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FocalLengthMax", False, "", ""))
-				AddParameter(m_Cmd, "@fSIDMin", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "fSIDMin", False, "", ""))
-				AddParameter(m_Cmd, "@fSIDMax", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "fSIDMax", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@FLengthMin", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FocalLengthMin", False, "", ""))
+				AddParameter(m_Cmd, "@FLengthMax", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FocalLengthMax", False, "", ""))
+				AddParameter(m_Cmd, "@fSIDMin", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "fSIDMin", False, "", ""))
+				AddParameter(m_Cmd, "@fSIDMax", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "fSIDMax", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_LensTypes_Update
 				m_Cmd.CommandText = "UPDATE PC_LensTypes SET MfrID = ?, FocalLengthMin = ?, FocalLengthMax = ?, fSIDMin = ?, fSIDMax = ?" & _
 				" WHERE LensTypeID = ?"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
-				AddParameter(m_Cmd, "@FLengthMin", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FocalLengthMin", False, "", ""))
-				AddParameter(m_Cmd, "@FLengthMax", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "FocalLengthMax", False, "", ""))
-				AddParameter(m_Cmd, "@fSIDMin", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "fSIDMin", False, "", ""))
-				AddParameter(m_Cmd, "@fSIDMax", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "fSIDMax", False, "", ""))
-				AddParameter(m_Cmd, "@LensTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LensTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@FLengthMin", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FocalLengthMin", False, "", ""))
+				AddParameter(m_Cmd, "@FLengthMax", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "FocalLengthMax", False, "", ""))
+				AddParameter(m_Cmd, "@fSIDMin", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "fSIDMin", False, "", ""))
+				AddParameter(m_Cmd, "@fSIDMax", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "fSIDMax", False, "", ""))
+				AddParameter(m_Cmd, "@LensTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LensTypeID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Location_SetNew
 				' This is an update over a join. NewLcnID binds to the ? in SET, which comes
 				' first, so BranchSQL must contain no further ? placeholder.
 				m_Cmd.CommandText = "UPDATE PC_Images, PC_DTNodes SET PC_Images.LcnID = ? WHERE PC_Images.LcnID = PC_DTNodes.ID AND "
 				m_Cmd.CommandText &= GetXMLText(xmlDoc.ChildNodes(0), "BranchSQL", True, "", "")
-				AddParameter(m_Cmd, "@NewLcnID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "NewLcnID", True, "", ""))
+				AddParameter(m_Cmd, "@NewLcnID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "NewLcnID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_MeterSettings_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_MeterSettings(Description) VALUES(?)"
-				AddParameter(m_Cmd, "@Description", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
+				AddParameter(m_Cmd, "@Description", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_MeterSettings_List
 				m_Cmd.CommandText = "SELECT MeterID, Description FROM PC_MeterSettings ORDER BY Description"
 
 			Case PC_ProcessIdentifiers.PC_PI_MeterSettings_Update
 				m_Cmd.CommandText = "UPDATE PC_MeterSettings SET Description = ? WHERE MeterID = ?"
-				AddParameter(m_Cmd, "@Description", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
-				AddParameter(m_Cmd, "@MeterID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MeterID", False, "", ""))
+				AddParameter(m_Cmd, "@Description", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
+				AddParameter(m_Cmd, "@MeterID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MeterID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Mfr_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_Manufacturers(MfrDsc) VALUES(?)"
-				AddParameter(m_Cmd, "@MfrDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "MfrDsc", False, "", ""))
+				AddParameter(m_Cmd, "@MfrDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "MfrDsc", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Mfr_List
 				m_Cmd.CommandText = "SELECT MfrID, MfrDsc FROM PC_Manufacturers ORDER BY MfrDsc"
 
 			Case PC_ProcessIdentifiers.PC_PI_Mfr_Update
 				m_Cmd.CommandText = "UPDATE PC_Manufacturers SET MfrDsc = ? WHERE MfrID = ?"
-				AddParameter(m_Cmd, "@MfrDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "MfrDsc", False, "", ""))
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@MfrDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "MfrDsc", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_PFolio_AddImage
 				m_Cmd.CommandText = "INSERT INTO PC_PFImages(PFID, ImageNum, Sqnc) VALUES(?,?,?)"
-				AddParameter(m_Cmd, "@PFID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "PFID", True, "", ""))
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", False, "", ""))
-				AddParameter(m_Cmd, "@Sqnc", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "Index", True, "", ""))
+				AddParameter(m_Cmd, "@PFID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "PFID", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", False, "", ""))
+				AddParameter(m_Cmd, "@Sqnc", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "Index", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_PFolios_List
 				' The correlated count gives 0 for a portfolio with no images.
@@ -565,25 +565,25 @@ Public Class PC_DAL
 
 			Case PC_ProcessIdentifiers.PC_PI_ProgramModes_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_ProgramModes(Description) VALUES(?)"
-				AddParameter(m_Cmd, "@Description", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
+				AddParameter(m_Cmd, "@Description", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_ProgramModes_List
 				m_Cmd.CommandText = "SELECT PModeID, Description FROM PC_ProgramModes ORDER BY Description"
 
 			Case PC_ProcessIdentifiers.PC_PI_ProgramModes_Update
 				m_Cmd.CommandText = "UPDATE PC_ProgramModes SET Description = ? WHERE PModeID = ?"
-				AddParameter(m_Cmd, "@Description", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
-				AddParameter(m_Cmd, "@PModeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "PModeID", False, "", ""))
+				AddParameter(m_Cmd, "@Description", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Description", False, "", ""))
+				AddParameter(m_Cmd, "@PModeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "PModeID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_RD_List
 				m_Cmd.CommandText = "SELECT ImageNum, CopyNum, Notes FROM PC_IRDetails WHERE ImageNum = ?" & _
 				" ORDER BY CopyNum"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_SSpeeds_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_ShutterSpeeds(SSDsc, Sqnc) VALUES(?,?)"
-				AddParameter(m_Cmd, "@SSDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "SSDsc", False, "", ""))
-				AddParameter(m_Cmd, "@Sqnc", DA_DataTypes.DataTypeFP, GetXMLText(xmlDoc.ChildNodes(0), "Sqnc", False, "", ""))
+				AddParameter(m_Cmd, "@SSDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "SSDsc", False, "", ""))
+				AddParameter(m_Cmd, "@Sqnc", DA_DataTypes.DA_DataType_Single, GetXMLText(xmlDoc.ChildNodes(0), "Sqnc", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_SSpeeds_List
 				m_Cmd.CommandText = "SELECT SSID, SSDsc, Sqnc" & _
@@ -591,15 +591,15 @@ Public Class PC_DAL
 
 			Case PC_ProcessIdentifiers.PC_PI_SSpeeds_Update
 				m_Cmd.CommandText = "UPDATE PC_ShutterSpeeds SET SSDsc = ?, Sqnc = ? WHERE SSID = ?"
-				AddParameter(m_Cmd, "@SSDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "SSDsc", False, "", ""))
-				AddParameter(m_Cmd, "@Sqnc", DA_DataTypes.DataTypeFP, GetXMLText(xmlDoc.ChildNodes(0), "Sqnc", False, "", ""))
-				AddParameter(m_Cmd, "@SSID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "SSID", False, "", ""))
+				AddParameter(m_Cmd, "@SSDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "SSDsc", False, "", ""))
+				AddParameter(m_Cmd, "@Sqnc", DA_DataTypes.DA_DataType_Single, GetXMLText(xmlDoc.ChildNodes(0), "Sqnc", False, "", ""))
+				AddParameter(m_Cmd, "@SSID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "SSID", False, "", ""))
 
 
 			Case PC_ProcessIdentifiers.PC_PI_Strobes_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_Strobes(StrobeTypeID, SerialNo) VALUES(?, ?)"
-				AddParameter(m_Cmd, "@StrobeTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeID", False, "", ""))
-				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
+				AddParameter(m_Cmd, "@StrobeTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_Strobes_List
 				m_Cmd.CommandText = "SELECT StrobeID, ST.MfrID, MfrDsc, S.StrobeTypeID, StrobeTypeDsc, SerialNo " & _
@@ -608,27 +608,27 @@ Public Class PC_DAL
 
 			Case PC_ProcessIdentifiers.PC_PI_Strobes_Update
 				m_Cmd.CommandText = "UPDATE PC_Strobes SET StrobeTypeID = ?, SerialNo = ? WHERE StrobeID = ?"
-				AddParameter(m_Cmd, "@StrobeTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeID", False, "", ""))
-				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
-				AddParameter(m_Cmd, "@StrobeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "StrobeID", False, "", ""))
+				AddParameter(m_Cmd, "@StrobeTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@SerialNo", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "SerialNo", False, "", ""))
+				AddParameter(m_Cmd, "@StrobeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "StrobeID", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_STypes_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_StrobeTypes(MfrID, StrobeTypeDsc) VALUES(?,?)"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
-				AddParameter(m_Cmd, "@StrobeTypeDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeDsc", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@StrobeTypeDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeDsc", False, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_STypes_ForMfr_List
 				m_Cmd.CommandText = "SELECT StrobeTypeID, ST.MfrID, MfrDsc, StrobeTypeDsc" & _
 				" FROM PC_StrobeTypes ST, PC_Manufacturers M WHERE	" & _
 				"M.MfrID = ST.MfrID AND ST.MfrID = ? ORDER BY StrobeTypeDsc"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", True, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", True, "", ""))
 
 			Case PC_ProcessIdentifiers.PC_PI_STypes_Update
 				m_Cmd.CommandText = "UPDATE PC_StrobeTypes SET MfrID = ?, StrobeTypeDsc = ?" & _
 				" WHERE StrobeTypeID = ?"
-				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
-				AddParameter(m_Cmd, "@StrobeTypeDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeDsc", False, "", ""))
-				AddParameter(m_Cmd, "@StrobeTypeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeID", False, "", ""))
+				AddParameter(m_Cmd, "@MfrID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "MfrID", False, "", ""))
+				AddParameter(m_Cmd, "@StrobeTypeDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeDsc", False, "", ""))
+				AddParameter(m_Cmd, "@StrobeTypeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "StrobeTypeID", False, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_PassThrough
 				' Vals is the complete statement and no parameters are added. Callers that build
@@ -637,74 +637,74 @@ Public Class PC_DAL
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_CustomDataSet_Update
 				m_Cmd.CommandText = "UPDATE PC_CustomDataSets SET Label = ? WHERE CDSID = ?"
-				AddParameter(m_Cmd, "@Label", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Label", True, "", ""))
-				AddParameter(m_Cmd, "@CDSID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CDSID", True, "", ""))
+				AddParameter(m_Cmd, "@Label", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Label", True, "", ""))
+				AddParameter(m_Cmd, "@CDSID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CDSID", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_CustomImageData_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_CustomImageData(ImageNum, CDID) VALUES(?,?)"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
-				AddParameter(m_Cmd, "@CDID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CDID", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@CDID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CDID", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_ImageMVCD_Insert
 				' PK_MVCD is (ImageNum, TreeID, ID), so a repeated link fails.
 				m_Cmd.CommandText = "INSERT INTO PC_ImageMVCD(ImageNum, TreeID, ID) VALUES(?,?,?)"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
-				AddParameter(m_Cmd, "@TreeID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "TreeID", True, "", ""))
-				AddParameter(m_Cmd, "@ID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ID", True, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@TreeID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "TreeID", True, "", ""))
+				AddParameter(m_Cmd, "@ID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ID", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_LB_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_LogBooks(Name, Notes) VALUES(?, ?)"
-				AddParameter(m_Cmd, "@Name", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Name", True, "", ""))
-				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
+				AddParameter(m_Cmd, "@Name", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Name", True, "", ""))
+				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
 			Case PC_ProcessStepIndentifiers.PC_PSI_LB_Update
 				m_Cmd.CommandText = "UPDATE PC_LogBooks SET Name = ?, Notes = ? WHERE LBID = ?"
-				AddParameter(m_Cmd, "@Name", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Name", True, "", ""))
-				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
-				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
+				AddParameter(m_Cmd, "@Name", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Name", True, "", ""))
+				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
+				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_LBE_Insert
 				m_Cmd.CommandText = "INSERT INTO PC_LBEntries(LBID, EntryNum, Title, EntryDate, Notes) VALUES(?, ?, ?, ?, ?)"
-				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
-				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
-				AddParameter(m_Cmd, "@Title", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Title", True, "", ""))
-				AddParameter(m_Cmd, "@EntryDate", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "EntryDate", True, "", ""))
-				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
+				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
+				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
+				AddParameter(m_Cmd, "@Title", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Title", True, "", ""))
+				AddParameter(m_Cmd, "@EntryDate", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "EntryDate", True, "", ""))
+				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_LBE_Update
 				m_Cmd.CommandText = "UPDATE PC_LBEntries SET Title = ?, EntryDate = ?, Notes = ? WHERE LBID = ? AND EntryNum = ?"
-				AddParameter(m_Cmd, "@Title", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Title", True, "", ""))
-				AddParameter(m_Cmd, "@EntryDate", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "EntryDate", True, "", ""))
-				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
-				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
-				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
+				AddParameter(m_Cmd, "@Title", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Title", True, "", ""))
+				AddParameter(m_Cmd, "@EntryDate", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "EntryDate", True, "", ""))
+				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
+				AddParameter(m_Cmd, "@LBID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "LBID", True, "", ""))
+				AddParameter(m_Cmd, "@EntryNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "EntryNum", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_PFolio_DeleteHeader
 				m_Cmd.CommandText = "DELETE FROM PC_PortFolios WHERE PFID = ?"
-				AddParameter(m_Cmd, "@PFID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "PFID", True, "", ""))
+				AddParameter(m_Cmd, "@PFID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "PFID", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_PFolio_ClearItems
 				m_Cmd.CommandText = "DELETE FROM PC_PFImages WHERE PFID = ?"
-				AddParameter(m_Cmd, "@PFID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "PFID", True, "", ""))
+				AddParameter(m_Cmd, "@PFID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "PFID", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_PFolio_SaveHeader
 				m_Cmd.CommandText = "UPDATE PC_PortFolios SET PFDsc = ?, Notes = ? WHERE PFID = ?"
-				AddParameter(m_Cmd, "@PFDsc", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "PFDsc", True, "", ""))
-				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
-				AddParameter(m_Cmd, "@PFID", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "PFID", True, "", ""))
+				AddParameter(m_Cmd, "@PFDsc", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "PFDsc", True, "", ""))
+				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", True, "", ""))
+				AddParameter(m_Cmd, "@PFID", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "PFID", True, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_RD_Insert
 				' PK_IRDetails is (ImageNum, CopyNum), so each copy number can appear only once
 				' per image.
 				m_Cmd.CommandText = "INSERT INTO PC_IRDetails(ImageNum, CopyNum, Notes) VALUES(?, ?, ?)"
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
-				AddParameter(m_Cmd, "@CopyNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CopyNum", False, "", ""))
-				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", False, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@CopyNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CopyNum", False, "", ""))
+				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", False, "", ""))
 
 			Case PC_ProcessStepIndentifiers.PC_PSI_RD_Update
 				m_Cmd.CommandText = "UPDATE PC_IRDetails SET Notes = ? WHERE ImageNum = ? AND CopyNum = ?"
-				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DataTypeVarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", False, "", ""))
-				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
-				AddParameter(m_Cmd, "@CopyNum", DA_DataTypes.DataTypeInt, GetXMLText(xmlDoc.ChildNodes(0), "CopyNum", False, "", ""))
+				AddParameter(m_Cmd, "@Notes", DA_DataTypes.DA_DataType_VarChar, GetXMLText(xmlDoc.ChildNodes(0), "Notes", False, "", ""))
+				AddParameter(m_Cmd, "@ImageNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "ImageNum", True, "", ""))
+				AddParameter(m_Cmd, "@CopyNum", DA_DataTypes.DA_DataType_Integer, GetXMLText(xmlDoc.ChildNodes(0), "CopyNum", False, "", ""))
 
 
 		End Select
