@@ -70,12 +70,12 @@ Public Class OleDbDataAdapter
         Dim s_Type As String = o_Reader.GetDataTypeName(i).ToUpper
         If s_Type.Contains("DATE") Or s_Type.Contains("TIME") Then Return GetType(DateTime)
         If s_Type.Contains("BIT") Or s_Type.Contains("YESNO") Or s_Type.Contains("BOOL") Or s_Type.Contains("LOGICAL") Then Return GetType(Boolean)
+        If s_Type.Contains("BLOB") Or s_Type.Contains("BINARY") Or s_Type.Contains("IMAGE") Or s_Type.Contains("OLE") Then Return GetType(Byte())
+        If s_Type.Contains("CHAR") Or s_Type.Contains("TEXT") Or s_Type.Contains("MEMO") Then Return GetType(String)
         If s_Type.Contains("BYTE") Or s_Type = "TINYINT" Then Return GetType(Byte)
         If s_Type.Contains("INT") Or s_Type.Contains("LONG") Or s_Type.Contains("COUNTER") Then Return GetType(Integer)
         If s_Type.Contains("SINGLE") Then Return GetType(Single)
         If s_Type.Contains("REAL") Or s_Type.Contains("FLOA") Or s_Type.Contains("DOUB") Or s_Type.Contains("NUMERIC") Or s_Type.Contains("DECIMAL") Or s_Type.Contains("CURRENCY") Then Return GetType(Double)
-        If s_Type.Contains("CHAR") Or s_Type.Contains("TEXT") Or s_Type.Contains("MEMO") Then Return GetType(String)
-        If s_Type.Contains("BLOB") Or s_Type.Contains("BINARY") Or s_Type.Contains("IMAGE") Or s_Type.Contains("OLE") Then Return GetType(Byte())
         Return o_Reader.GetFieldType(i)
     End Function
 
