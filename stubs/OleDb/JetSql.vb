@@ -139,7 +139,7 @@ Friend Module JetSql
     End Function
 
     ''' <summary>
-    ''' The DDL of the upgrade steps: Jet's column types, DEFAULT Now(), several columns in one ADD
+    ''' The DDL of the upgrade steps: Jet's column types (text without regard to case), DEFAULT Now(), several columns in one ADD
     ''' COLUMN, DROP CONSTRAINT (Jet's constraints are its indexes), WITH PRIMARY, and a counter
     ''' column that is not the table's key.
     ''' </summary>
@@ -150,6 +150,8 @@ Friend Module JetSql
         s = Regex.Replace(s, "\s+WITH\s+(COMPRESSION|PRIMARY)\b", "", o)
         s = Regex.Replace(s, "\bMEMO\b", "TEXT", o)
         s = Regex.Replace(s, "\bLONG\b", "INTEGER", o)
+        ' Jet compares and sorts text without regard to case.
+        s = Regex.Replace(s, "\b((VAR)?CHAR\s*\(\s*\d+\s*\)|TEXT\b)", "$1 COLLATE NOCASE", o)
         s = Regex.Replace(s, "\bDEFAULT\s+Now\s*\(\s*\)", "DEFAULT (datetime(" & p_Literal(o_Literals, "now") & ", " & p_Literal(o_Literals, "localtime") & "))", o)
         s = Regex.Replace(s, "^\s*ALTER\s+TABLE\s+(\w+)\s+DROP\s+CONSTRAINT\s+(\w+)", "DROP INDEX $2", o)
 

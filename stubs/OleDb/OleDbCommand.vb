@@ -48,10 +48,16 @@ Public Class OleDbParameter
     End Property
 
     ''' <summary>
-    ''' The value as Jet would store it: numeric text sent as a number type becomes that number.
+    ''' The value as Jet would store it: numeric text sent as a number type becomes that number,
+    ''' and other text sent as a number type is a date, kept as text in the form of the #date#
+    ''' literals (JetSql).
     ''' </summary>
     Friend Function BoundValue() As Object
         If mo_Value Is Nothing Then Return DBNull.Value
+        If TypeOf mo_Value Is String AndAlso Not IsNumeric(mo_Value) AndAlso IsDate(mo_Value) AndAlso _
+           (mi_Type = OleDbType.Integer Or mi_Type = OleDbType.TinyInt Or mi_Type = OleDbType.Single) Then
+            Return CDate(mo_Value).ToString("yyyy-MM-dd HH:mm:ss")
+        End If
         If TypeOf mo_Value Is String AndAlso IsNumeric(mo_Value) Then
             Select Case mi_Type
                 Case OleDbType.Integer
