@@ -25,23 +25,28 @@ Public Class OleDbDataAdapter
         Dim s_Names() As String
         Dim o_Reader As SqliteDataReader = CType(me_SelectCommand.ExecuteReader, SqliteDataReader)
         Try
-            If o_Reader.FieldCount = 0 Then Return 0
             ReDim e_Types(o_Reader.FieldCount - 1)
             ReDim s_Names(o_Reader.FieldCount - 1)
             For i As Integer = 0 To o_Reader.FieldCount - 1
                 e_Types(i) = p_ColumnType(o_Reader, i)
                 s_Names(i) = o_Reader.GetName(i)
             Next
-            While o_Reader.Read
+            While o_Reader.FieldCount > 0 AndAlso o_Reader.Read
                 Dim o_Values(o_Reader.FieldCount - 1) As Object
                 o_Reader.GetValues(o_Values)
                 o_Rows.Add(o_Values)
             End While
-        Catch ex As SqliteException
-            Throw New OleDbException(ex)
-        Finally
+            ' Closing runs the statements after the first (an ADD COLUMN of several columns).
             o_Reader.Close()
+        Catch ex As SqliteException
+            ' The reader lets go of the file before the error goes on.
+            Try
+                o_Reader.Dispose()
+            Catch
+            End Try
+            Throw New OleDbException(ex)
         End Try
+        If e_Types.Length = 0 Then Return 0
 
         ' A column whose values do not all fit its type (an IIF giving a number on one row and
         ' text on another) is text, as Jet types it.
