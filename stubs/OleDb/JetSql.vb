@@ -20,9 +20,13 @@ Friend Module JetSql
         Dim o_Literals As New List(Of String)
         Dim s As String = p_SetLiteralsAside(s_Jet, o_Literals)
 
-        ' #date# literals.
-        s = Regex.Replace(s, "#([^#]+)#", Function(m As Match) p_Literal(o_Literals, _
-            Date.Parse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture).ToString("yyyy-MM-dd HH:mm:ss")))
+        ' #date# literals, read as Jet reads them (month first); one that is no date is left for
+        ' SQLite to refuse.
+        s = Regex.Replace(s, "#([^#]+)#", Function(m As Match)
+                                              Dim d As Date
+                                              If Not Date.TryParse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, d) Then Return m.Value
+                                              Return p_Literal(o_Literals, d.ToString("yyyy-MM-dd HH:mm:ss"))
+                                          End Function)
         ' Positional parameters, named as OleDbCommand binds them.
         Dim i_Param As Integer = 0
         s = Regex.Replace(s, "\?", Function(m As Match)
