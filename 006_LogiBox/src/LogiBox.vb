@@ -490,10 +490,10 @@ Public Class LogiBox
         Dim exo_Expr As [Expression]
         Dim s_Text As String
 
-        ' Rebuilds the text as each expression's c value in braces, dropping every operator and
+        ' Rebuilds the text as each expression's display text in braces, dropping every operator and
         ' parenthesis, and moves the caret to the start.
         For Each exo_Expr In me_Expressions
-            s_Text = s_Text & "{" & exo_Expr.c & "}"
+            s_Text = s_Text & "{" & exo_Expr.Expression & "}"
         Next exo_Expr
         mb_DoingSelChange = True
         rtbMain.Text = s_Text
@@ -707,6 +707,7 @@ Public Class LogiBox
     Public Enum LB_Modes
         LB_MD_Simple = 0
         LB_MD_Advanced
+        Off = LB_MD_Simple
     End Enum
 
     Private mi_Mode As LB_Modes = LB_Modes.LB_MD_Simple
@@ -836,7 +837,7 @@ Public Class LogiBox
                 If (i_BracePos >= 0) Then
                     exo_Expr = me_Expressions(i_ExprIdx)
                     i_ExprIdx += 1
-                    If (i_StartPos = 0) Then
+                    If (i_BracePos = i_StartPos) Then
                         s_TextAll &= exo_Expr.WHERE
                     Else
                         s_TextAll = s_TextAll & s_TextKeyPos.Substring(i_StartPos, i_BracePos - i_StartPos) & exo_Expr.WHERE

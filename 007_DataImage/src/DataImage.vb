@@ -54,6 +54,8 @@ Public Class DataImage
         DI_SS_800x600
         DI_SS_1024x768
         DI_SS_1280x1024
+        Custom
+        Medium = DI_SS_800x600
     End Enum
     Private Const mci_MinWidth As Integer = 154
     Private Const mci_MinHeight As Integer = 181
