@@ -56,6 +56,7 @@ Partial Class LogiBox
         Me.rtbMain.Size = New System.Drawing.Size(246, 122)
         Me.rtbMain.TabIndex = 0
         Me.rtbMain.Text = ""
+        Me.rtbMain.WordWrap = False
         '
         'btnAND
         '

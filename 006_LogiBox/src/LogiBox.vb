@@ -509,21 +509,11 @@ Public Class LogiBox
     ''' Does nothing while mb_DoingSelChange is set or when the selection is empty.
     ''' </summary>
     Private Sub p_SelectionChange()
-        ' Each change of SelectionStart or SelectionLength made below raises SelectionChanged
-        ' again. This counter skips exactly that many re-entries, so the widened selection is not
-        ' widened again.
-        Static i_DoSelChange As Integer = 0
         Dim i_LSPos As Integer
         Dim i_RSPos As Integer
         Dim o_Length As Object
 
         If mb_DoingSelChange Then Exit Sub
-
-
-        If i_DoSelChange > 0 Then
-            i_DoSelChange -= 1
-            Exit Sub
-        End If
 
         If rtbMain.SelectionLength = 0 Then Exit Sub
 
@@ -535,14 +525,16 @@ Public Class LogiBox
 
             p_FindLeftSide(o_Length, rtbMain.SelectionStart, i_LSPos)
             p_FindRightSide(i_LSPos, o_Length, i_RSPos)
+            ' Changing the selection here may raise SelectionChanged again (on Mono not for
+            ' every change), so the flag keeps the widened selection from being widened again.
+            mb_DoingSelChange = True
             If rtbMain.SelectionStart <> i_LSPos Then
-                i_DoSelChange += 1
                 rtbMain.SelectionStart = i_LSPos
             End If
             If rtbMain.SelectionLength <> i_RSPos - i_LSPos + 1 Then
-                i_DoSelChange += 1
                 rtbMain.SelectionLength = i_RSPos - i_LSPos + 1
             End If
+            mb_DoingSelChange = False
 
         End If
 

@@ -1,0 +1,85 @@
+Imports System.Reflection
+
+' The search's expression editor, shown on a form and worked through its buttons and mouse.
+Public Class LogiBoxTests
+
+   Private Const mcs_FStop As String = "PC_fStops|(PC_fStops.fSDsc >= 8)"
+
+   Private Function NewBox(ByVal Mode As LogiBox.LogiBox.LB_Modes) As LogiBox.LogiBox
+      Licences.Grant(GetType(LogiBox.LogiBox))
+      Dim l_Form As New Form
+      Dim l_Box As New LogiBox.LogiBox
+      l_Box.Mode = Mode
+      l_Form.Controls.Add(l_Box)
+      l_Form.Show()
+      l_Box.AddExpression("Taken at f8 or narrower", "", mcs_FStop)
+      If Mode = LogiBox.LogiBox.LB_Modes.LB_MD_Advanced Then Press(l_Box, "btnAND")
+      l_Box.AddExpression("Taken with Camera F100", "", "CmrID = 3")
+      Return l_Box
+   End Function
+
+   Private Function TextBox(ByVal Box As LogiBox.LogiBox) As RichTextBox
+      Return CType(Box.Controls.Find("rtbMain", True)(0), RichTextBox)
+   End Function
+
+   Private Sub Press(ByVal Box As LogiBox.LogiBox, ByVal Button As String)
+      CType(Box.Controls.Find(Button, True)(0), Button).PerformClick()
+   End Sub
+
+   Private Sub ClickAt(ByVal Text As RichTextBox, ByVal CharIndex As Integer)
+      Dim l_Pt = Text.GetPositionFromCharIndex(CharIndex)
+      Dim l_Args As New MouseEventArgs(MouseButtons.Left, 1, l_Pt.X + 2, l_Pt.Y + 3, 0)
+      For Each l_Name In {"OnMouseDown", "OnMouseUp"}
+         GetType(Control).GetMethod(l_Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Text, {l_Args})
+      Next
+   End Sub
+
+   <Fact>
+   Public Sub AndAndBracketGiveTheSearchsWhereAndFrom()
+      Dim l_Box = NewBox(LogiBox.LogiBox.LB_Modes.LB_MD_Advanced)
+      Try
+         TextBox(l_Box).SelectAll()
+         Press(l_Box, "btnParenthesis")
+         Assert.Equal("({Taken at f8 or narrower} AND {Taken with Camera F100})", TextBox(l_Box).Text)
+         Assert.Equal("((PC_fStops.fSDsc >= 8) AND CmrID = 3)", l_Box.LogiText)
+         Assert.Equal("PC_fStops", l_Box.FROMText)
+      Finally
+         l_Box.FindForm().Dispose()
+      End Try
+   End Sub
+
+   <Fact>
+   Public Sub DeletingTheClickedExpressionRemovesItFromWhereAndFrom()
+      Dim l_Box = NewBox(LogiBox.LogiBox.LB_Modes.Off)
+      Dim l_Removed As String = Nothing
+      AddHandler l_Box.ExpressionRemoved, Sub(Key) l_Removed = Key
+      Try
+         ' A click inside an expression selects all of it, the second click too.
+         ClickAt(TextBox(l_Box), 40)
+         Assert.Equal("{Taken with Camera F100}", TextBox(l_Box).SelectedText)
+         ClickAt(TextBox(l_Box), 8)
+         Assert.Equal("{Taken at f8 or narrower}", TextBox(l_Box).SelectedText)
+         Press(l_Box, "btnDeleteExpr")
+         Assert.Equal("{Taken with Camera F100}", TextBox(l_Box).Text)
+         Assert.Equal("CmrID = 3", l_Box.LogiText)
+         Assert.Equal("", l_Box.FROMText)
+         Assert.Equal("1", l_Removed)
+      Finally
+         l_Box.FindForm().Dispose()
+      End Try
+   End Sub
+
+   <Fact>
+   Public Sub StripLeavesExpressionsThatCheckFindsWithoutOperator()
+      Dim l_Box = NewBox(LogiBox.LogiBox.LB_Modes.LB_MD_Advanced)
+      Try
+         Press(l_Box, "btnBraces")
+         Assert.Equal("{Taken at f8 or narrower}{Taken with Camera F100}", TextBox(l_Box).Text)
+         Press(l_Box, "btnCheckSyntax")
+         Assert.Equal("Operator Required", l_Box.Controls.Find("lblMessage", True)(0).Text)
+      Finally
+         l_Box.FindForm().Dispose()
+      End Try
+   End Sub
+
+End Class
