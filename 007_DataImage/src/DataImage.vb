@@ -181,8 +181,6 @@ Public Class DataImage
 
                 me_DataStream.Seek(0, SeekOrigin.Begin)
 
-                MessageBox.Show(me_DataStream.Length)
-
                 g.Dispose()
                 g = Nothing
                 bmp.Dispose()
@@ -233,7 +231,8 @@ Public Class DataImage
             If me_DataStream Is Nothing Then
                 me_DataStream = New System.IO.MemoryStream
             Else
-                me_DataStream.Seek(0, SeekOrigin.Begin)
+                ' Emptied, so a shorter picture does not keep the tail of a longer one.
+                me_DataStream.SetLength(0)
             End If
             bta_Byte = System.Convert.FromBase64String(e_DataString)
             bnw_DataWriter = New System.IO.BinaryWriter(me_DataStream)
