@@ -82,4 +82,19 @@ Public Class LogiBoxTests
       End Try
    End Sub
 
+   <Fact>
+   Public Sub TheDeleteKeyLeavesNoDanglingAnd()
+      Dim l_Box = NewBox(LogiBox.LogiBox.LB_Modes.Off)
+      Dim l_Text = TextBox(l_Box)
+      Try
+         ClickAt(l_Text, 40)
+         Dim l_Args As Object() = {Message.Create(l_Text.Handle, &H100, New IntPtr(Keys.Delete), IntPtr.Zero)}
+         GetType(TextBoxBase).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_Text, l_Args)
+         Assert.Equal("{Taken at f8 or narrower}", l_Text.Text)
+         Assert.Equal("(PC_fStops.fSDsc >= 8)", l_Box.LogiText)
+      Finally
+         l_Box.FindForm().Dispose()
+      End Try
+   End Sub
+
 End Class

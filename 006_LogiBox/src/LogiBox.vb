@@ -656,11 +656,11 @@ Public Class LogiBox
 
     Private Sub rtbMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles rtbMain.KeyDown
         Select Case e.KeyCode
-            ' Delete is not marked handled, so the box removes the selected text after the
-            ' matching expressions are dropped. Home and End move the caret, and every other key
-            ' is swallowed.
+            ' Delete does what the delete button does, which also tidies the joining " AND " in
+            ' Simple mode. Home and End move the caret, and every other key is swallowed.
             Case Keys.Delete
-                p_DoDelete()
+                btnDeleteExpr_Click(btnDeleteExpr, EventArgs.Empty)
+                e.Handled = True
             Case Keys.Home, Keys.End
             Case Else
                 e.Handled = True
