@@ -60,6 +60,7 @@ Partial Class LogiBox
         '
         'btnAND
         '
+        Me.btnAND.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnAND.Location = New System.Drawing.Point(2, 123)
         Me.btnAND.Name = "btnAND"
         Me.btnAND.Size = New System.Drawing.Size(36, 21)
@@ -68,6 +69,7 @@ Partial Class LogiBox
         '
         'btnOR
         '
+        Me.btnOR.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnOR.Location = New System.Drawing.Point(40, 123)
         Me.btnOR.Name = "btnOR"
         Me.btnOR.Size = New System.Drawing.Size(30, 21)
@@ -76,6 +78,7 @@ Partial Class LogiBox
         '
         'btnParenthesis
         '
+        Me.btnParenthesis.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnParenthesis.Location = New System.Drawing.Point(72, 123)
         Me.btnParenthesis.Name = "btnParenthesis"
         Me.btnParenthesis.Size = New System.Drawing.Size(28, 21)
@@ -84,6 +87,7 @@ Partial Class LogiBox
         '
         'btnBraces
         '
+        Me.btnBraces.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnBraces.Location = New System.Drawing.Point(102, 123)
         Me.btnBraces.Name = "btnBraces"
         Me.btnBraces.Size = New System.Drawing.Size(36, 21)
@@ -92,6 +96,7 @@ Partial Class LogiBox
         '
         'btnCheckSyntax
         '
+        Me.btnCheckSyntax.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnCheckSyntax.Location = New System.Drawing.Point(140, 123)
         Me.btnCheckSyntax.Name = "btnCheckSyntax"
         Me.btnCheckSyntax.Size = New System.Drawing.Size(40, 21)
@@ -100,6 +105,7 @@ Partial Class LogiBox
         '
         'btnDeleteExpr
         '
+        Me.btnDeleteExpr.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.btnDeleteExpr.Location = New System.Drawing.Point(182, 123)
         Me.btnDeleteExpr.Name = "btnDeleteExpr"
         Me.btnDeleteExpr.Size = New System.Drawing.Size(44, 21)
@@ -109,6 +115,7 @@ Partial Class LogiBox
         'lblMessage
         '
         Me.lblMessage.ForeColor = System.Drawing.Color.Red
+        Me.lblMessage.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblMessage.Location = New System.Drawing.Point(230, 127)
         Me.lblMessage.Name = "lblMessage"
         Me.lblMessage.Size = New System.Drawing.Size(12, 16)
