@@ -416,7 +416,7 @@ Partial Public Class frmSearch
             ' Rows with no ImagePath are skipped and get no tree node.
             If s_ImageFile.Length > 0 Then
 
-                s_DirPath = Path.GetDirectoryName(s_ImageFile)
+                s_DirPath = s_ImageFile.Substring(0, Math.Max(s_ImageFile.LastIndexOfAny("\/".ToCharArray), 0))
                 ' The drive is taken as the first character of the catalogued path.
                 s_ImageDrive = s_ImageFile.Substring(0, 1)
                 s_ImageVol = GetXMLText(e_Image, "ImageVolume", False, "", "")
@@ -708,7 +708,7 @@ Partial Public Class frmSearch
     ''' </summary>
     Private Function p_LoadImagePath(ByVal e_StartBranch As TreeNode, ByVal s_Path As String) As TreeNode
 
-        Dim s_Dirs As String() = Path.GetDirectoryName(s_Path).Split("\"c)
+        Dim s_Dirs As String() = s_Path.Substring(0, Math.Max(s_Path.LastIndexOfAny("\/".ToCharArray), 0)).Split("\"c, "/"c)
         Dim s_DirPath As String() = e_StartBranch.FullPath.Split("\"c)
         Dim i_MaxDepth As Integer
         Dim i_MinDepth As Integer

@@ -73,14 +73,14 @@ Partial Public Class frmSearch
 		s_CDSID = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(0), "CDSID")
 		s_Label = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(0), "Label")
 		o_Data = dpCustomData.GetValues("Data", s_CDSID)
-		s_Expression = s_Label & " = " & AF_Utils.GetXMLText(o_Data.ChildNodes(0).ChildNodes(0), "Text")
+		s_Expression = s_Label & " = " & AF_Utils.GetXMLText(o_Data.ChildNodes(0).ChildNodes(0), "Text", False)
 
 		' This matches an image that has at least one custom data row with the chosen value's
 		' CDID.
 		s_SQL = "EXISTS (SELECT CID.CDID " & _
 				"FROM PC_CustomImageData CID " & _
 				"WHERE CID.ImageNum = PC_Images.ImageNum " & _
-					"AND CID.CDID = " & AF_Utils.GetXMLText(o_Data.ChildNodes(0).ChildNodes(0), "Value") & ")"
+					"AND CID.CDID = " & AF_Utils.GetXMLText(o_Data.ChildNodes(0).ChildNodes(0), "Value", False) & ")"
 		
 		lbMain.AddExpression(s_Expression, "", s_SQL)
 		o_XMLIn = Nothing
@@ -318,7 +318,7 @@ Partial Public Class frmSearch
         o_Notify.Message = AF_Notify.enumMessage.NOTIFY_STATUS
 		o_Notify.Params = "<Data Text=""Unregistered limit exceeded!"" Interval=""2"" Beep=""N"" />"
 		For i = 0 To o_XMLIn.ChildNodes(0).ChildNodes.Count - 1
-			s_ImageNum = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(i), "ImageNum")
+			s_ImageNum = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(i), "ImageNum", False)
             ' Unregistered copies skip any image whose number is above 100 and show the limit
             ' notice in its place. Both operands of And are evaluated, so ImageNum is always
             ' converted to a number.
@@ -327,8 +327,8 @@ Partial Public Class frmSearch
                 Application.DoEvents()
             Else
                 tnvResults.AddThumbnail(s_ImageNum, _
-                                        AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(i), "Thumbnail"), _
-                                        CInt(AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(i), "RotationAngle")))
+                                        AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(i), "Thumbnail", False), _
+                                        CInt(AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(i), "RotationAngle", False)))
 
             End If
 

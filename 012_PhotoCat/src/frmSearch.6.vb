@@ -331,7 +331,7 @@ Partial Public Class frmSearch
         ' Cancel leaves the current results and portfolio untouched.
         If p_SaveChangedCheck() = DialogResult.Cancel Then Exit Sub
 
-        tcMain.SelectedIndex = 2
+        tcMain.SelectedTab = tpResults
         dgPortfolios.SelectedIndex = li_Index
 
         mi_PFID = CInt(dgPortfolios.CellText(-2, 0))
@@ -422,7 +422,8 @@ Partial Public Class frmSearch
     Private Sub btnSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSearch.Click
 
         ' -2 marks the results as a new search, which the overwrite prompt in btnPFSave_Click
-        ' reports.
+        ' reports; a changed portfolio on show is offered for saving first.
+        If p_SaveChangedCheck() = DialogResult.Cancel Then Exit Sub
         mi_PFID = -2
         lblOnShow.Text = "New Search"
 
@@ -585,13 +586,13 @@ Partial Public Class frmSearch
         'Set up the DropDownCombo Fields for Aperture:
         ls_Results = me_DAL.DataRead(32, "")
         ' One read feeds both aperture combos.
-        dcfStopsA.LoadFromXML(ls_Results, "fSDsc")
-        dcfStopsB.LoadFromXML(ls_Results, "fSDsc")
+        dcfStopsA.LoadFromXML(ls_Results, "fSDsc", False)
+        dcfStopsB.LoadFromXML(ls_Results, "fSDsc", False)
 
         'Set up the DropDownCombo Fields for ShutterSpeed:
         ls_Results = me_DAL.DataRead(85, "")
-        dcSSFrom.LoadFromXML(ls_Results, "SSDsc")
-        dcSSTo.LoadFromXML(ls_Results, "SSDsc")
+        dcSSFrom.LoadFromXML(ls_Results, "SSDsc", False)
+        dcSSTo.LoadFromXML(ls_Results, "SSDsc", False)
 
         'Set up the labels/headers for the Results DataGrid Control:
         dgResults.AddColumn(83.0!, "Image Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "ImageNum")
@@ -690,7 +691,7 @@ Partial Public Class frmSearch
             For Each lo_Node As XmlNode In lo_XMLDoc.ChildNodes(0).ChildNodes
                 li_TreeID = CInt(GetXMLText(lo_Node, "TreeID", False, "", ""))
                 If li_TreeID > 2 Then
-                    p_AddMVCD(lo_Node)
+                    p_AddMVCD(lo_Node, False)
                 End If
             Next
         End If
