@@ -1794,9 +1794,10 @@ Public Class PC_DAL
 		Dim s_SQL As String
 		Dim xmlParams As New XmlDocument
 		xmlParams.LoadXml(s_Params)
-		' PFID goes through CInt before it is concatenated.
+		' PFID, and MaxImageNum when given, go through CInt before they are concatenated.
 		s_SQL = "FROM PC_PFImages PF, PC_Images WHERE PF.PFID = " & _
 		CInt(GetXMLText(xmlParams.ChildNodes(0), "PFID", True, "", "")) & _
+		IIf(GetXMLText(xmlParams.ChildNodes(0), "MaxImageNum", True, "", "") = "", "", " AND PF.ImageNum <= " & CInt(GetXMLText(xmlParams.ChildNodes(0), "MaxImageNum", True, "0", ""))) & _
 		" AND PC_Images.ImageNum = PF.ImageNum ORDER BY PF.Sqnc, PF.ImageNum"
 		p_ShowPortfolio = p_DoSearch(s_SQL)
 

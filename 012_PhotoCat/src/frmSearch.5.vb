@@ -382,6 +382,7 @@ Partial Public Class frmSearch
 		Dim s_Data As String
 		
 		o_PFData = dgResults.GetXML()
+		AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "Notes", dgPortfolios.CellText(dgPortfolios.FindItem("PFID", CStr(i_PFID), False), 3))
 		AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "PFID", CStr(i_PFID))
 		AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "PFDsc", s_PFName)
 		me_DAL.DataWrite(74, o_PFData.OuterXml)

@@ -365,10 +365,8 @@ Partial Public Class frmSearch
                         "Beep=""Y"" />"
             Controller.Notify(lo_Not)
             lo_Not = Nothing
-            ' Unregistered copies splice the limit into the PFID attribute itself, so for PFID 7
-            ' the attribute reads "7 AND PF.ImageNum <= 100" once unescaped; "&lt;" keeps the "<"
-            ' legal inside the XML attribute.
-            ls_XML_DataIN = "<Data PFID=""" & mi_PFID & " AND PF.ImageNum &lt;= " & 100 & """ />"
+            ' Unregistered copies send the image number limit beside the PFID.
+            ls_XML_DataIN = "<Data PFID=""" & mi_PFID & """ MaxImageNum=""" & 100 & """ />"
 
         End If
 
