@@ -27,13 +27,13 @@ Public Class frmDataList
 
        Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
            If Me.dgData.SelectedIndex <> -1 Then
-               ms_SelectedData = dgData.GetXML(dgData.SelectedIndex, False, "Data").InnerXml
+               ms_SelectedData = dgData.GetXML(dgData.SelectedIndex, False, "Data").OuterXml
            End If
 
            Me.DialogResult = DialogResult.OK
        End Sub
 	Private Sub dgData_DoubleClick(ByVal sender As DataGrid.DataGrid, ByVal e As DataGrid.DataGrid.ClickEventArgs) Handles dgData.DoubleClick
-		ms_SelectedData = dgData.GetXML(dgData.SelectedIndex, False, "Data").InnerXml
+		ms_SelectedData = dgData.GetXML(dgData.SelectedIndex, False, "Data").OuterXml
 		Me.DialogResult = DialogResult.OK
 		Me.Hide()
 	End Sub

@@ -89,7 +89,7 @@ Partial Public Class frmSearch
         t_DataTree.LoadData("PC_", GetXMLText(e_Node, "Name", b_AsAttributes, "", ""), me_DAL.DBParams)
         t_DataTree.SelectOnly = True
         t_DataTree.IncludeSelectMenu = False
-        AddHandler t_DataTree.Click, AddressOf dtMVCD_Click
+        AddHandler t_DataTree.Selected, AddressOf dtMVCD_Click
 
         'Create SubjectIsA option
         t_Radio = New RadioButton
@@ -547,8 +547,7 @@ Partial Public Class frmSearch
                 e_Notify.Params = "<Data Interval=""5"" Text=""Un-registered search limited to image numbers &lt;= " & CStr(100) & "!"" Beep=""Y"" />"
                 Controller.Notify(e_Notify)
                 e_Notify = Nothing
-                ' Unregistered copies get the image number cap only on this branch, where there
-                ' are conditions to AND it with.
+                ' Unregistered copies get the image number cap, here ANDed with the conditions.
                 ms_SearchSQL = ms_SearchSQL & "WHERE (PC_Images.ImageNum <= " & CStr(100) & ") AND " & s_WHERE
             End If
         Else
@@ -556,6 +555,7 @@ Partial Public Class frmSearch
             ' the user must confirm.
             s_MESG = "This will retrieve every record in the database." & vbCr & "Do you wish to continue?"
             b_OK = MessageBox.Show(s_MESG, "Too many records", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
+            If Not PC_Main.gb_IsRegistered Then ms_SearchSQL = ms_SearchSQL & "WHERE PC_Images.ImageNum <= " & CStr(100)
         End If
 
         If b_OK Then

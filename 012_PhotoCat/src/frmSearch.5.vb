@@ -70,8 +70,8 @@ Partial Public Class frmSearch
 		
 		' The chosen dataset is in the first child of the returned XML's root. Only the first
 		' value of that dataset is used for both the text and the CDID.
-		s_CDSID = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(0), "CDSID")
-		s_Label = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(0), "Label")
+		s_CDSID = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(0), "CDSID", False)
+		s_Label = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(0), "Label", False)
 		o_Data = dpCustomData.GetValues("Data", s_CDSID)
 		s_Expression = s_Label & " = " & AF_Utils.GetXMLText(o_Data.ChildNodes(0).ChildNodes(0), "Text", False)
 

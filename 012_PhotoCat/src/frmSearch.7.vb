@@ -336,7 +336,9 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
           rkSub = Nothing
         End If
 
-        If System.Globalization.RegionInfo.CurrentRegion.IsMetric Then
+        ' Windows' dialog takes the margins in tenths of a millimetre on metric systems; Mono's
+        ' converts them itself, so there they stay as they are.
+        If System.Globalization.RegionInfo.CurrentRegion.IsMetric And Type.GetType("Mono.Runtime") Is Nothing Then
           ' Converts each margin by 2.54 and rounds to the nearest ten. For example, 39 * 2.54 =
           ' 99.06, which becomes 100.
           me_PageSettings.Margins.Bottom = CInt(Math.Round(me_PageSettings.Margins.Bottom * 2.54 / 10) * 10)
@@ -412,6 +414,8 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
         End Select
 
       Case 7
+        ' Until the custom data is shown nothing of it is loaded; showing it reads it all.
+        If me_CustomDatasets.ChildNodes.Count = 0 Then Exit Select
         Dim DataNode, xmlData As XmlElement
         DataNode = me_CustomDatasets.CreateElement("Data")
 
@@ -437,6 +441,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
         xmlData = Nothing
 
       Case 8
+        If me_CustomDatasets.ChildNodes.Count = 0 Then Exit Select
         Dim s_CDSID As String
         Dim xmlTemp2 As XmlElement
         '<Data CDSID="123" />
