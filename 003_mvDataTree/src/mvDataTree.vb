@@ -241,7 +241,7 @@ Imports AppFrame.AF_Utils
                 ' node text is never spliced into the markup string.
                 xd_New.LoadXml("<Data ID1=""" & CStr(e.ID) & """ Text1=""?"" ID2=""-1"" Text2="""" />")
                 AppFrame.AF_Utils.SetXMLAttribute(xd_New.ChildNodes(0), "Text1", e.Text)
-                Me.dgMain.AddItem(xd_New.OuterXml, DataGrid.DataGrid.DG_ItemStructure.SingleRow)
+                Me.dgMain.AddItem(xd_New.OuterXml, DataGrid.DataGrid.DG_ItemStructure.DG_IS_XML_Attributes)
 
                 ' The new row is read back from the grid so the mirror gets the grid's Row
                 ' layout, including Index. ImportNode is needed because the node belongs to
@@ -253,8 +253,8 @@ Imports AppFrame.AF_Utils
 
                 xd_New = Nothing
             Else
-                Dim i_ID_1 As Integer = CInt(AppFrame.AF_Utils.GetXMLText(xnl_Selected.Item(0), "ID1"))
-                Dim i_ID_2 As Integer = CInt(AppFrame.AF_Utils.GetXMLText(xnl_Selected.Item(0), "ID2"))
+                Dim i_ID_1 As Integer = CInt(AppFrame.AF_Utils.GetXMLText(xnl_Selected.Item(0), "ID1", False))
+                Dim i_ID_2 As Integer = CInt(AppFrame.AF_Utils.GetXMLText(xnl_Selected.Item(0), "ID2", False))
                 Dim i_Index As Integer = CInt(AppFrame.AF_Utils.GetXMLText(xnl_Selected.Item(0), "Index", True))
                 Dim xe_ID As System.Xml.XmlElement
 
@@ -410,8 +410,8 @@ Imports AppFrame.AF_Utils
         i_Row = 0
         For Each xe_Data In xd_Temp.ChildNodes(0).ChildNodes
             ' ms_IDField and ms_TextField come from LoadTree, so LoadTree must run first.
-            s_ID = AppFrame.AF_Utils.GetXMLText(xe_Data, ms_IDField)
-            s_Text = AppFrame.AF_Utils.GetXMLText(xe_Data, ms_TextField)
+            s_ID = AppFrame.AF_Utils.GetXMLText(xe_Data, ms_IDField, False)
+            s_Text = AppFrame.AF_Utils.GetXMLText(xe_Data, ms_TextField, False)
             ' Items are paired two per row. Even-numbered items start a new row with slot 2
             ' empty, and odd-numbered ones fill slot 2 of that row. Example: three items give
             ' rows (a, b) and (c, -1).
@@ -419,7 +419,7 @@ Imports AppFrame.AF_Utils
                 Dim xd_Temp1 As New System.Xml.XmlDocument
                 xd_Temp1.LoadXml("<Data ID1=""" & s_ID & """ Text1=""?"" ID2=""-1"" Text2="""" />")
                 AppFrame.AF_Utils.SetXMLAttribute(xd_Temp1.ChildNodes(0), "Text1", s_Text)
-                Me.dgMain.AddItem(xd_Temp1.OuterXml, DataGrid.DataGrid.DG_ItemStructure.SingleRow)
+                Me.dgMain.AddItem(xd_Temp1.OuterXml, DataGrid.DataGrid.DG_ItemStructure.DG_IS_XML_Attributes)
                 xd_Temp1 = Nothing
             Else
                 Me.dgMain.CellText(i_Row, 2) = s_ID
@@ -443,10 +443,10 @@ Imports AppFrame.AF_Utils
         Me.dtMain.LoadData(TablePrefix, DataTreeName, DBParams)
         ' The ID columns get width 0 so they are hidden. Each text column gets half of the
         ' width left after subtracting 22. Example: a width of 150 gives 64 each.
-        Me.dgMain.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EditNone, "ID1", "")
-        Me.dgMain.AddColumn(CLng((Me.dgMain.Width - 22) / 2), "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EditNone, "Text1", "")
-        Me.dgMain.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EditNone, "ID2", "")
-        Me.dgMain.AddColumn(CLng((Me.dgMain.Width - 22) / 2), "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EditNone, "Text2", "")
+        Me.dgMain.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "ID1", "")
+        Me.dgMain.AddColumn(CLng((Me.dgMain.Width - 22) / 2), "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Text1", "")
+        Me.dgMain.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "ID2", "")
+        Me.dgMain.AddColumn(CLng((Me.dgMain.Width - 22) / 2), "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Text2", "")
     End Sub
 #End Region
 #End Region
