@@ -78,10 +78,11 @@ Partial Class DataGrid
         '
         'lvwMain
         '
-        Me.lvwMain.Location = New System.Drawing.Point(16, 120)
+        Me.lvwMain.Location = New System.Drawing.Point(0, 0)
         Me.lvwMain.Name = "lvwMain"
         Me.lvwMain.Size = New System.Drawing.Size(352, 152)
-        Me.lvwMain.Sorting = System.Windows.Forms.SortOrder.Ascending
+        Me.lvwMain.View = System.Windows.Forms.View.Details
+        Me.lvwMain.FullRowSelect = True
         Me.lvwMain.TabIndex = 0
         '
         'txtEdit

@@ -136,6 +136,12 @@ Imports System.Xml
             dgc_Col = Me.me_Cols.Item(s_Col)
             e_New = New NewDropDownItemEventArgs(Me.SelectedIndex, Me.mi_SelectedCol, dgc_Col.DataField)
             RaiseEvent NewDropDownItem(Me, e_New)
+            ' A cancelled new item puts the drop-down back on the row's own entry.
+            If e_New.Cancel Then
+                Me.mb_AllowDDSIC_Fire = False
+                sender.ScrollTo(s_DDIDField, Me.CellText(-2, s_DGIDField))
+                Me.mb_AllowDDSIC_Fire = True
+            End If
         Else
             ' Despite the names, s_IDOldvalue holds the previous display text of the drop-down
             ' column and s_OldValue the previous ID. Both are kept so a cancelled DropDownSelect
@@ -162,7 +168,7 @@ Imports System.Xml
             ' The flag suppresses only the DropDownSelect event and its cancel handling. The cell
             ' writes above have already happened.
             If Me.mb_AllowDDSIC_Fire Then
-                Dim e_DD As New DropDownEventArgs(Me.SelectedIndex, CInt(s_Col), s_OldValue, s_IDOldvalue, s_IDNewvalue, CType(sender, UserControl).Text)
+                Dim e_DD As New DropDownEventArgs(Me.SelectedIndex, CInt(s_Col), s_OldValue, s_IDOldvalue, s_IDNewvalue, sender.ItemText(-1))
                 RaiseEvent DropDownSelect(Me, e_DD)
                 If e_DD.Cancel Then
                     Me.CellText(-2, s_Col) = s_IDOldvalue
@@ -200,12 +206,12 @@ Imports System.Xml
                 ' from Left. It returns the rectangle in the same structure.
                 r_Rect.Top = c_Col.DisplayIndex
                 r_Rect.Left = 2
-                SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM.GETSUBITEMRECT, CInt(s_Row) + Me.lvwMain.TopItem.Index, r_Rect)
+                SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM_GETSUBITEMRECT, CInt(s_Row) + Me.lvwMain.TopItem.Index, r_Rect)
                 Me.me_DropDown = c_Col.DropDown
                 Dim s_DDIDField, s_DGIDField As String
                 AppFrame.AF_Utils.GetKeywordValue("DDIDField", CStr(Me.me_DropDown.Tag), s_DDIDField)
                 AppFrame.AF_Utils.GetKeywordValue("DGIDField", CStr(Me.me_DropDown.Tag), s_DGIDField)
-                Dim s_ID As String = Me.CellText(CInt(s_Row), s_DGIDField)
+                Dim s_ID As String = Me.CellText(CInt(s_Row) + Me.lvwMain.TopItem.Index, s_DGIDField)
                 Me.me_DropDown.Location = New System.Drawing.Point(r_Rect.Left, r_Rect.Top)
                 ' Scrolling the list to the row's current ID raises SelectedIndexChanged. The flag
                 ' keeps that from raising DropDownSelect for a value the user did not choose.
@@ -315,16 +321,12 @@ Imports System.Xml
     Private Function p_ApplyFormat(ByVal Value As String, ByVal Format As String) As String
         Dim s As String = Format.ToUpper
         ' Formatting applies only to date formats, recognised by DD, MM and YY appearing in any
-        ' case. Every other format leaves the value as stored. CDate throws InvalidCastException
-        ' when the trimmed text is not a date.
+        ' case. Every other format leaves the value as stored.
         If s.IndexOf("DD") >= 0 And s.IndexOf("MM") >= 0 And s.IndexOf("YY") >= 0 Then
             If Value.IndexOf("T") >= 0 Then
-                ' Only values containing "T" are treated as timestamps. The "T" becomes a space
-                ' and the last five characters are dropped before parsing, so a 24-character value
-                ' keeps its first 19. Replace does not change the length, so Value.Length is still
-                ' the original length.
-                Value = Value.Replace("T", " ").Substring(0, Value.Length - 5)
-                Return CDate(Value).ToString(Format)
+                ' Only values containing "T" are treated as timestamps: the XML date of a DataSet,
+                ' read as the clock time it holds.
+                Return XmlConvert.ToDateTime(Value, XmlDateTimeSerializationMode.Unspecified).ToString(Format)
             Else
                 Return Value
             End If
@@ -344,7 +346,7 @@ Imports System.Xml
             r_Rect.Left = 2
             ' The rectangle is taken from the last row, since only the column's horizontal
             ' position matters here.
-            SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM.GETSUBITEMRECT, Me.lvwMain.Items.Count - 1, r_Rect)
+            SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM_GETSUBITEMRECT, Me.lvwMain.Items.Count - 1, r_Rect)
             ' An arrow is shown only when its cell's right edge is inside the view and more than
             ' two pixels left of the scroll bar. Only its X position changes and Y stays.
             smd_Sub.Visible = r_Rect.Right < Me.lvwMain.Width - (Me.mi_SBWidth + 2) And r_Rect.Right > 0
@@ -366,21 +368,21 @@ Imports System.Xml
                     Dim r_Rect As New SubClassing.RECT
                     r_Rect.Top = c_Col.DisplayIndex
                     r_Rect.Left = 2
-                    SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM.GETSUBITEMRECT, Me.SelectedIndex, r_Rect)
+                    SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM_GETSUBITEMRECT, Me.SelectedIndex, r_Rect)
                     ' A manual-edit cell partly outside the view is scrolled in first. With a list
                     ' width of 352 and a scroll bar width of 17, a cell whose right edge is 360
                     ' scrolls by 360 - 335 + 4 = 29 pixels.
                     If r_Rect.Left < 0 Or r_Rect.Right > Me.lvwMain.Width - Me.mi_SBWidth Then
                         If r_Rect.Left < 0 Then
-                            SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM.SCROLL, r_Rect.Left - 2, 0)
+                            SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM_SCROLL, r_Rect.Left - 2, 0)
                         ElseIf r_Rect.Right > Me.lvwMain.Width - Me.mi_SBWidth Then
-                            SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM.SCROLL, r_Rect.Right - (Me.lvwMain.Width - Me.mi_SBWidth) + 4, 0)
+                            SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM_SCROLL, r_Rect.Right - (Me.lvwMain.Width - Me.mi_SBWidth) + 4, 0)
                         End If
                         ' The rectangle is read again because scrolling moved the cell, and the
                         ' arrows are moved to match.
                         r_Rect.Top = c_Col.DisplayIndex
                         r_Rect.Left = 2
-                        SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM.GETSUBITEMRECT, Me.SelectedIndex, r_Rect)
+                        SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM_GETSUBITEMRECT, Me.SelectedIndex, r_Rect)
                         Me.p_RePos_DDArrows()
                     End If
                     ' The row being edited is kept in the edit box's tag, and txtEdit_Leave marks
@@ -500,9 +502,9 @@ Imports System.Xml
                 Next
         End Select
         ' What page does this row sit in and is this page before the max number of rows?
-        Me.mi_VisibleRows = SubClassing.SendMessageI(Me.lvwMain.Handle, SubClassing.LVM.GETCOUNTPERPAGE, 0, 0)
+        Me.mi_VisibleRows = SubClassing.SendMessageI(Me.lvwMain.Handle, SubClassing.LVM_GETCOUNTPERPAGE, 0, 0)
         Dim r_Rect As New SubClassing.RECT
-        SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM.GETSUBITEMRECT, 0, r_Rect)
+        SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM_GETSUBITEMRECT, 0, r_Rect)
         ' Row height comes from the first row's sub-item rectangle. CInt rounds, so 132 pixels
         ' over 17-pixel rows gives 8 here, where the Resize handler's integer division gives 7.
         Me.mi_VisibleRows = CInt((Me.lvwMain.Height - mci_HeaderHeight) / (r_Rect.Bottom - r_Rect.Top))
@@ -528,7 +530,7 @@ Imports System.Xml
                 If smd_Col.EditMode = DG_ColEditOptions.DG_CE_DropDown Then
                     r_Rect.Top = smd_Col.DisplayIndex
                     r_Rect.Left = 2
-                    SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM.GETSUBITEMRECT, Me.lvwMain.Items.Count - 1, r_Rect)
+                    SubClassing.SendMessage(Me.lvwMain.Handle, SubClassing.LVM_GETSUBITEMRECT, Me.lvwMain.Items.Count - 1, r_Rect)
                     Dim smd_Sub As New PictureBox
                     Me.Controls.Add(smd_Sub)
                     AddHandler smd_Sub.Click, AddressOf DDArrow_Click
@@ -807,7 +809,7 @@ Imports System.Xml
         End If
     End Sub
 
-    Public Sub Reposition(ByVal i_Index As Integer, ByVal i_NewIndex As Integer, ByVal b_IsAbsolute As Boolean)
+    Public Sub Reposition(ByVal i_Index As Integer, ByVal i_NewIndex As Integer, Optional ByVal b_IsAbsolute As Boolean = False)
         Dim smi_Item As dgItem = me_Items.Item(i_Index)
         Dim li_Item As ListViewItem = Me.lvwMain.Items.Item(i_Index)
         Dim I_Pos As Integer
@@ -1122,7 +1124,7 @@ Imports System.Xml
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Select Case m.Msg
-            Case SubClassing.Constants.WM_NOTIFY
+            Case SubClassing.WM_NOTIFY
                 Dim x_NMHDR As New SubClassing.NMHDR
                 x_NMHDR = CType(m.GetLParam(x_NMHDR.GetType), SubClassing.NMHDR)
                 ' Only notifications sent by lvwMain are handled here, and all others go to the
@@ -1135,8 +1137,8 @@ Imports System.Xml
                             Select Case x_NMLVCD.nmcd.dwDrawStage
                                 ' The prepaint and item-prepaint stages return 32. Three other
                                 ' stages return without calling the base procedure.
-                                Case SubClassing.CDDS.PREPAINT : m.Result = New IntPtr(32)
-                                Case SubClassing.CDDS.ITEMPREPAINT : m.Result = New IntPtr(32)
+                                Case SubClassing.CDDS_PREPAINT : m.Result = New IntPtr(32)
+                                Case SubClassing.CDDS_ITEMPREPAINT : m.Result = New IntPtr(32)
                                 Case 196609, 2, 196610
                                     'DO NOTHING
                                 Case Else

@@ -98,6 +98,19 @@ Friend Class scListView
     End Sub
 
     ''' <summary>
+    ''' Under Mono a press on the rows reaches the list view's inner item window, not WndProc, and
+    ''' comes here as MouseDown; the row and column are recorded from it in the same way.
+    ''' </summary>
+    Private Sub scListView_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+        Dim ht As LVHITTESTINFO
+        ht.pt.x = e.X
+        ht.pt.y = e.Y
+        SendMessage(Me.Handle, LVM_SUBITEMHITTEST, 0, ht)
+        m_ColIdx = ht.iSubItem
+        m_RowIdx = ht.iItem
+    End Sub
+
+    ''' <summary>
     ''' Restores the starting values, so the next check sees the current cell as different from the
     ''' last.
     ''' </summary>
