@@ -160,8 +160,8 @@ namespace PeldeRex.DirSelector
         if (bi != null)
           Marshal.FreeHGlobal(bi.pszDisplayName);
         // Takes the first two characters of the root as the drive, e.g. "C:\" gives
-        // Win32_Logicaldisk="C:".
-        string objectText = "Win32_Logicaldisk=\"" + pathRoot.Substring(0, 2) + "\"";
+        // Win32_Logicaldisk="C:"; a shorter root, as "/" on Linux, is the drive itself.
+        string objectText = "Win32_Logicaldisk=\"" + pathRoot.Substring(0, Math.Min(2, pathRoot.Length)) + "\"";
         ManagementObject managementObject = new ManagementObject(objectText);
         string strValue = ((ManagementBaseObject) managementObject).Properties["Volumename"].Value.ToString();
         ((Component) managementObject).Dispose();

@@ -29,8 +29,9 @@ Public Class Shell32
          me_Dialog = l_Dialog
          Dim p_Callback As IntPtr = Marshal.ReadIntPtr(lpbi, 5 * i_Ptr)
          If p_Callback <> IntPtr.Zero Then
-            Dim l_Callback As BrowseCallbackProc = CType(Marshal.GetDelegateForFunctionPointer(p_Callback, GetType(BrowseCallbackProc)), BrowseCallbackProc)
-            l_Callback(l_Form.Handle, BFFM_INITIALIZED, IntPtr.Zero, Marshal.ReadIntPtr(lpbi, 6 * i_Ptr))
+            ' Mono hands back the caller's own delegate for a pointer made from one.
+            Dim l_Callback As [Delegate] = Marshal.GetDelegateForFunctionPointer(p_Callback, GetType(BrowseCallbackProc))
+            l_Callback.DynamicInvoke(l_Form.Handle, BFFM_INITIALIZED, IntPtr.Zero, Marshal.ReadIntPtr(lpbi, 6 * i_Ptr))
          End If
          If l_Dialog.ShowDialog(Control.FromHandle(Marshal.ReadIntPtr(lpbi, 0))) = DialogResult.OK Then s_Path = l_Dialog.SelectedPath
          me_Dialog = Nothing
