@@ -42,21 +42,28 @@ Public Class DataTreeTests
       Return Nothing
    End Function
 
-   ' Answers the next input box with s_Text and OK, as the user would.
-   Private Shared Sub Answer(ByVal s_Text As String)
+   ' Answers the next dialog as the user would: fills its text boxes (name, text, ...) and
+   ' presses s_Button.
+   Private Shared Sub Answer(ByVal s_Button As String, ByVal ParamArray s_Fields() As String)
       Dim l_Timer As New Timer With {.Interval = 50}
       AddHandler l_Timer.Tick,
          Sub()
             For Each l_Form As Form In Application.OpenForms
-               If TypeOf l_Form Is AppFrame.AF_InputBox AndAlso l_Form.Visible Then
+               If TypeOf l_Form Is AppFrame.AF_TemplateForm AndAlso l_Form.Visible Then
                   l_Timer.Dispose()
-                  CType(l_Form, AppFrame.AF_InputBox).InputText = s_Text
-                  CType(l_Form.Controls("btnOK"), Button).PerformClick()
+                  For i = 0 To s_Fields.Length - 2 Step 2
+                     l_Form.Controls(s_Fields(i)).Text = s_Fields(i + 1)
+                  Next
+                  CType(l_Form.Controls(s_Button), Button).PerformClick()
                   Exit For
                End If
             Next
          End Sub
       l_Timer.Start()
+   End Sub
+
+   Private Shared Sub AnswerInput(ByVal s_Text As String)
+      Answer("btnOK", "txtInput", s_Text)
    End Sub
 
    Private Function Rows(ByVal s_Where As String) As String
@@ -82,17 +89,17 @@ Public Class DataTreeTests
    Public Sub AddingASubtreeAndNodesWritesThemInLabelOrder()
       Dim l_Tree = NewTree(False)
 
-      Answer("Europe")
+      AnswerInput("Europe")
       Tabs(l_Tree).ContextMenu.MenuItems(0).PerformClick()
       Dim l_Europe = TreeOf(l_Tree, "Europe")
       Assert.NotNull(l_Europe)
       For Each s_Label In {"Spain", "France"}
          l_Europe.SelectedNode = Nothing
-         Answer(s_Label)
+         AnswerInput(s_Label)
          l_Europe.ContextMenu.MenuItems(2).PerformClick()
          l_Europe = TreeOf(l_Tree, "Europe")
       Next
-      Answer("Paris")
+      AnswerInput("Paris")
       l_Europe.ContextMenu.MenuItems(2).PerformClick()
 
       ' France, added last, went before Spain; Paris went under the selected France.
@@ -110,7 +117,7 @@ Public Class DataTreeTests
       AddHandler l_Tree.AfterLabelChange, Sub(s, e) l_Changed = e
       l_Tree.ValueSet("2", True)
 
-      Answer("Wales")
+      AnswerInput("Wales")
       TreeOf(l_Tree, "Europe").ContextMenu.MenuItems(3).PerformClick()
 
       Assert.Equal("Europe:0 Spain:1 Wales:2 Lyon:3 Paris:4", Rows("TreeID = 1 AND SubTree = 1"))
@@ -176,6 +183,74 @@ Public Class DataTreeTests
       Assert.Equal("Paris:3", Rows(s_SQL))
       Assert.Equal("Europe:0 France:1 Lyon:2 Paris:3 Spain:4 Asia:0 Japan:1", Rows("TreeID = 1"))
    End Sub
+
+   ' As the co-ordinates picker uses it: the data is edited through EditData and shown through
+   ' FormatLabel, and only the Select menu chooses a node.
+   <Fact>
+   Public Sub EditedDataIsSavedShownAndGivenBySelect()
+      Dim l_Tree = NewTree(True)
+      Dim l_Selected As DataTree.DataTree.SelectNodeEventArgs = Nothing
+      l_Tree.IncludeSelectMenu = True
+      l_Tree.IncludeEditMenu = True
+      AddHandler l_Tree.EditData, Sub(s, e) e.Data = "<Data><CoOrd LAT=""48.9"" /></Data>"
+      AddHandler l_Tree.FormatLabel, Sub(s, e) e.Label &= If(e.Data = "", "", " (48.9)")
+      AddHandler l_Tree.Selected, Sub(s, e) l_Selected = e
+      l_Tree.ValueSet("3", True)
+
+      TreeOf(l_Tree, "Europe").ContextMenu.MenuItems(1).PerformClick()
+      TreeOf(l_Tree, "Europe").SelectedNode = TreeOf(l_Tree, "Europe").Nodes(1)
+      Assert.Null(l_Selected)
+      l_Tree.ValueSet("3", True)
+      TreeOf(l_Tree, "Europe").ContextMenu.MenuItems(0).PerformClick()
+
+      Assert.Equal("<Data><CoOrd LAT=""48.9"" /></Data>", Rows2("SELECT Data FROM PC_DTNodes WHERE ID = 3"))
+      Assert.Equal("Paris (48.9)", TreeOf(l_Tree, "Europe").SelectedNode.Text)
+      Assert.Equal(3, l_Selected.ID)
+      Assert.Equal("Paris", l_Selected.Text)
+      Assert.Equal("<Data><CoOrd LAT=""48.9"" /></Data>", l_Selected.Data)
+   End Sub
+
+   <Fact>
+   Public Sub DeletingASubtreeRemovesItsTabAndAllItsNodes()
+      Dim l_Tree = NewTree(True)
+      Dim s_SQL As String = ""
+      AddHandler l_Tree.BeforeSubTreeDelete, Sub(s, e) s_SQL = e.SubTreeSQL
+      TreeOf(l_Tree, "Europe")
+
+      Tabs(l_Tree).ContextMenu.MenuItems(2).PerformClick()
+
+      Assert.Equal("PC_DTNodes.TreeID = 1 AND PC_DTNodes.SubTree = 1", s_SQL)
+      Assert.Equal("Asia:0 Japan:1", Rows("TreeID = 1"))
+      Assert.Equal({"Asia"}, Tabs(l_Tree).TabPages.Cast(Of TabPage).Select(Function(p) p.Text))
+   End Sub
+
+   Private Function NewTreeInfo() As XmlDocument
+      Dim l_Info As New XmlDocument
+      l_Info.LoadXml("<Data Prefix=""PC_"" TreeID=""-1"" Name="""" SubTreeName="""" NodeName="""" Category=""I"" />")
+      Return l_Info
+   End Function
+
+   <Fact>
+   Public Sub SaveTreeMakesTheTreeNamedInTheDialog()
+      Answer("btnOK", "txtName", "Cameras", "txtSubTree", "Make", "txtNode", "Model")
+      Dim l_Saved = DataTree.DataTree.SaveTree(NewTreeInfo(), Catalogue.DBParams(ms_File), Nothing)
+
+      Assert.Equal("4", l_Saved.DocumentElement.GetAttribute("TreeID"))
+      Assert.Equal("Cameras|Make|Model|I", Rows2("SELECT Name, SubTreeName, NodeName, Category FROM PC_DTTrees WHERE TreeID = 4"))
+   End Sub
+
+   <Fact>
+   Public Sub SaveTreeCancelledMakesNoTree()
+      Answer("btnClose")
+      Dim l_Saved = DataTree.DataTree.SaveTree(NewTreeInfo(), Catalogue.DBParams(ms_File), Nothing)
+
+      Assert.Equal("-1", l_Saved.DocumentElement.GetAttribute("TreeID"))
+      Assert.Equal("3", Rows2("SELECT COUNT(*) FROM PC_DTTrees"))
+   End Sub
+
+   Private Function Rows2(ByVal s_SQL As String) As String
+      Return String.Join("|", Catalogue.Table(ms_File, s_SQL).Rows(0).ItemArray)
+   End Function
 
    <Fact>
    Public Sub ListTreesListsTheCataloguesImageTrees()

@@ -742,8 +742,9 @@ Imports AppFrame.AF_Utils
         Dim s_Name As String
 
         l_Form.Info = Info
-        ' The form's warnings go to the program's main window.
+        ' The form's warnings go to the program's main window; with none active, to the form.
         l_Form.Controller = Form.ActiveForm
+        If l_Form.Controller Is Nothing Then l_Form.Controller = l_Form
         If l_Form.ShowDialog() = DialogResult.OK Then
             For Each s_Name In New String() {"Name", "SubTreeName", "NodeName"}
                 SetXMLAttribute(xd_Data.ChildNodes(0), s_Name, GetXMLAttribute(l_Form.Info.ChildNodes(0), s_Name, "", ""))
