@@ -176,11 +176,12 @@ Imports AppFrame.AF_Utils
         Dim l_Tree As TreeView
         Dim l_Node, l_Parent As TreeNode
 
+        Dim l_OldPages As New ArrayList(tcMain.TabPages)
         mb_Quiet = True
-        For Each l_Page In tcMain.TabPages
+        tcMain.TabPages.Clear()
+        For Each l_Page In l_OldPages
             l_Page.Dispose()
         Next
-        tcMain.TabPages.Clear()
         me_Nodes.Clear()
 
         xd_Rows = p_Read(DT_DAL.DT_ProcessIdentifiers.DT_PI_SubTrees_List, p_Params())
@@ -221,6 +222,16 @@ Imports AppFrame.AF_Utils
         If i_Tab >= 0 And i_Tab < tcMain.TabPages.Count Then tcMain.SelectedIndex = i_Tab
         mb_Quiet = False
     End Sub
+    ''' <summary>
+    ''' A field of the first row that DT_DAL's save returns; "" when the save failed, which
+    ''' DT_DAL has already shown.
+    ''' </summary>
+    Private Shared Function p_Saved(ByVal s_Result As String, ByVal s_Field As String) As String
+        Dim xd_Result As New Xml.XmlDocument
+        If s_Result Is Nothing OrElse s_Result.Length = 0 Then Return ""
+        xd_Result.LoadXml(s_Result)
+        Return GetXMLText(xd_Result.ChildNodes(0).ChildNodes(0), s_Field, False, "", "")
+    End Function
     Private Function p_Label(ByVal xe_Row As Xml.XmlNode) As String
         Dim l_Args As New FormatLabelEventArgs(p_Raw(xe_Row, "Data"), p_Raw(xe_Row, "Label"))
         RaiseEvent FormatLabel(Me, l_Args)
@@ -348,10 +359,9 @@ Imports AppFrame.AF_Utils
         Dim s_Label As String = p_Input("Enter the new " & ms_SubTreeName & ":", "")
         If s_Label.Length = 0 Then Exit Sub
 
-        Dim xd_New As New Xml.XmlDocument
-        xd_New.LoadXml(p_Write(DT_DAL.DT_ProcessIdentifiers.DT_PI_SubTree_Save, p_Params("Label", s_Label)))
+        Dim s_SubTree As String = p_Saved(p_Write(DT_DAL.DT_ProcessIdentifiers.DT_PI_SubTree_Save, p_Params("Label", s_Label)), "SubTree")
         p_Fill()
-        Dim l_Page As TabPage = p_Page(GetXMLText(xd_New.ChildNodes(0).ChildNodes(0), "SubTree", False, "", ""))
+        Dim l_Page As TabPage = p_Page(s_SubTree)
         If Not l_Page Is Nothing Then tcMain.SelectedTab = l_Page
     End Sub
     Private Sub mnuTabRename_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuTabRename.Click
@@ -438,12 +448,11 @@ Imports AppFrame.AF_Utils
             s_ParentID = p_Raw(l_Parent, "ID")
             s_Generation = CStr(CInt(p_Raw(l_Parent, "Generation")) + 1)
         End If
-        Dim xd_New As New Xml.XmlDocument
-        xd_New.LoadXml(p_Write(DT_DAL.DT_ProcessIdentifiers.DT_PI_Node_Save, p_Params("ID", "-1", "ParentID", s_ParentID, "Label", s_Label, _
+        Dim s_ID As String = p_Saved(p_Write(DT_DAL.DT_ProcessIdentifiers.DT_PI_Node_Save, p_Params("ID", "-1", "ParentID", s_ParentID, "Label", s_Label, _
             "SqncNum", CStr(p_Position(l_Page, l_Parent, s_Label, Nothing)), "Generation", s_Generation, _
-            "SubTree", p_Raw(l_Page, "SubTree"), "Data", "")))
+            "SubTree", p_Raw(l_Page, "SubTree"), "Data", "")), "ID")
         p_Fill()
-        ValueSet(GetXMLText(xd_New.ChildNodes(0).ChildNodes(0), "ID", False, "", ""), True)
+        ValueSet(s_ID, True)
     End Sub
     Private Sub mnuNodeRename_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuNodeRename.Click
         Dim l_Node As TreeNode = p_SelectedNode()
