@@ -93,18 +93,23 @@ Public Class DataGridTests
       Assert.Equal("1", me_Grid.GetXML(1).SelectSingleNode("Data/Row/@Status").Value)
    End Sub
 
-   <Fact>
-   Public Sub ADropDownCellTakesAChoice()
-      Dim l_Select As DropDownEventArgs = Nothing
+   ' Row 0's drop-down, opened from its arrow.
+   Private Function p_OpenDropDown(ByVal b_AllowNew As Boolean) As DataCombo.DataCombo
       p_ClickCell(0, 1)
-      me_Grid.LoadDropDown(1, "MfrID", "MfrDsc", mcs_Makers)
-      AddHandler me_Grid.DropDownSelect, Sub(sender, e) l_Select = e
+      me_Grid.LoadDropDown(1, "MfrID", "MfrDsc", mcs_Makers, False, b_AllowNew)
       Dim s_Row As String = Nothing
       For Each l_Arrow In me_Grid.Controls.OfType(Of PictureBox)()
          AppFrame.AF_Utils.GetKeywordValue("ROW", CStr(l_Arrow.Tag), s_Row)
          If s_Row = "0" Then p_Click(l_Arrow, New Point(8, 8))
       Next
-      Dim l_DropDown As DataCombo.DataCombo = me_Grid.Controls.OfType(Of DataCombo.DataCombo)().Single
+      Return me_Grid.Controls.OfType(Of DataCombo.DataCombo)().Single
+   End Function
+
+   <Fact>
+   Public Sub ADropDownCellTakesAChoice()
+      Dim l_Select As DropDownEventArgs = Nothing
+      Dim l_DropDown As DataCombo.DataCombo = p_OpenDropDown(False)
+      AddHandler me_Grid.DropDownSelect, Sub(sender, e) l_Select = e
       Assert.True(l_DropDown.Visible)
       Assert.Equal("Fuji", l_DropDown.ItemText(-1))
       l_DropDown.Controls.OfType(Of ComboBox)().Single.SelectedIndex = 1
@@ -112,6 +117,25 @@ Public Class DataGridTests
       Assert.Equal("5", l_Select.NewIDValue)
       Assert.Equal("Kodak", me_Grid.CellText(0, "MfrDsc"))
       Assert.Equal("5", me_Grid.CellText(0, "MfrID"))
+   End Sub
+
+   <Fact>
+   Public Sub ACancelledNewDropDownItemPutsTheDropDownBack()
+      Dim l_DropDown As DataCombo.DataCombo = p_OpenDropDown(True)
+      AddHandler me_Grid.NewDropDownItem, Sub(sender, e) e.Cancel = True
+      l_DropDown.Controls.OfType(Of ComboBox)().Single.SelectedIndex = 3
+      Assert.Equal("Fuji", l_DropDown.ItemText(-1))
+      Assert.Equal("Fuji", me_Grid.CellText(0, "MfrDsc"))
+      Assert.Equal("0", me_Grid.GetXML(0).SelectSingleNode("Data/Row/@Status").Value)
+   End Sub
+
+   <Fact>
+   Public Sub RepositionMovesARowByItsStep()
+      me_Grid.Reposition(1, 1)
+      Assert.Equal("Provia", me_Grid.CellText(2, "FilmDsc"))
+      Assert.Equal("Tri-X", me_Grid.CellText(1, "FilmDsc"))
+      Assert.Equal("5", me_Grid.CellText(1, "MfrID"))
+      Assert.Equal(2, me_Grid.SelectedIndex)
    End Sub
 
 End Class
