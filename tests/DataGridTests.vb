@@ -8,9 +8,9 @@ Public Class DataGridTests
    Private Const WM_LBUTTONDOWN As Integer = &H201
    Private Const WM_LBUTTONUP As Integer = &H202
    Private Const mcs_Films As String = "<NewDataSet>" &
-      "<Data><FilmID>1</FilmID><FilmDsc>Velvia</FilmDsc><MfrID>3</MfrID><MfrDsc>Fuji</MfrDsc><Bought>2004-05-01T00:00:00+00:00</Bought></Data>" &
-      "<Data><FilmID>2</FilmID><FilmDsc>Provia</FilmDsc><MfrID>3</MfrID><MfrDsc>Fuji</MfrDsc><Bought>2004-06-12T00:00:00+00:00</Bought></Data>" &
-      "<Data><FilmID>3</FilmID><FilmDsc>Tri-X</FilmDsc><MfrID>5</MfrID><MfrDsc>Kodak</MfrDsc><Bought>2005-01-30T00:00:00+00:00</Bought></Data></NewDataSet>"
+      "<Data><FilmID>1</FilmID><FilmDsc>Velvia</FilmDsc><MfrID>3</MfrID><MfrDsc>Fuji</MfrDsc><Bought>2004-05-01T12:00:00+00:00</Bought></Data>" &
+      "<Data><FilmID>2</FilmID><FilmDsc>Provia</FilmDsc><MfrID>3</MfrID><MfrDsc>Fuji</MfrDsc><Bought>2004-06-12T12:00:00+00:00</Bought></Data>" &
+      "<Data><FilmID>3</FilmID><FilmDsc>Tri-X</FilmDsc><MfrID>5</MfrID><MfrDsc>Kodak</MfrDsc><Bought>2005-01-30T12:00:00+00:00</Bought></Data></NewDataSet>"
    Private Const mcs_Makers As String = "<NewDataSet><Data><MfrID>3</MfrID><MfrDsc>Fuji</MfrDsc></Data>" &
       "<Data><MfrID>5</MfrID><MfrDsc>Kodak</MfrDsc></Data><Data><MfrID>8</MfrID><MfrDsc>Ilford</MfrDsc></Data></NewDataSet>"
 

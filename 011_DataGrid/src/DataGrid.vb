@@ -325,8 +325,8 @@ Imports System.Xml
         If s.IndexOf("DD") >= 0 And s.IndexOf("MM") >= 0 And s.IndexOf("YY") >= 0 Then
             If Value.IndexOf("T") >= 0 Then
                 ' Only values containing "T" are treated as timestamps: the XML date of a DataSet,
-                ' read as the clock time it holds.
-                Return XmlConvert.ToDateTime(Value, XmlDateTimeSerializationMode.Unspecified).ToString(Format)
+                ' read back as the local time it was written from.
+                Return XmlConvert.ToDateTime(Value, XmlDateTimeSerializationMode.Local).ToString(Format)
             Else
                 Return Value
             End If
