@@ -1,14 +1,14 @@
 Public Class DirSelectorTests
 
-   ' Presses the folder dialog's OK button once it is open; after about ten seconds without one it
-   ' gives up by closing any dialog, so the test cannot hang.
-   Private Sub p_AcceptDialog(ByVal l_Owner As Form, ByVal l_Timer As Timer)
+   ' Presses the OK button of the folder dialog once it is open; after about ten seconds without
+   ' one it gives up by cancelling the open dialog, so the test cannot hang.
+   Private Sub p_AcceptDialog(ByVal l_Timer As Timer)
       Dim i_Ticks As Integer = 0
       AddHandler l_Timer.Tick,
          Sub()
             i_Ticks += 1
             For Each l_Form As Form In Application.OpenForms
-               If Not l_Form Is l_Owner Then
+               If l_Form.Modal Then
                   For Each l_Button In l_Form.Controls.OfType(Of Button)()
                      If l_Button.DialogResult = DialogResult.OK Or l_Button.Text = "OK" Then
                         l_Timer.Stop()
@@ -33,7 +33,7 @@ Public Class DirSelectorTests
          Dim l_Selector As New PeldeRex.DirSelector.DirSelector
          l_Form.Controls.Add(l_Selector)
          l_Form.Show()
-         p_AcceptDialog(l_Form, l_Timer)
+         p_AcceptDialog(l_Timer)
          l_Selector.ShowDS(s_Folder, l_Form.Handle)
          Assert.Equal(s_Folder, l_Selector.Path)
       End Using
