@@ -43,20 +43,20 @@ Public Class DataTreeTests
    End Function
 
    ' Answers the next dialog as the user would: fills its text boxes (name, text, ...) and
-   ' presses s_Button.
+   ' presses the button s_Button (its name, or its caption in a message box).
    Private Shared Sub Answer(ByVal s_Button As String, ByVal ParamArray s_Fields() As String)
       Dim l_Timer As New Timer With {.Interval = 50}
       AddHandler l_Timer.Tick,
          Sub()
             For Each l_Form As Form In Application.OpenForms
-               If TypeOf l_Form Is AppFrame.AF_TemplateForm AndAlso l_Form.Visible Then
+               For Each l_Button In l_Form.Controls.OfType(Of Button).Where(Function(b) b.Visible And (b.Name = s_Button Or b.Text.Replace("&", "") = s_Button))
                   l_Timer.Dispose()
                   For i = 0 To s_Fields.Length - 2 Step 2
                      l_Form.Controls(s_Fields(i)).Text = s_Fields(i + 1)
                   Next
-                  CType(l_Form.Controls(s_Button), Button).PerformClick()
-                  Exit For
-               End If
+                  l_Button.PerformClick()
+                  Exit Sub
+               Next
             Next
          End Sub
       l_Timer.Start()
@@ -251,6 +251,22 @@ Public Class DataTreeTests
    Private Function Rows2(ByVal s_SQL As String) As String
       Return String.Join("|", Catalogue.Table(ms_File, s_SQL).Rows(0).ItemArray)
    End Function
+
+   ' The program's tree delete: the user confirms in a message box, then the tree and its nodes go.
+   <Fact>
+   Public Sub DeleteRemovesTheWholeTreeWhenTheUserConfirms()
+      Dim l_Tree = NewTree(True)
+      Dim s_SQL As String = ""
+      AddHandler l_Tree.BeforeTreeDelete, Sub(s, e) s_SQL = e.SubTreeSQL
+      Answer("Yes")
+
+      Assert.True(l_Tree.Delete())
+
+      Assert.Equal("PC_DTNodes.TreeID = 1", s_SQL)
+      Assert.Equal("", Rows("TreeID = 1"))
+      Assert.Equal("0", Rows2("SELECT COUNT(*) FROM PC_DTTrees WHERE TreeID = 1"))
+      Assert.Equal(0, Tabs(l_Tree).TabPages.Count)
+   End Sub
 
    <Fact>
    Public Sub ListTreesListsTheCataloguesImageTrees()
