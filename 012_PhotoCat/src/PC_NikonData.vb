@@ -118,7 +118,7 @@ Public Class PC_NikonMap
     Private Sub p_ReadMapFile()
         Try
             Dim e_FS As New System.IO.FileStream(ms_MapFile, _
-                                                System.IO.FileMode.Open)
+                                                System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim e_BR As New System.IO.BinaryReader(e_FS)
             Me.p_ReadMapValues(Me.me_SS, Nothing, e_BR)
             Me.p_ReadMapValues(Me.me_fS, Nothing, e_BR)
@@ -373,7 +373,7 @@ Public Class PC_NikonData
         Dim e_FS As System.IO.FileStream
         Try
             e_FS = New System.IO.FileStream(s_DataFile, _
-                                            System.IO.FileMode.Open)
+                                            System.IO.FileMode.Open, System.IO.FileAccess.Read)
             e_BR = New System.IO.BinaryReader(e_FS)
             e_FS.Seek(6, IO.SeekOrigin.Begin)
             ' The roll date is stored as a UInt32 count of seconds. It is added to 1970-01-01
@@ -431,7 +431,7 @@ Public Class PC_NikonData
         Dim e_FS As System.IO.FileStream
         Try
             e_FS = New System.IO.FileStream(s_DataFile, _
-                                            System.IO.FileMode.Open)
+                                            System.IO.FileMode.Open, System.IO.FileAccess.Read)
             e_BR = New System.IO.BinaryReader(e_FS)
             Dim y_Buffer() As Byte = e_BR.ReadBytes(CType(e_FS.Length, Integer))
             Dim i_Start As Integer
@@ -586,7 +586,7 @@ Public Class PC_NikonData
         AF_Utils.SetXMLAttribute(e_XML.ChildNodes(0), "FileName", Me.ms_FileName)
         AF_Utils.SetXMLAttribute(e_XML.ChildNodes(0), "FilmName", Me.ms_FilmName)
         ' MMM gives a month name in the current culture.
-        AF_Utils.SetXMLAttribute(e_XML.ChildNodes(0), "FilmDate", Me.mt_FilmDate.ToString("dd MMM yyyy hh:mm:ss"))
+        AF_Utils.SetXMLAttribute(e_XML.ChildNodes(0), "FilmDate", Me.mt_FilmDate.ToString("dd MMM yyyy HH:mm:ss"))
         AF_Utils.SetXMLAttribute(e_XML.ChildNodes(0), "FilmSpeed", Me.ms_FilmSpeed)
         Dim e_Ret As Xml.XmlDocument = e_XML
         e_XML = Nothing

@@ -161,9 +161,9 @@ Public Class frmAutoLoadOptions
 
             Try
                 For Each s_ImageType In s_Files
-                    ' "*.tif" also returns ".tiff" files, because a three-character extension in a
-                    ' GetFiles pattern also matches longer extensions that begin with it.
-                    s_ChildFiles = System.IO.Directory.GetFiles(s_ImageDir, s_ImageType)
+                    ' Extensions match without regard to case, as on Windows, and "*.tif" also lists
+                    ' ".tiff" files, as a three-character extension in a Windows pattern does.
+                    s_ChildFiles = System.IO.Directory.GetFiles(s_ImageDir).Where(Function(f) System.IO.Path.GetExtension(f).ToLower.StartsWith(s_ImageType.Substring(1))).ToArray()
 
                     For i_Child = 0 To s_ChildFiles.Length - 1
                         s_File = s_ChildFiles(i_Child)

@@ -433,7 +433,7 @@ Partial Public Class frmCtgMain
 
     Private Sub btnMaintCameras_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMaintCameras.Click
 
-        p_MaintainData_A(dcCameras, frmGeneralDataMaint.GeneralDataMaintenanceTypes.GDM_Cameras, "CmrID", PC_DAL.PC_ProcessIdentifiers.PC_PI_Cameras_List, "MfrDsc,~ ,CmrDsc")
+        p_MaintainData_A(dcCameras, frmGeneralDataMaint.GeneralDataMaintenanceTypes.GDM_Cameras, "CmrID", PC_DAL.PC_ProcessIdentifiers.PC_PI_Cameras_List, "MfrDsc,~ ,CmrTypeDsc,~ ,SerialNo")
 
     End Sub
 
@@ -491,7 +491,7 @@ Partial Public Class frmCtgMain
 
     Private Sub btnMaintStrobe_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMaintStrobe.Click
 
-        p_MaintainData_A(dcStrobes, frmGeneralDataMaint.GeneralDataMaintenanceTypes.GDM_Strobes, "StrobeID", PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobes_List, "MfrDsc,~ ,StrobeTypeDsc,~ SerialNo")
+        p_MaintainData_A(dcStrobes, frmGeneralDataMaint.GeneralDataMaintenanceTypes.GDM_Strobes, "StrobeID", PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobes_List, "MfrDsc,~ ,StrobeTypeDsc,~ ,SerialNo")
 
     End Sub
 

@@ -159,9 +159,8 @@ Partial Public Class frmCtgMain
             txtHeight.Text = e.Height
             txtXRes.Text = e.XRes
             txtYRes.Text = e.YRes
-            ' The "#,###" format turns 1234567 into "1,234,567" but turns a size of zero into an
-            ' empty string.
-            txtSize.Text = e.Size.ToString("#,###")
+            ' The size is shown as it is saved, an integer without thousands separators.
+            txtSize.Text = e.Size.ToString()
         End If
     End Sub
 
@@ -206,7 +205,7 @@ Partial Public Class frmCtgMain
         End If
     End Sub
 
-    Private Sub frmCtgMain_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
+    Private Sub frmCtgMain_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Dim _RqNotify As AppFrame.AF_Notify
 
         '---------------------
@@ -277,7 +276,7 @@ Partial Public Class frmCtgMain
             .SetFieldParams(txtHeight, "Height", "", "", "")
             .SetFieldParams(txtXRes, "XRes", "", "", "")
             .SetFieldParams(txtYRes, "YRes", "", "", "")
-            .SetFieldParams(txtSize, "ImageSize", "", "{0:#,0}", "")
+            .SetFieldParams(txtSize, "ImageSize", "", "", "")
             '------------------------------------------------------
             ' Set up all the first table lookups from ProcessCodes
             '------------------------------------------------------

@@ -251,8 +251,8 @@ Partial Public Class frmCtgMain
     moN = New AppFrame.AF_Notify(Me, Me)
     With moN
       .Message = 18
-      ' The TreeID attribute carries e.IDForDelete, the ID of the entry just deleted.
-      .Params = "<Data TreeID=""" & e.IDForDelete & """ />"
+      ' The search window reads Tree as the name of the tree that changed, as "Subjects".
+      .Params = "<Data Tree=""" & sender.DataName & """ />"
     End With
     Controller.Notify(moN)
     moN = Nothing
