@@ -1,0 +1,174 @@
+' The catalogue window's jobs: frmCtgMain opened as the program opens it (PhotoCat's main window
+' reopening its last form), behind the component licences, PhotoCat unregistered, on a new catalogue.
+Imports Microsoft.Win32
+
+Public Class CatalogueWindowTests
+   Implements IDisposable
+
+   Private Const mcs_RegKey As String = "Software\Conquest\PhotoCat"
+   Private ms_File As String = Catalogue.NewFile()
+   Private ms_Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "PhotoCat" & Guid.NewGuid.ToString("N"))).FullName
+   Private mo_Saved As XElement = Snapshot(mcs_RegKey)
+   Private mo_Main As Form
+   Private mo_Ctg As Form
+
+   Public Sub New()
+      Licences.Grant(GetType(DataCombo.DataCombo), GetType(DataTree.DataTree), GetType(mvDataTree.mvDataTree),
+                     GetType(DataPanel.DataPanel), GetType(DataImage.DataImage), GetType(DataWords.DataWords),
+                     GetType(DataGrid.DataGrid), GetType(PeldeRex.DirSelector.DirSelector))
+      Catalogue.Register(mcs_RegKey, "Production", ms_File)
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey)
+         l_Key.SetValue("LastForm", "frmCtgMain")
+      End Using
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
+         l_Key.SetValue("ShowHelpAtStartup", "no")
+      End Using
+   End Sub
+
+   Public Sub Dispose() Implements IDisposable.Dispose
+      If mo_Main IsNot Nothing Then mo_Main.Dispose()
+      Registry.LocalMachine.DeleteSubKeyTree(mcs_RegKey, False)
+      If mo_Saved IsNot Nothing Then Restore(mcs_RegKey, mo_Saved)
+      IO.File.Delete(ms_File)
+      IO.Directory.Delete(ms_Folder, True)
+   End Sub
+
+   ' The registry as it stood before the test, put back after it.
+   Private Shared Function Snapshot(ByVal s_Key As String) As XElement
+      Using l_Key = Registry.LocalMachine.OpenSubKey(s_Key)
+         If l_Key Is Nothing Then Return Nothing
+         Return New XElement("Key", l_Key.GetValueNames.Select(Function(n) New XElement("Value", New XAttribute("Name", n), l_Key.GetValue(n))),
+                             l_Key.GetSubKeyNames.Select(Function(n) New XElement("Sub", New XAttribute("Name", n), Snapshot(s_Key & "\" & n))))
+      End Using
+   End Function
+
+   Private Shared Sub Restore(ByVal s_Key As String, ByVal o_Saved As XElement)
+      Using l_Key = Registry.LocalMachine.CreateSubKey(s_Key)
+         For Each l_Value In o_Saved.Elements("Value")
+            l_Key.SetValue(l_Value.@Name, l_Value.Value)
+         Next
+      End Using
+      For Each l_Sub In o_Saved.Elements("Sub")
+         Restore(s_Key & "\" & l_Sub.@Name, l_Sub.Element("Key"))
+      Next
+   End Sub
+
+   ' Answers the next dialog as the user would: fills its text boxes and presses the button
+   ' s_Button (its name, or its caption in a message box).
+   Private Shared Sub Answer(ByVal s_Button As String, ByVal ParamArray s_Fields() As String)
+      Dim l_Timer As New Timer With {.Interval = 50}
+      AddHandler l_Timer.Tick,
+         Sub()
+            For Each l_Form As Form In Application.OpenForms
+               For Each l_Button In l_Form.Controls.Find(s_Button, True).OfType(Of Button).Concat(l_Form.Controls.OfType(Of Button).Where(Function(b) b.Text.Replace("&", "") = s_Button)).Where(Function(b) b.Visible).Take(1)
+                  l_Timer.Dispose()
+                  For i = 0 To s_Fields.Length - 2 Step 2
+                     l_Form.Controls.Find(s_Fields(i), True)(0).Text = s_Fields(i + 1)
+                  Next
+                  l_Button.PerformClick()
+                  Exit Sub
+               Next
+            Next
+         End Sub
+      l_Timer.Start()
+   End Sub
+
+   ' PhotoCat started as a user starts it: its licence warning answered, the catalogue window reopened.
+   Private Function Open() As Form
+      Answer("OK")
+      mo_Main = New Global.PhotoCat.PhotoCat
+      mo_Main.Show()
+      Application.DoEvents()
+      mo_Ctg = mo_Main.MdiChildren.Single()
+      Return mo_Ctg
+   End Function
+
+   Private Function C(Of T As Control)(ByVal s_Name As String) As T
+      ' The form's own control of that name (the user controls hold names such as tcMain too).
+      Return CType(mo_Ctg.GetType.GetProperty(s_Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mo_Ctg), T)
+   End Function
+
+   ' Locations: region "Europe" with France (Paris under it) and Spain.
+   Private Const mcs_Locations As String =
+      "INSERT INTO PC_DTNodes(TreeID, ID, ParentID, Label, SqncNum, Generation, SubTree, Data) VALUES" &
+      "(1, 1, 0, 'Europe', 0, 0, 1, ''), (1, 2, 1, 'France', 1, 1, 1, ''), (1, 3, 2, 'Paris', 2, 2, 1, ''), (1, 4, 1, 'Spain', 3, 1, 1, '')"
+
+   ' Types s_Text into the box and leaves it, as a user does, so that its checks and loads run.
+   Private Sub Enter(ByVal s_Name As String, ByVal s_Text As String)
+      Dim l_Box = C(Of Control)(s_Name)
+      l_Box.Focus()
+      l_Box.Text = s_Text
+      C(Of Control)(If(s_Name = "txtNotes", "txtTitle", "txtNotes")).Focus()
+      Application.DoEvents()
+   End Sub
+
+   Private Function Rows(ByVal s_SQL As String) As String
+      Return String.Join(" ", Catalogue.Table(ms_File, s_SQL).Rows.Cast(Of System.Data.DataRow).Select(Function(r) String.Join(",", r.ItemArray)))
+   End Function
+
+   ' A new image numbered s_Num with a title, date, location and keywords, saved with OK.
+   Private Sub SaveNew(ByVal s_Num As String, ByVal s_Title As String, ByVal i_Location As Integer, ByVal s_Words As String)
+      Enter("txtINum", s_Num)
+      Enter("txtTitle", s_Title)
+      Enter("txtDate", "03 Mar 2020")
+      C(Of DataTree.DataTree)("dtLocations").ValueSet(CStr(i_Location), True)
+      C(Of DataWords.DataWords)("dwKeywords").Words = s_Words
+      C(Of Button)("btnOK").PerformClick()
+   End Sub
+
+   <Fact>
+   Public Sub OpeningTheWindowFillsTheLookupsTheTreesAndTheCustomData()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_CustomDataSets(Label, CDSTypeID) VALUES('Agency', 1)")
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
+         l_Key.SetValue("ShowCustomData", "yes")
+         l_Key.SetValue("UseImageSubjects", "yes")
+         l_Key.SetValue("ShowCameraData", "yes")
+      End Using
+      Open()
+
+      Assert.Equal("frmCtgMain", mo_Ctg.Name)
+      Assert.Equal(9, C(Of DataCombo.DataCombo)("dcASA").Items.Count)
+      Assert.Equal(5, C(Of DataCombo.DataCombo)("dcMeterSettings").Items.Count)
+      Assert.Equal({"Locations", "Subjects"}, C(Of TabControl)("tcTrees").TabPages.Cast(Of TabPage).Select(Function(p) p.Text))
+      C(Of DataTree.DataTree)("dtLocations").ValueSet("3", True)
+      Assert.Equal(3, C(Of DataTree.DataTree)("dtLocations").ValueGet())
+      Assert.Equal({"Camera Details", "Custom Details"}, C(Of TabControl)("tcMain").TabPages.Cast(Of TabPage).Select(Function(p) p.Text))
+      Assert.Equal("True True", C(Of Button)("btnCustomData_Change").Enabled & " " & C(Of Button)("btnCustomData_Remove").Enabled)
+   End Sub
+
+   <Fact>
+   Public Sub ANewImageIsSavedWithItsKeywordsReadBackByNumberAndSteppedThrough()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Open()
+      SaveNew("5", "Harbour", 3, "boats harbour")
+      SaveNew("7", "Market", 4, "stalls")
+
+      Assert.Equal("5,Harbour,3,2020-03-03 7,Market,4,2020-03-03", Rows("SELECT ImageNum, Title, LcnID, substr(ImageDate, 1, 10) FROM PC_Images ORDER BY ImageNum"))
+      Assert.Equal("BOATS HARBOUR STALLS", Rows("SELECT upper(IndexWord) FROM PC_DWKeywords ORDER BY IndexWord"))
+      Enter("txtINum", "5")
+      Assert.Equal("Harbour", C(Of Control)("txtTitle").Text)
+      Assert.Equal("03 Mar 2020", C(Of Control)("txtDate").Text)
+      Assert.Equal(3, C(Of DataTree.DataTree)("dtLocations").ValueGet())
+      Assert.Equal("boats harbour", C(Of DataWords.DataWords)("dwKeywords").Words)
+      C(Of Button)("btnNext").PerformClick()
+      Assert.Equal("7", C(Of Control)("txtINum").Text)
+      Assert.Equal("Market", C(Of Control)("txtTitle").Text)
+      C(Of Button)("btnPrevious").PerformClick()
+      Assert.Equal("Harbour", C(Of Control)("txtTitle").Text)
+      C(Of Control)("txtTitle").Text = "Changed"
+      C(Of Button)("btnRefresh").PerformClick()
+      Assert.Equal("Harbour", C(Of Control)("txtTitle").Text)
+   End Sub
+
+   <Fact>
+   Public Sub AnImageAbove100IsRefusedWhileUnregistered()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Open()
+      Answer("OK")
+      Enter("txtINum", "101")
+
+      Assert.NotEqual("New Image", C(Of Control)("txtTitle").Text)
+      Assert.Equal("", Rows("SELECT ImageNum FROM PC_Images"))
+   End Sub
+
+End Class
