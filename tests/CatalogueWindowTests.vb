@@ -26,6 +26,7 @@ Public Class CatalogueWindowTests
    End Sub
 
    Public Sub Dispose() Implements IDisposable.Dispose
+      If mo_Timer IsNot Nothing Then mo_Timer.Dispose()
       If mo_Main IsNot Nothing Then mo_Main.Dispose()
       Registry.LocalMachine.DeleteSubKeyTree(mcs_RegKey, False)
       If mo_Saved IsNot Nothing Then Restore(mcs_RegKey, mo_Saved)
@@ -53,29 +54,54 @@ Public Class CatalogueWindowTests
       Next
    End Sub
 
-   ' Answers the next dialog as the user would: fills its text boxes and presses the button
-   ' s_Button (its name, or its caption in a message box).
-   Private Shared Sub Answer(ByVal s_Button As String, ByVal ParamArray s_Fields() As String)
-      Dim l_Timer As New Timer With {.Interval = 50}
-      AddHandler l_Timer.Tick,
+   Private mo_Answers As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+   Private mo_Timer As Timer
+
+   ' Answers the dialogs to come, in this order, as the user would: once the window s_Form (its
+   ' name, its caption or its type) is open, o_Answer works it.
+   Private Sub Answer(ByVal s_Form As String, ByVal o_Answer As Action(Of Form))
+      mo_Answers.Enqueue(New KeyValuePair(Of String, Action(Of Form))(s_Form, o_Answer))
+      If mo_Timer IsNot Nothing Then Exit Sub
+      mo_Timer = New Timer With {.Interval = 100}
+      AddHandler mo_Timer.Tick,
          Sub()
-            For Each l_Form As Form In Application.OpenForms
-               For Each l_Button In l_Form.Controls.Find(s_Button, True).OfType(Of Button).Concat(l_Form.Controls.OfType(Of Button).Where(Function(b) b.Text.Replace("&", "") = s_Button)).Where(Function(b) b.Visible).Take(1)
-                  l_Timer.Dispose()
-                  For i = 0 To s_Fields.Length - 2 Step 2
-                     l_Form.Controls.Find(s_Fields(i), True)(0).Text = s_Fields(i + 1)
-                  Next
-                  l_Button.PerformClick()
+            If mo_Answers.Count = 0 Then Exit Sub
+            Dim s_Next = mo_Answers.Peek.Key
+            For Each l_Form In Application.OpenForms.Cast(Of Form).Reverse
+               If l_Form.Visible And (l_Form.Name = s_Next Or l_Form.Text = s_Next Or l_Form.GetType.Name = s_Next) Then
+                  mo_Answers.Dequeue.Value.Invoke(l_Form)
                   Exit Sub
-               Next
+               End If
             Next
          End Sub
-      l_Timer.Start()
+      mo_Timer.Start()
    End Sub
+
+   ' The answer that fills the dialog's boxes (name, text, ...), ticks its check and radio boxes
+   ' (name, "checked") and presses the button s_Button (its name, or its caption).
+   Private Shared Function Press(ByVal s_Button As String, ByVal ParamArray s_Fields() As String) As Action(Of Form)
+      Return Sub(l_Form)
+                For i = 0 To s_Fields.Length - 2 Step 2
+                   Dim l_Field = l_Form.Controls.Find(s_Fields(i), True)(0)
+                   If TypeOf l_Field Is ButtonBase And s_Fields(i + 1) = "checked" Then
+                      CallByName(l_Field, "Checked", CallType.Let, True)
+                   Else
+                      l_Field.Text = s_Fields(i + 1)
+                   End If
+                Next
+                Dim l_Buttons = l_Form.Controls.Find(s_Button, True).OfType(Of Button).ToList
+                If l_Buttons.Count = 0 Then l_Buttons = Descendants(l_Form).OfType(Of Button).Where(Function(b) b.Text.Replace("&", "") = s_Button).ToList
+                l_Buttons(0).PerformClick()
+             End Sub
+   End Function
+
+   Private Shared Function Descendants(ByVal l_Control As Control) As IEnumerable(Of Control)
+      Return l_Control.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(Descendants(c)))
+   End Function
 
    ' PhotoCat started as a user starts it: its licence warning answered, the catalogue window reopened.
    Private Function Open() As Form
-      Answer("OK")
+      Answer("Invalid Licence", Press("OK"))
       mo_Main = New Global.PhotoCat.PhotoCat
       mo_Main.Show()
       Application.DoEvents()
@@ -164,11 +190,52 @@ Public Class CatalogueWindowTests
    Public Sub AnImageAbove100IsRefusedWhileUnregistered()
       Catalogue.Run(ms_File, mcs_Locations)
       Open()
-      Answer("OK")
+      Answer("Invalid Licence", Press("OK"))
       Enter("txtINum", "101")
 
+      Assert.Empty(mo_Answers)
       Assert.NotEqual("New Image", C(Of Control)("txtTitle").Text)
       Assert.Equal("", Rows("SELECT ImageNum FROM PC_Images"))
+   End Sub
+
+   ' A picture file made by the test: a JPEG of i_Width x 30 pixels in the test's folder.
+   Private Function Picture(ByVal s_Name As String, Optional ByVal i_Width As Integer = 40) As String
+      Dim s_File = IO.Path.Combine(ms_Folder, s_Name)
+      Using l_Bitmap As New Drawing.Bitmap(i_Width, 30)
+         l_Bitmap.Save(s_File, Drawing.Imaging.ImageFormat.Jpeg)
+      End Using
+      Return s_File
+   End Function
+
+   <Fact>
+   Public Sub AutoLoadCataloguesTheFolderPromptsBeforeOverwritingAndListsTheBadFile()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Picture("IMG_0003.jpg")
+      Picture("IMG_0004.JPG")
+      IO.File.WriteAllText(IO.Path.Combine(ms_Folder, "IMG_0005.jpg"), "no picture")
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey)
+         l_Key.SetValue("LastAutoLoadFolder", ms_Folder)
+      End Using
+      Open()
+      SaveNew("4", "Kept", 3, "")
+      Dim s_Errors As String = ""
+      Answer("Browse For Folder", Press("OK"))
+      Answer("frmAutoLoadOptions", Press("btnOK", "rbINOFromName", "checked", "chkUFN", "checked"))
+      Answer("frmSelectMagnifierSize", Press("btnOK"))
+      Answer("frmOverwriteOptions", Press("btnOK", "rbOWYesAndPrompt", "checked"))
+      Answer("frmDataList", Sub(f)
+                               s_Errors = CType(f.Controls.Find("dgData", True)(0), DataGrid.DataGrid).GetXML(-1, False, "Data").OuterXml
+                               Press("btnClose")(f)
+                            End Sub)
+      C(Of DataTree.DataTree)("dtLocations").ValueSet("3", True)
+      C(Of Button)("btnAutoLoad").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("3,IMG_0003,3 4,Kept,3", Rows("SELECT ImageNum, Title, LcnID FROM PC_Images ORDER BY ImageNum"))
+      Assert.Equal(IO.Path.Combine(ms_Folder, "IMG_0004.JPG"), Rows("SELECT ImagePath FROM PC_Images WHERE ImageNum = 4"))
+      Assert.Contains("IMG_0005.jpg", s_Errors)
+      Assert.Contains("thumbnail load failed", s_Errors)
+      Assert.Equal("Auto Load", C(Of Button)("btnAutoLoad").Text)
    End Sub
 
 End Class
