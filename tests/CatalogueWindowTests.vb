@@ -238,4 +238,49 @@ Public Class CatalogueWindowTests
       Assert.Equal("Auto Load", C(Of Button)("btnAutoLoad").Text)
    End Sub
 
+   ' The image file picked with the "..." button: its name typed into the file dialog, a size chosen.
+   Private Sub PickImage(ByVal s_Picture As String)
+      Answer("Select Image File", Sub(f)
+                                     Descendants(f).OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) And c.Text = "").Text = s_Picture
+                                     Press("Open")(f)
+                                  End Sub)
+      Answer("frmSelectMagnifierSize", Press("btnOK"))
+      C(Of Button)("btnFindImage").PerformClick()
+   End Sub
+
+   <Fact>
+   Public Sub PickingTheImageFileFillsInItsFactsAndVolume()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Dim s_Picture = Picture("Dunes.jpg", 64)
+      Open()
+      Enter("txtINum", "new")
+      PickImage(s_Picture)
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal(s_Picture, C(Of Control)("txtIPath").Text)
+      Assert.Equal("64 30", C(Of Control)("txtWidth").Text & " " & C(Of Control)("txtHeight").Text)
+      Assert.Equal(CStr(New IO.FileInfo(s_Picture).Length), C(Of Control)("txtSize").Text)
+      Assert.Equal(AppFrame.AF_Utils.GetVolume(s_Picture), C(Of Control)("txtIVolume").Text)
+   End Sub
+
+   <Fact>
+   Public Sub ExportCopiesTheImageFileToTheChosenFolder()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Dim s_Out = IO.Directory.CreateDirectory(IO.Path.Combine(ms_Folder, "out")).FullName
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey)
+         l_Key.SetValue("LastExportFolder", s_Out)
+      End Using
+      Open()
+      Enter("txtINum", "5")
+      PickImage(Picture("Harbour.png"))
+      C(Of DataTree.DataTree)("dtLocations").ValueSet("3", True)
+      C(Of Button)("btnOK").PerformClick()
+      Answer("Browse For Folder", Press("OK"))
+      Answer("frmExportOptions", Press("btnOK", "rbOriginalFile", "checked"))
+      C(Of Button)("btnExport").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.True(IO.File.Exists(IO.Path.Combine(s_Out, "Harbour.jpg")))
+   End Sub
+
 End Class
