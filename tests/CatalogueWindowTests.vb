@@ -283,4 +283,21 @@ Public Class CatalogueWindowTests
       Assert.True(IO.File.Exists(IO.Path.Combine(s_Out, "Harbour.jpg")))
    End Sub
 
+   <Fact>
+   Public Sub DeletingALocationMovesItsImagesAndARegionInUseIsKept()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Open()
+      SaveNew("5", "Harbour", 3, "")
+      Dim l_Tabs = CType(C(Of DataTree.DataTree)("dtLocations").Controls(0), TabControl)
+      Answer("Location Delete", Press("OK"))
+      l_Tabs.ContextMenu.MenuItems(2).PerformClick()
+      C(Of DataTree.DataTree)("dtLocations").ValueSet("3", True)
+      Answer("Location Delete", Press("Yes"))
+      l_Tabs.SelectedTab.Controls(0).ContextMenu.MenuItems(4).PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("1,Europe 2,France 4,Spain", Rows("SELECT ID, Label FROM PC_DTNodes WHERE TreeID = 1 ORDER BY ID"))
+      Assert.Equal("5,2", Rows("SELECT ImageNum, LcnID FROM PC_Images"))
+   End Sub
+
 End Class

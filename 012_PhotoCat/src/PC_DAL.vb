@@ -117,11 +117,11 @@ Public Class PC_DAL
 			Case PC_ProcessIdentifiers.PC_PI_LBE_Remove
 				p_LBEntry_Remove(Vals)
 
-			' These run without a transaction through p_SaveData_2. Every ID not listed goes
+			' These run through p_SaveData_2, in the caller's transaction when one is given. Every ID not listed goes
 			' through p_SaveData_1, which wraps its single command in one.
 			Case PC_ProcessIdentifiers.PC_PI_ImageMVCD_Remove, _
 				PC_ProcessIdentifiers.PC_PI_Location_SetNew
-				xmlReturn = p_SaveData_2(processID, Vals)
+				xmlReturn = p_SaveData_2(processID, Vals, ConnectionDetails)
 
 
 			Case PC_ProcessIdentifiers.PC_PI_RD_Save
@@ -1756,10 +1756,11 @@ Public Class PC_DAL
 	End Function
 
 	''' <summary>
-	''' Same as p_SaveData_1 but without a transaction. DataWrite routes the two BranchSQL
+	''' Same as p_SaveData_1 but without a transaction of its own: the command joins the caller's
+	''' ConnectionDetails when given (the tree delete's transaction). DataWrite routes the two BranchSQL
 	''' statements here: ImageMVCD_Remove and Location_SetNew.
 	''' </summary>
-	Private Function p_SaveData_2(ByVal processID As PC_ProcessIdentifiers, ByVal vals As String) As String
+	Private Function p_SaveData_2(ByVal processID As PC_ProcessIdentifiers, ByVal vals As String, ByVal ConnectionDetails As AppFrame.AF_DAL.clsConnectionDetails) As String
 
 		Dim Cmd As IDbCommand
 
@@ -1774,7 +1775,7 @@ Public Class PC_DAL
 		'Run the command.
 
 		Try
-			s_Return = GetData(Cmd)
+			s_Return = GetData(Cmd, ConnectionDetails)
 			Cmd = Nothing
 		Catch ex As Exception
 			Throw ex
