@@ -83,6 +83,9 @@ Partial Public Class AstroTBox
     'Sine of the altitude of a rise/set event (Moon, Sun)
     Private md_sinH0() As Double = {Sin(DegToRad(8.0 / 60.0)), Sin(DegToRad(-50.0 / 60.0))}
     Private mi_Phase As LunaPhase
+    'Equatorial positions of Moon and Sun, fitted by Chebyshev polynomials one day at a time
+    Private me_ChebMoonEqu As New Cheb3D(AddressOf MoonEqu, mci_Degree, mcd_Interval)
+    Private me_ChebSunEqu As New Cheb3D(AddressOf SunEqu, mci_Degree, mcd_Interval)
 
     Private Enum AngleFormat
         Dd
@@ -271,6 +274,48 @@ Partial Public Class AstroTBox
                 md_Mat(Row, Col) = Value
             End Set
         End Property
+        Public Shared Function Multiply(ByVal e_Mat1 As Mat3D, ByVal e_Mat2 As Mat3D) As Mat3D
+            Dim e_Mat As New Mat3D
+            Dim i, j, k As Integer
+            For i = 0 To 2
+                For j = 0 To 2
+                    For k = 0 To 2
+                        e_Mat(i, j) += e_Mat1(i, k) * e_Mat2(k, j)
+                    Next
+                Next
+            Next
+            Return e_Mat
+        End Function
+        ''' <summary>
+        ''' Rotates the co-ordinate frame (not the vector) by d_Angle radians about the x axis.
+        ''' </summary>
+        Public Shared Function R_X(ByVal d_Angle As Double) As Mat3D
+            Dim e_Mat As New Mat3D
+            e_Mat(0, 0) = 1.0
+            e_Mat(1, 1) = Cos(d_Angle) : e_Mat(1, 2) = Sin(d_Angle)
+            e_Mat(2, 1) = -Sin(d_Angle) : e_Mat(2, 2) = Cos(d_Angle)
+            Return e_Mat
+        End Function
+        ''' <summary>
+        ''' Rotates the co-ordinate frame (not the vector) by d_Angle radians about the z axis.
+        ''' </summary>
+        Public Shared Function R_Z(ByVal d_Angle As Double) As Mat3D
+            Dim e_Mat As New Mat3D
+            e_Mat(0, 0) = Cos(d_Angle) : e_Mat(0, 1) = Sin(d_Angle)
+            e_Mat(1, 0) = -Sin(d_Angle) : e_Mat(1, 1) = Cos(d_Angle)
+            e_Mat(2, 2) = 1.0
+            Return e_Mat
+        End Function
+        Public Shared Function Transp(ByVal e_Mat As Mat3D) As Mat3D
+            Dim e_MatT As New Mat3D
+            Dim i, j As Integer
+            For i = 0 To 2
+                For j = 0 To 2
+                    e_MatT(i, j) = e_Mat(j, i)
+                Next
+            Next
+            Return e_MatT
+        End Function
 
     End Class
     Private Class Vec3D
@@ -382,6 +427,11 @@ Partial Public Class AstroTBox
         Public Shared Function Multiply(ByVal d_Scalar As Double, ByVal e_Vec As Vec3D) As Vec3D
             Return New Vec3D(d_Scalar * e_Vec.VecValue(0), d_Scalar * e_Vec.VecValue(1), d_Scalar * e_Vec.VecValue(2))
         End Function
+        Public Shared Function Multiply(ByVal e_Mat As Mat3D, ByVal e_Vec As Vec3D) As Vec3D
+            Return New Vec3D(e_Mat(0, 0) * e_Vec.VecValue(0) + e_Mat(0, 1) * e_Vec.VecValue(1) + e_Mat(0, 2) * e_Vec.VecValue(2), _
+                             e_Mat(1, 0) * e_Vec.VecValue(0) + e_Mat(1, 1) * e_Vec.VecValue(1) + e_Mat(1, 2) * e_Vec.VecValue(2), _
+                             e_Mat(2, 0) * e_Vec.VecValue(0) + e_Mat(2, 1) * e_Vec.VecValue(1) + e_Mat(2, 2) * e_Vec.VecValue(2))
+        End Function
         Public Shared Function Subtract(ByVal e_Vec1 As Vec3D, ByVal e_Vec2 As Vec3D) As Vec3D
             Return New Vec3D(e_Vec1.VecValue(0) - e_Vec2.VecValue(0), e_Vec1.VecValue(1) - e_Vec2.VecValue(1), e_Vec1.VecValue(2) - e_Vec2.VecValue(2))
         End Function
@@ -471,6 +521,7 @@ Partial Public Class AstroTBox
                 Return DegToRad(Abs(DegreesDec)) * mi_Hemisphere
             End Get
             Set(ByVal Value As Double)
+                DegreesDec = Value * mcd_Deg
             End Set
         End Property
         Public Property Minutes() As Integer
@@ -1459,6 +1510,80 @@ Partial Public Class AstroTBox
             Loop Until (Success Or i >= 30)
         End If
     End Sub
+    ''' <summary>
+    ''' Equatorial position (of date) of the object at a UT MJD; the fits run in ephemeris time,
+    ''' UT + Delta T.
+    ''' </summary>
+    Private Function p_EquPos(ByVal AstralObject As AstralObjects, ByVal d_MJD As Double) As Vec3D
+        Dim d_T As Double = (d_MJD - mcd_MJD_J2000) / mcd_100Years_J_b
+        Dim d_DeltaT As Double
+        Dim b_Valid As Boolean
+
+        Call ETminUT(d_T, d_DeltaT, b_Valid)
+        d_T += d_DeltaT / mcd_SecsPerDay / mcd_100Years_J_b
+        If AstralObject = AstralObjects.Moon Then
+            Return me_ChebMoonEqu.Value(d_T)
+        Else
+            Return me_ChebSunEqu.Value(d_T)
+        End If
+    End Function
+    ''' <summary>
+    ''' Sine of the object's altitude Hour hours after MJD0h (UT), from its hour angle (GMST plus
+    ''' the east longitude less the right ascension) and declination.
+    ''' </summary>
+    Private Function p_SinOfAltitude(ByVal AstralObject As AstralObjects, ByVal MJD0h As Double, ByVal Hour As Double, _
+                                     ByVal LongitudeR As Double, ByVal Cos_Phi As Double, ByVal Sin_Phi As Double) As Double
+        Dim d_MJD As Double = MJD0h + Hour / 24.0
+        Dim v_Equ As Vec3D = p_EquPos(AstralObject, d_MJD)
+        Dim d_Tau As Double = GMST(d_MJD) + LongitudeR - v_Equ(Vec3D.PolarIndex.phi)
+
+        Return Sin_Phi * Sin(v_Equ(Vec3D.PolarIndex.theta)) + Cos_Phi * Cos(v_Equ(Vec3D.PolarIndex.theta)) * Cos(d_Tau)
+    End Function
+    ''' <summary>
+    ''' Returns &lt;AOEData Object=...&gt; with one AOE element for each IntervalMinutes step from
+    ''' DateFrom to DateTo inclusive (local times): Date and Time, Alt and Azi as AngleString shows
+    ''' them, AltD and AziD in decimal degrees. Azimuth runs from north through east, 180 is due
+    ''' south.
+    ''' </summary>
+    Private Function Positions(ByVal AstralObject As AstralObjects, ByVal DateFrom As Date, ByVal DateTo As Date, ByVal Location As CoOrd_LatLon, ByVal IntervalMinutes As Integer) As XmlDocument
+        Dim d_MJD As Double
+        Dim d_Tau As Double
+        Dim d_Dec As Double
+        Dim d_Alt As Double
+        Dim d_Azi As Double
+        Dim d_Phi As Double = Location.Latitude.DegreesDec_R
+        Dim v_Equ As Vec3D
+        Dim dt_Date As Date = DateFrom
+        Dim X_El As XmlElement
+        Dim XDoc As New XmlDocument()
+
+        XDoc.LoadXml("<AOEData />")
+        X_El = XDoc.ChildNodes(0)
+        X_El.SetAttribute("Object", AstralObject.ToString())
+
+        Do While dt_Date <= DateTo
+            ' UTDeviation is hours ahead of UT.
+            d_MJD = MJD(dt_Date.Year, dt_Date.Month, dt_Date.Day, dt_Date.Hour, dt_Date.Minute, dt_Date.Second) - Location.UTDeviation / 24.0
+            v_Equ = p_EquPos(AstralObject, d_MJD)
+            d_Dec = v_Equ(Vec3D.PolarIndex.theta)
+            d_Tau = GMST(d_MJD) + Location.Longitude.DegreesDec_R - v_Equ(Vec3D.PolarIndex.phi)
+            d_Alt = RadToDeg(Asin(Sin(d_Phi) * Sin(d_Dec) + Cos(d_Phi) * Cos(d_Dec) * Cos(d_Tau)))
+            d_Azi = RadToDeg(Modulo(Atan2(-Cos(d_Dec) * Sin(d_Tau), Cos(d_Phi) * Sin(d_Dec) - Sin(d_Phi) * Cos(d_Dec) * Cos(d_Tau)), mcd_PI2))
+
+            X_El = XDoc.CreateElement("AOE")
+            X_El.SetAttribute("Date", dt_Date.ToString("dd MMM yyyy"))
+            X_El.SetAttribute("Time", dt_Date.ToString("HH:mm"))
+            X_El.SetAttribute("Alt", AngleString(d_Alt, AngleFormat.DMM))
+            X_El.SetAttribute("Azi", AngleString(d_Azi, AngleFormat.DMM))
+            X_El.SetAttribute("AltD", AngleString(d_Alt, AngleFormat.Dd))
+            X_El.SetAttribute("AziD", AngleString(d_Azi, AngleFormat.Dd))
+            XDoc.ChildNodes(0).AppendChild(X_El)
+            X_El = Nothing
+            dt_Date = dt_Date.AddMinutes(IntervalMinutes)
+        Loop
+
+        Return XDoc
+    End Function
     Private Sub p_Quad(ByVal y_minus As Double, ByVal y_0 As Double, _
          ByVal y_plus As Double, ByRef xe As Double, ByRef ye As Double, _
          ByRef root1 As Double, ByRef root2 As Double, ByRef n_root As Integer)
@@ -1895,6 +2020,21 @@ Partial Public Class AstroTBox
     Public Function LunaRSTimes(ByVal DateFrom As Date, ByVal DateTo As Date, ByVal Location As CoOrd_LatLon) As XmlDocument
         Return RSTimes(AstralObjects.Moon, DateFrom, DateTo, Location)
     End Function
+    Public Function LunaPositions(ByVal DateFrom As Date, ByVal DateTo As Date, ByVal Location As CoOrd_LatLon, ByVal IntervalMinutes As Integer) As XmlDocument
+        Return Positions(AstralObjects.Moon, DateFrom, DateTo, Location, IntervalMinutes)
+    End Function
+    ''' <summary>
+    ''' The Moon's ecliptic longitude less the Sun's (less the Sun's aberration of 20.5"), less
+    ''' mi_Phase quarters, wrapped to (-PI, PI]: it rises through 0 at the phase and drops by 2*PI
+    ''' half a month later.
+    ''' </summary>
+    Private Function PhasesFunc(ByVal T As Double) As Double
+        Dim v_Moon As Vec3D = MoonPos(T)
+        Dim v_Sun As Vec3D = SunPos(T)
+        Dim d_Elong As Double = v_Moon(Vec3D.PolarIndex.phi) - (v_Sun(Vec3D.PolarIndex.phi) - 20.496 / mcd_Arcs) - mi_Phase * PI / 2.0
+
+        Return PI - Modulo(PI - d_Elong, mcd_PI2)
+    End Function
     Public Function LunaPhases(ByVal DateFrom As Date, ByVal DateTo As Date, ByVal Location As CoOrd_LatLon) As XmlDocument
         Dim b_success As Boolean = False                           'Whether Pegasus found the phase
         Dim b_Valid As Boolean = False
@@ -1982,6 +2122,9 @@ Partial Public Class AstroTBox
 #Region "Useful Solar Event Functions (outside Astral Twin-Box)..."
     Public Function SunRSTimes(ByVal DateFrom As Date, ByVal DateTo As Date, ByVal Location As CoOrd_LatLon) As XmlDocument
         Return RSTimes(AstralObjects.Sun, DateFrom, DateTo, Location)
+    End Function
+    Public Function SunPositions(ByVal DateFrom As Date, ByVal DateTo As Date, ByVal Location As CoOrd_LatLon, ByVal IntervalMinutes As Integer) As XmlDocument
+        Return Positions(AstralObjects.Sun, DateFrom, DateTo, Location, IntervalMinutes)
     End Function
 #End Region
 

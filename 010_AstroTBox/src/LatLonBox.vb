@@ -134,10 +134,11 @@ Partial Public Class LatLonBox
     End Property
     <Browsable(False)> Public Property DegreesDec() As Double
         Get
-            me_CoOrd.Degrees = CType(p_GetValue(CDbl(txtD.Text)), Integer)
+            me_CoOrd.Degrees = CType(CDbl(txtD.Text), Integer)
             me_CoOrd.Minutes = CInt(txtM.Text)
             me_CoOrd.SecondsDec = CDbl(txtS.Text)
-            Return me_CoOrd.DegreesDec
+            ' The sign is put on the whole value, so it holds below one degree too.
+            Return p_GetValue(me_CoOrd.DegreesDec)
         End Get
         Set(ByVal Value As Double)
             me_CoOrd.DegreesDec = Value
