@@ -21,7 +21,9 @@ Public Class CatalogueWindowTests
          l_Key.SetValue("LastForm", "frmCtgMain")
       End Using
       Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
-         l_Key.SetValue("ShowHelpAtStartup", "no")
+         For Each s_Option In {"ShowHelpAtStartup", "ShowCameraData", "ShowCustomData", "UseImageSubjects"}
+            l_Key.SetValue(s_Option, "no")
+         Next
       End Using
    End Sub
 
@@ -108,6 +110,17 @@ Public Class CatalogueWindowTests
       mo_Ctg = mo_Main.MdiChildren.Single()
       Return mo_Ctg
    End Function
+
+   ' A control or menu of the main window.
+   Private Function M(Of T)(ByVal s_Name As String) As T
+      Return CType(mo_Main.GetType.GetProperty(s_Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mo_Main), T)
+   End Function
+
+   ' A message sent to the catalogue window as another window sends it, through the main window.
+   Private Sub Send(ByVal i_Message As Integer, ByVal s_Params As String)
+      Dim l_Notify As New AppFrame.AF_Notify(mo_Main, mo_Main) With {.Message = i_Message, .Params = s_Params}
+      CType(mo_Main, Global.PhotoCat.PhotoCat).Notify(l_Notify)
+   End Sub
 
    Private Function C(Of T As Control)(ByVal s_Name As String) As T
       ' The form's own control of that name (the user controls hold names such as tcMain too).
@@ -298,6 +311,58 @@ Public Class CatalogueWindowTests
       Assert.Empty(mo_Answers)
       Assert.Equal("1,Europe 2,France 4,Spain", Rows("SELECT ID, Label FROM PC_DTNodes WHERE TreeID = 1 ORDER BY ID"))
       Assert.Equal("5,2", Rows("SELECT ImageNum, LcnID FROM PC_Images"))
+   End Sub
+
+   <Fact>
+   Public Sub MessagesFromOtherWindowsShowAnImageReloadFilmSpeedsAndToggleTheOptions()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Open()
+      SaveNew("5", "Harbour", 3, "")
+      SaveNew("6", "Market", 3, "")
+      Send(17, "<Data ImageNum=""5"" />")
+      Assert.Equal("Harbour", C(Of Control)("txtTitle").Text)
+
+      M(Of MenuItem)("mnuOptions_CameraData").PerformClick()
+      Assert.True(C(Of TabControl)("tcMain").TabPages.Contains(C(Of TabPage)("tpCameraDetails")))
+      Catalogue.Run(ms_File, "INSERT INTO PC_FilmSpeeds(Description) VALUES('6400')")
+      CType(mo_Ctg, AppFrame.AF_TemplateForm).Notify(New AppFrame.AF_Notify(mo_Main, mo_Main) With {.Message = 13, .Params = "<Data DataType=""4"" />"})
+      Assert.Equal(10, C(Of DataCombo.DataCombo)("dcASA").Items.Count)
+      M(Of MenuItem)("mnuOptions_Subjects").PerformClick()
+      Assert.Equal({"Locations", "Subjects"}, C(Of TabControl)("tcTrees").TabPages.Cast(Of TabPage).Select(Function(p) p.Text))
+      M(Of MenuItem)("mnuOptions_CameraData").PerformClick()
+      Assert.False(C(Of TabControl)("tcMain").TabPages.Contains(C(Of TabPage)("tpCameraDetails")))
+   End Sub
+
+   <Fact>
+   Public Sub TheFieldChecksRefuseABadDateLettersInNumbersAndAnEmptyRating()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Open()
+      Enter("txtINum", "new")
+      Enter("txtDate", "31 Feb 2020")
+      Assert.Equal("Invalid date", M(Of StatusBar)("sbrMain").Text)
+      Enter("txtDate", "01 Feb 2020")
+      Enter("txtRating", "")
+      Assert.Equal("Invalid rating", M(Of StatusBar)("sbrMain").Text)
+      Enter("txtRating", "70")
+      Dim l_Keys = {New KeyPressEventArgs("7"c), New KeyPressEventArgs("x"c), New KeyPressEventArgs(ChrW(8))}
+      For Each l_Key In l_Keys
+         GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C(Of Control)("txtINum"), {l_Key})
+      Next
+      Assert.Equal({False, True, False}, l_Keys.Select(Function(k) k.Handled))
+   End Sub
+
+   <Fact>
+   Public Sub ChoosingAFilmSetsItsSpeed()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Kodak'), ('Fuji'); INSERT INTO PC_Films(MfrID, FilmDsc, FSpeedID) VALUES(1, 'Tri-X', 6), (2, 'Velvia', 2)")
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
+         l_Key.SetValue("ShowCameraData", "yes")
+      End Using
+      Open()
+      Enter("txtINum", "new")
+      C(Of DataCombo.DataCombo)("dcFilm").ScrollTo("FilmID", "1")
+
+      Assert.Equal("400", C(Of DataCombo.DataCombo)("dcASA").ItemData("Description", -1))
+      Assert.Equal("Film Speed has changed.", M(Of StatusBar)("sbrMain").Text)
    End Sub
 
 End Class
