@@ -365,4 +365,28 @@ Public Class CatalogueWindowTests
       Assert.Equal("Film Speed has changed.", M(Of StatusBar)("sbrMain").Text)
    End Sub
 
+   <Fact>
+   Public Sub MaintainingALookupListReloadsItsComboInItsOwnFormat()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Nikon'); INSERT INTO PC_CameraTypes(MfrID, CmrTypeDsc) VALUES(1, 'F5');" &
+                    "INSERT INTO PC_Cameras(CmrTypeID, SerialNo) VALUES(1, '3021')")
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
+         l_Key.SetValue("ShowCameraData", "yes")
+      End Using
+      Open()
+      Answer("frmGeneralDataMaint", Sub(f)
+                                       Press("btnNew")(f)
+                                       Dim l_Grid = CType(f.Controls.Find("dgGeneralData", True)(0), DataGrid.DataGrid)
+                                       l_Grid.CellText(l_Grid.Rows - 1, 1) = "Ansel Adams"
+                                       Press("btnOK")(f)
+                                    End Sub)
+      C(Of Button)("btnMaintCreator").PerformClick()
+      Answer("frmGeneralDataMaint", Press("btnOK"))
+      C(Of Button)("btnMaintCameras").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("Ansel Adams", Rows("SELECT Name FROM PC_ImageCreators"))
+      Assert.Contains("Ansel Adams", C(Of DataCombo.DataCombo)("dcCreators").Items.Cast(Of String))
+      Assert.Equal({"Nikon F5 3021"}, C(Of DataCombo.DataCombo)("dcCameras").Items.Cast(Of String))
+   End Sub
+
 End Class

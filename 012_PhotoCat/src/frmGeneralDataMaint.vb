@@ -871,8 +871,7 @@ Public Class frmGeneralDataMaint
             i_DataRow = i_DataRow + 1
         Next
 
-        ' All writes run before Close, and Close must stay after the loop because Closing releases
-        ' me_DAL.
+        ' All writes run before the form closes; me_DAL lives until the form is disposed.
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
 
@@ -1046,9 +1045,10 @@ Public Class frmGeneralDataMaint
 
 #End Region ' DataGrid Functions
 
-    Private Sub frmGeneralDataMaint_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' me_DAL is Nothing from here on, so no read or write may follow Close on this form.
-        me_DAL.Detach()
+    Private Sub frmGeneralDataMaint_Closing(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' me_DAL is Nothing once the form is disposed. Not on Closing: Mono raises Closing (and Closed)
+        ' as soon as the template's OK handler sets DialogResult, before btnOK_Click here saves. Mono's Close after the dialog disposes it once already.
+        If Not me_DAL Is Nothing Then me_DAL.Detach()
         me_DAL = Nothing
     End Sub
 
