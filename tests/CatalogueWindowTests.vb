@@ -389,4 +389,45 @@ Public Class CatalogueWindowTests
       Assert.Equal({"Nikon F5 3021"}, C(Of DataCombo.DataCombo)("dcCameras").Items.Cast(Of String))
    End Sub
 
+   ' The answer that picks the first row of a frmDataList and presses OK.
+   Private Shared Sub PickFirst(ByVal l_Form As Form)
+      CType(l_Form.Controls.Find("dgData", True)(0), DataGrid.DataGrid).SelectedIndex = 0
+      Press("btnOK")(l_Form)
+   End Sub
+
+   <Fact>
+   Public Sub ACustomDataSetIsMadeGivenValuesRenamedAndRemoved()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
+         l_Key.SetValue("ShowCustomData", "yes")
+      End Using
+      Open()
+      Answer("AF_InputBox", Press("btnOK", "txtInput", "Agency"))
+      C(Of Button)("btnCustomData_New").PerformClick()
+      Assert.Equal("Agency", Rows("SELECT Label FROM PC_CustomDataSets"))
+      Assert.Contains("Agency", Descendants(C(Of Control)("dpCustomData")).OfType(Of Label).Select(Function(l) l.Text))
+
+      Answer("frmGeneralDataMaint", Sub(f)
+                                       Press("btnNew")(f)
+                                       Dim l_Grid = CType(f.Controls.Find("dgGeneralData", True)(0), DataGrid.DataGrid)
+                                       l_Grid.CellText(l_Grid.Rows - 1, 2) = "Magnum"
+                                       Press("btnOK")(f)
+                                    End Sub)
+      Descendants(C(Of Control)("dpCustomData")).OfType(Of Button).First(Function(b) b.Tag IsNot Nothing).PerformClick()
+      Assert.Equal("Magnum", Rows("SELECT DataValue FROM PC_CustomData"))
+
+      Answer("frmDataList", AddressOf PickFirst)
+      Answer("AF_InputBox", Press("btnOK", "txtInput", "Press agency"))
+      Answer("Change Custom Data Label", Press("Yes"))
+      C(Of Button)("btnCustomData_Change").PerformClick()
+      Assert.Equal("Press agency", Rows("SELECT Label FROM PC_CustomDataSets"))
+
+      Answer("frmDataList", AddressOf PickFirst)
+      Answer("Remove Custom Data", Press("Yes"))
+      C(Of Button)("btnCustomData_Remove").PerformClick()
+      Assert.Empty(mo_Answers)
+      Assert.Equal("", Rows("SELECT Label FROM PC_CustomDataSets"))
+      Assert.False(C(Of Button)("btnCustomData_Change").Enabled)
+   End Sub
+
 End Class

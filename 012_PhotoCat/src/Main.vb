@@ -155,6 +155,9 @@ Partial Public Class frmCtgMain
                 ' The banner takes the place of the tab control once every page has been removed.
                 tcMain.Visible = (tcMain.TabPages.Count > 0)
                 pbImageBanner.Visible = Not tcMain.Visible
+                ' Mono leaves the page that takes the place of a removed selected page hidden.
+                If tcMain.Visible Then tcMain.SelectedTab.Show()
+                tcTrees.SelectedTab.Show()
 
             Case Else
 

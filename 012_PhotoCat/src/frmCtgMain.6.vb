@@ -394,6 +394,8 @@ Partial Public Class frmCtgMain
         ' control.
         pbImageBanner.Visible = (tcMain.TabPages.Count = 0)
         tcMain.Visible = (tcMain.TabPages.Count > 0)
+        ' Mono leaves the page that takes the place of a removed selected page hidden.
+        If tcMain.Visible Then tcMain.SelectedTab.Show()
         key = Nothing
     End Sub
 
