@@ -430,4 +430,47 @@ Public Class CatalogueWindowTests
       Assert.False(C(Of Button)("btnCustomData_Change").Enabled)
    End Sub
 
+   <Fact>
+   Public Sub AnImageIsAddedToAChosenPortfolioUntilThePortfolioIsDeleted()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_Portfolios(PFDsc, Notes) VALUES('Best', '')")
+      Open()
+      SaveNew("5", "Harbour", 3, "")
+      Answer("frmDataList", AddressOf PickFirst)
+      C(Of Button)("btnAddToPF0").PerformClick()
+      Assert.Equal("Best", C(Of Label)("lblPF").Text)
+      SaveNew("6", "Market", 3, "")
+      C(Of Button)("btnAddToPF1").PerformClick()
+      C(Of Button)("btnAddToPF1").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("1,5 1,6", Rows("SELECT PFID, ImageNum FROM PC_PFImages ORDER BY ImageNum"))
+      Send(16, "<Data PFID=""1"" Delete=""Y"" />")
+      Assert.False(C(Of Button)("btnAddToPF1").Visible)
+   End Sub
+
+   ' A click on the main window's toolbar button s_Tip.
+   Private Sub Toolbar(ByVal s_Tip As String)
+      Dim l_Bar = M(Of ToolBar)("tbrMain")
+      Dim l_Args As New ToolBarButtonClickEventArgs(l_Bar.Buttons.Cast(Of ToolBarButton).First(Function(b) b.ToolTipText = s_Tip))
+      GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l_Bar, {l_Args})
+      Application.DoEvents()
+   End Sub
+
+   <Fact>
+   Public Sub LogBookPlusAddsTheImageToTheCurrentLogBookEntryOnceTheWindowIsActivated()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_LogBooks(Name, Notes) VALUES('Alps', ''); INSERT INTO PC_LBEntries(LBID, EntryNum, Title, EntryDate, Notes) VALUES(1, 1, 'Day one', '2020-03-03 09:00:00', 'Snow')")
+      Open()
+      SaveNew("5", "Harbour", 3, "")
+      Assert.False(C(Of Button)("btnLogBook").Enabled)
+      Toolbar("Log Books")
+      Toolbar("Images")
+      Application.DoEvents()
+      Assert.True(C(Of Button)("btnLogBook").Enabled)
+      Answer("Attach To Logbook", Press("Yes"))
+      C(Of Button)("btnLogBook").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("1,1,5", Rows("SELECT LBID, EntryNum, ImageNum FROM PC_LBEImages"))
+   End Sub
+
 End Class

@@ -205,7 +205,9 @@ Partial Public Class frmCtgMain
         End If
     End Sub
 
-    Private Sub frmCtgMain_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    ' Under Mono the toolbar's return to this window raises GotFocus; activating it otherwise raises
+    ' Activated, which an MDI child with focusable controls gets where GotFocus rarely comes.
+    Private Sub frmCtgMain_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus, Me.Activated
         Dim _RqNotify As AppFrame.AF_Notify
 
         '---------------------
