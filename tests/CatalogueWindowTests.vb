@@ -473,4 +473,30 @@ Public Class CatalogueWindowTests
       Assert.Equal("1,1,5", Rows("SELECT LBID, EntryNum, ImageNum FROM PC_LBEImages"))
    End Sub
 
+   <Fact>
+   Public Sub SetAsWallpaperSavesTheImageAtTheScreenSizeForTheDesktop()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Dim s_Wallpaper = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Zallaro", "PhotoCat", "Wallpaper.bmp")
+      Dim b_Had = IO.File.Exists(s_Wallpaper)
+      Using l_Desktop = Registry.CurrentUser.CreateSubKey("Control Panel\Desktop")
+         Dim o_Style = l_Desktop.GetValue("WallpaperStyle")
+         Try
+            Open()
+            Enter("txtINum", "5")
+            PickImage(Picture("Dunes.jpg", 64))
+            C(Of DataTree.DataTree)("dtLocations").ValueSet("3", True)
+            C(Of Button)("btnOK").PerformClick()
+            C(Of Button)("btnSetWP").PerformClick()
+
+            Using l_Bitmap As New Drawing.Bitmap(s_Wallpaper)
+               Assert.Equal(Screen.PrimaryScreen.Bounds.Size, l_Bitmap.Size)
+            End Using
+            Assert.Equal("0", l_Desktop.GetValue("WallpaperStyle"))
+         Finally
+            If o_Style Is Nothing Then l_Desktop.DeleteValue("WallpaperStyle", False) Else l_Desktop.SetValue("WallpaperStyle", o_Style)
+            If Not b_Had Then IO.File.Delete(s_Wallpaper)
+         End Try
+      End Using
+   End Sub
+
 End Class

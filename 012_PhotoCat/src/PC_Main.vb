@@ -48,11 +48,13 @@ Public Module PC_Main
 		' Fills e_Image at the primary screen's pixel size, so the wallpaper file always matches
 		' that screen and the registry style below needs no stretching.
 		DataImage.DataImage.PaintImage(i_RotationAngle, Screen.PrimaryScreen.Bounds.Width, Screen.PrimaryScreen.Bounds.Height, e_Ori, Color.Black, e_Image)
-		s_Dir = GetSpecialFolder_LocalAppData() & "\Zallaro\PhotoCat"
+		' Joined with Path.Combine: the image is saved by GDI+, which does not read "\" as a separator
+		' on Linux.
+		s_Dir = Path.Combine(GetSpecialFolder_LocalAppData(), "Zallaro", "PhotoCat")
 		' The wallpaper is a fixed copy in this folder, so each call overwrites the previous
 		' Wallpaper.bmp.
 		Directory.CreateDirectory(s_Dir)
-		s_Path = s_Dir & "\Wallpaper.bmp"
+		s_Path = Path.Combine(s_Dir, "Wallpaper.bmp")
 
 		e_Image.Save(s_Path, System.Drawing.Imaging.ImageFormat.Bmp)
 		e_Image.Dispose()
