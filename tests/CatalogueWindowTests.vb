@@ -30,6 +30,7 @@ Public Class CatalogueWindowTests
    Public Sub Dispose() Implements IDisposable.Dispose
       If mo_Timer IsNot Nothing Then mo_Timer.Dispose()
       If mo_Main IsNot Nothing Then mo_Main.Dispose()
+      Global.PhotoCat.PC_Main.gb_IsCommercial = False
       Registry.LocalMachine.DeleteSubKeyTree(mcs_RegKey, False)
       If mo_Saved IsNot Nothing Then Restore(mcs_RegKey, mo_Saved)
       IO.File.Delete(ms_File)
@@ -101,12 +102,19 @@ Public Class CatalogueWindowTests
       Return l_Control.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(Descendants(c)))
    End Function
 
-   ' PhotoCat started as a user starts it: its licence warning answered, the catalogue window reopened.
-   Private Function Open() As Form
+   ' PhotoCat started as a user starts it: its licence warning answered, the catalogue window
+   ' reopened. For the features of a commercial licence the flag that the licence sets is set, and
+   ' the window is opened from the toolbar.
+   Private Function Open(Optional ByVal b_Commercial As Boolean = False) As Form
       Answer("Invalid Licence", Press("OK"))
+      If b_Commercial Then Registry.LocalMachine.CreateSubKey(mcs_RegKey).DeleteValue("LastForm")
       mo_Main = New Global.PhotoCat.PhotoCat
       mo_Main.Show()
       Application.DoEvents()
+      If b_Commercial Then
+         Global.PhotoCat.PC_Main.gb_IsCommercial = True
+         Toolbar("Images")
+      End If
       mo_Ctg = mo_Main.MdiChildren.Single()
       Return mo_Ctg
    End Function
@@ -497,6 +505,32 @@ Public Class CatalogueWindowTests
             If Not b_Had Then IO.File.Delete(s_Wallpaper)
          End Try
       End Using
+   End Sub
+
+   <Fact>
+   Public Sub ReleaseDetailsAreSavedDeletedAndLoadedForACommercialLicence()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Open(True)
+      SaveNew("5", "Harbour", 3, "")
+      Dim i_Rows = -1
+      Answer("frmReleaseDetails", Sub(f)
+                                     For Each s_Notes In {"Print for Anna", "Second print"}
+                                        Press("btnNew")(f)
+                                        Press("btnSave", "txtNotes", s_Notes)(f)
+                                     Next
+                                     Press("btnDelete")(f)
+                                     Press("btnClose")(f)
+                                  End Sub)
+      C(Of Button)("btnReleaseDetails").PerformClick()
+      Answer("frmReleaseDetails", Sub(f)
+                                     i_Rows = CType(f.Controls.Find("dgReleaseDetails", True)(0), DataGrid.DataGrid).Rows
+                                     Press("btnClose")(f)
+                                  End Sub)
+      C(Of Button)("btnReleaseDetails").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("5,1,Print for Anna", Rows("SELECT ImageNum, CopyNum, Notes FROM PC_IRDetails"))
+      Assert.Equal(1, i_Rows)
    End Sub
 
 End Class
