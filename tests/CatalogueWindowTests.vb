@@ -533,4 +533,49 @@ Public Class CatalogueWindowTests
       Assert.Equal(1, i_Rows)
    End Sub
 
+   ' A right click on the tree tab i_Tab; in the menu that opens the user picks s_Item.
+   Private Sub RightClickTab(ByVal i_Tab As Integer, ByVal s_Item As String)
+      Dim l_Menu = CType(mo_Ctg.GetType.GetProperty("mnuRBClick_0", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mo_Ctg), ContextMenu)
+      Dim l_Item = CType(mo_Ctg.GetType.GetProperty(s_Item, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mo_Ctg), MenuItem)
+      Dim l_Timer As New Timer With {.Interval = 100}
+      AddHandler l_Timer.Tick, Sub()
+                                  l_Timer.Dispose()
+                                  GetType(ContextMenu).GetMethod("Hide", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l_Menu, Nothing)
+                                  If l_Item.Enabled Then l_Item.PerformClick()
+                               End Sub
+      l_Timer.Start()
+      Dim l_Tabs = C(Of TabControl)("tcTrees")
+      Dim l_Rect = l_Tabs.GetTabRect(i_Tab)
+      ' Posted and pumped, as a click comes from the message loop (Mono's menu runs timers only there).
+      Dim b_Done = False
+      l_Tabs.BeginInvoke(Sub()
+                            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l_Tabs, {New MouseEventArgs(MouseButtons.Right, 1, l_Rect.X + 5, l_Rect.Y + 5, 0)})
+                            b_Done = True
+                         End Sub)
+      Do Until b_Done
+         Application.DoEvents()
+      Loop
+   End Sub
+
+   <Fact>
+   Public Sub CustomCategoryTreesAreAddedRenamedAndDeletedFromARightClickOnTheirTab()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Open(True)
+      Answer("frmNewTree", Press("btnOK", "txtName", "Cameras", "txtSubTree", "Make", "txtNode", "Model"))
+      RightClickTab(0, "mnu_MVCD_Add")
+      Assert.Equal({"Locations", "Cameras"}, C(Of TabControl)("tcTrees").TabPages.Cast(Of TabPage).Select(Function(p) p.Text))
+      Answer("frmNewTree", Press("btnOK", "txtName", "Lenses"))
+      RightClickTab(1, "mnu_MVCD_ChangeName")
+      Assert.Equal("Lenses", C(Of TabControl)("tcTrees").TabPages(1).Text)
+      Assert.Equal("Lenses,Make,Model", Rows("SELECT Name, SubTreeName, NodeName FROM PC_DTTrees WHERE TreeID > 3"))
+      RightClickTab(0, "mnu_MVCD_Delete")
+      Assert.Equal(2, C(Of TabControl)("tcTrees").TabCount)
+      Answer("Delete Lenses", Press("Yes"))
+      RightClickTab(1, "mnu_MVCD_Delete")
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal({"Locations"}, C(Of TabControl)("tcTrees").TabPages.Cast(Of TabPage).Select(Function(p) p.Text))
+      Assert.Equal("", Rows("SELECT Name FROM PC_DTTrees WHERE TreeID > 3"))
+   End Sub
+
 End Class
