@@ -578,4 +578,38 @@ Public Class CatalogueWindowTests
       Assert.Equal("", Rows("SELECT Name FROM PC_DTTrees WHERE TreeID > 3"))
    End Sub
 
+   ' Stands between the catalogue window and the main window, keeping the messages it sends.
+   Public Class Listener
+      Public Messages As New List(Of String)
+      Public Main As Object
+      Public Sub Notify(ByRef o_Msg As AppFrame.AF_Notify)
+         Messages.Add(o_Msg.Message & " " & o_Msg.Params)
+         Main.Notify(o_Msg)
+      End Sub
+   End Class
+
+   <Fact>
+   Public Sub DeletingASubjectRemovesItsImageLinksAndTellsTheSearch()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_DTNodes(TreeID, ID, ParentID, Label, SqncNum, Generation, SubTree, Data) VALUES" &
+                    "(2, 1, 0, 'Nature', 0, 0, 1, ''), (2, 2, 1, 'Birds', 1, 1, 1, ''), (2, 3, 1, 'Trees', 2, 1, 1, '')")
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
+         l_Key.SetValue("UseImageSubjects", "yes")
+      End Using
+      Open()
+      SaveNew("5", "Harbour", 3, "")
+      Catalogue.Run(ms_File, "INSERT INTO PC_ImageMVCD(ImageNum, TreeID, ID) VALUES(5, 2, 2)")
+      Dim l_Listener As New Listener With {.Main = mo_Main}
+      CType(mo_Ctg, AppFrame.AF_TemplateForm).Controller = l_Listener
+      C(Of TabControl)("tcTrees").SelectedTab = C(Of TabPage)("tpSubjects")
+      Dim l_Tree = C(Of Control)("mvdtSubjects").Controls.OfType(Of DataTree.DataTree).First
+      l_Tree.ValueSet("2", True)
+      Answer("Remove Data Tree Entry", Press("Yes"))
+      CType(l_Tree.Controls(0), TabControl).SelectedTab.Controls(0).ContextMenu.MenuItems(4).PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("", Rows("SELECT ImageNum FROM PC_ImageMVCD"))
+      Assert.Equal("Nature Trees", Rows("SELECT Label FROM PC_DTNodes WHERE TreeID = 2 ORDER BY SqncNum"))
+      Assert.Contains("18 <Data Tree=""Subjects"" />", l_Listener.Messages)
+   End Sub
+
 End Class
