@@ -612,4 +612,48 @@ Public Class CatalogueWindowTests
       Assert.Contains("18 <Data Tree=""Subjects"" />", l_Listener.Messages)
    End Sub
 
+   <Fact>
+   Public Sub CameraDataFromANikonDataFileFillsTheFrameAndAddsTheNewLookups()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Kodak'), ('Nikon'); INSERT INTO PC_Films(MfrID, FilmDsc, FSpeedID) VALUES(1, 'Tri-X', 6);" &
+                    "INSERT INTO PC_CameraTypes(MfrID, CmrTypeDsc) VALUES(2, 'F5'); INSERT INTO PC_Cameras(CmrTypeID, SerialNo) VALUES(1, '3021')")
+      ' The map: one code (1) in each of its seven sections; the roll: 1 May 2004 00:10, one frame.
+      Dim s_Map = IO.Path.Combine(ms_Folder, "Nikon.map")
+      Using l_Map As New IO.BinaryWriter(IO.File.Create(s_Map))
+         For Each s_Value In {"1/125", "8", "Program", "Spot", "Normal", "50", "400"}
+            l_Map.Write(1) : l_Map.Write(CByte(1)) : l_Map.Write(s_Value)
+         Next
+      End Using
+      Dim s_Roll = IO.Path.Combine(ms_Folder, "Roll.nkn")
+      Using l_Roll As New IO.BinaryWriter(IO.File.Create(s_Roll))
+         l_Roll.Write(New Byte(5) {}) : l_Roll.Write(CUInt(1083334200)) : l_Roll.Write("Tri-X") : l_Roll.Write(New Byte(9) {})
+         l_Roll.Write(New Byte() {1, 0, 0, 0, 0, 1, 0, 0, 1, 1, 1, 1, 1, 1, 0, 0})
+      End Using
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey)
+         l_Key.SetValue("NikonMapFile", s_Map)
+      End Using
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
+         l_Key.SetValue("ShowCameraData", "yes")
+      End Using
+      Open(True)
+      Enter("txtINum", "new")
+      Answer("Select the Nikon Data file", Sub(f)
+                                               Descendants(f).OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) And c.Text = "").Text = s_Roll
+                                               Press("Open")(f)
+                                            End Sub)
+      Answer("frmCameraData", Sub(f)
+                                 CType(f.Controls.Find("dgFrames", True)(0), DataGrid.DataGrid).SelectedIndex = 0
+                                 Press("btnOK")(f)
+                              End Sub)
+      Answer("New Shutter Speed", Press("Yes"))
+      Answer("New fStop", Press("Yes"))
+      C(Of Button)("btnSelectData").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("1,1,6,2004-05-01 00:10:00", Rows("SELECT CmrID, FilmID, FSpeedID, RollDate FROM PC_FilmRolls"))
+      Assert.Equal("1/125 8", Rows("SELECT SSDsc FROM PC_ShutterSpeeds") & " " & Rows("SELECT fSDsc FROM PC_fStops"))
+      Assert.Equal({"1/125", "8", "Program", "Spot", "400", "Tri-X"}, {"dcSSpeed:SSDsc", "dcfStop:fSDsc", "dcPMode:Description", "dcMeterSettings:Description", "dcASA:Description", "dcFilm:FilmDsc"}.
+                   Select(Function(n) CStr(C(Of DataCombo.DataCombo)(n.Split(":"c)(0)).ItemData(n.Split(":"c)(1), -1))))
+      Assert.StartsWith("Frame: 1, ", C(Of Label)("lblFilmInfo").Text)
+   End Sub
+
 End Class
