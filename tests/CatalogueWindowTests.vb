@@ -656,4 +656,26 @@ Public Class CatalogueWindowTests
       Assert.StartsWith("Frame: 1, ", C(Of Label)("lblFilmInfo").Text)
    End Sub
 
+   <Fact>
+   Public Sub AbortStopsTheAutoLoadAfterTheImageInHand()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Picture("a.jpg")
+      Picture("b.jpg")
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey)
+         l_Key.SetValue("LastAutoLoadFolder", ms_Folder)
+      End Using
+      Open()
+      Answer("Browse For Folder", Press("OK"))
+      Answer("frmAutoLoadOptions", Press("btnOK", "rbINOAutoCalc", "checked"))
+      Answer("frmSelectMagnifierSize", Press("btnOK"))
+      ' The user presses Abort while the first image loads.
+      AddHandler C(Of DataImage.DataImage)("diThumbnail").RefreshStarted, Sub(s, e) If C(Of Button)("btnAutoLoad").Text = "Abort" Then C(Of Button)("btnAutoLoad").PerformClick()
+      C(Of DataTree.DataTree)("dtLocations").ValueSet("3", True)
+      C(Of Button)("btnAutoLoad").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("1", Rows("SELECT COUNT(*) FROM PC_Images"))
+      Assert.Equal("Auto Load", C(Of Button)("btnAutoLoad").Text)
+   End Sub
+
 End Class
