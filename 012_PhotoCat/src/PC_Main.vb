@@ -11,7 +11,7 @@ Imports AppFrame.AF_DAL
 Public Module PC_Main
 
 	Public g_RunMode As DA_RunModes
-	Public Const gcs_RegKey As String = "Software\Zallaro\PhotoCat"
+	Public Const gcs_RegKey As String = "Software\Conquest\PhotoCat"
 	Public Const gcs_OPT_UIS As String = "UseImageSubjects"
 	Public Const gcs_OPT_SCD As String = "ShowCustomData"
 	Public Const gcs_OPT_SCMRD As String = "ShowCameraData"
@@ -136,7 +136,7 @@ Public Module PC_Main
 			If i_ExportSource <> frmExportOptions.ExportSourceOptions.ES_NotSet Then
 				e_Key.SetValue("LastExportFolder", s_ExportDir)
 				e_Notify = New AF_Notify(e_Caller, e_Caller)
-				e_Notify.Message = PC_NotifyMessages_Min.PC_NM_ShellInterface_StartWait
+				e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
 				e_Doc = New XmlDocument
 				If i_ExportSource <> frmExportOptions.ExportSourceOptions.ES_Thumbnail Then
 					s_XML = e_DAL.DataRead(37, "<Data ImageNum=""" & s_ImageNum & """ />")
@@ -209,7 +209,7 @@ Public Module PC_Main
 		For Each o_Node In e_CustomDataSets.ChildNodes(0).ChildNodes
 			s_CDSID = GetXMLText(o_Node, "CDSID", False, "", "")
 			s_Label = GetXMLText(o_Node, "Label", False, "", "")
-			e_DataPanel.AddField(DataPanel.DataPanel.DP_FieldTypes.DP_DropDown, s_CDSID, s_Label, b_AllowUpdate)
+			e_DataPanel.AddField(DataPanel.DataPanel.DP_FieldTypes.DP_FT_DataCombo, s_CDSID, s_Label, b_AllowUpdate)
 			s_XML = "<Data CDSID=""" & s_CDSID & """ />"
 			s_List = e_DAL.DataRead(12, s_XML)
 			e_DataPanel.LoadDDData(s_CDSID, s_List, "CDID", "DataValue", False)

@@ -93,7 +93,7 @@ Public Class PhotoCat
         ' This key path is the same one used for "LastForm" and as the parent of the Options key.
         Dim lo_DAL As New PC_DAL("Software\Conquest\PhotoCat")
 
-        lo_DAL.DataWrite(PC_Enums.te_DataID.UpgradeDB, "")
+        lo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Upgrade, "", "")
 
         lo_DAL.Detach()
         lo_DAL = Nothing
@@ -116,7 +116,7 @@ Public Class PhotoCat
         End Try
 
         Select Case msgBlock.Message
-            Case AppFrame.AF_Utils.Message.Status
+            Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
                 ' The timer is stopped first, so a tick left over from an earlier message cannot
                 ' clear this new text.
                 tmrMessage.Enabled = False
@@ -139,7 +139,7 @@ Public Class PhotoCat
                 lo_XMLDoc1 = Nothing
 
 
-            Case AppFrame.AF_Utils.Message.OptionVal
+            Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_OptionChange
                 Dim ls_Option As String = AppFrame.AF_Utils.GetXMLText(lo_XMLDoc1.ChildNodes(0), "Option")
                 Dim ls_Value As String = AppFrame.AF_Utils.GetXMLText(lo_XMLDoc1.ChildNodes(0), "Value")
 
@@ -150,13 +150,13 @@ Public Class PhotoCat
                 End Select
                 lo_XMLDoc1 = Nothing
 
-            Case AppFrame.AF_Utils.Message.SizeRequest
+            Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_GetWindowSize
                 ' The reply is the client area left for child windows after the toolbar, the
                 ' status bar and a 4-pixel margin. With the designer sizes, 976x513 minus 25 and
                 ' 24 gives 972x460.
                 msgBlock.pObject = New Drawing.Size(Me.ClientSize.Width - 4, Me.ClientSize.Height - tbrMain.Height - sbrMain.Height - 4)
 
-            Case AppFrame.AF_Utils.Message.UpdateWindow
+            Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_FormActivated
                 ' The catalogue window takes no page setup or print preview. Search and toolbox
                 ' report via PPOn whether preview is available.
                 If lo_OldSender Is me_CtgMain Then
@@ -222,13 +222,13 @@ Public Class PhotoCat
 
             Case 10 '{AppFrame.AF_Utils.Message.SetParamDateRange}
                 If Not me_Search Is Nothing Then me_Search.Notify(msgBlock)
-            Case AppFrame.AF_Utils.Message.PostQueryPrep
+            Case PC_Main.PC_NotifyMessages.PC_NM_Portfolio_AddingImage
                 If Not me_Search Is Nothing Then me_Search.Notify(msgBlock)
 
-            Case AppFrame.AF_Utils.Message.SetQueryFilter
+            Case PC_Main.PC_NotifyMessages.PC_NM_TreeData_Changed
                 If Not me_Search Is Nothing Then me_Search.Notify(msgBlock)
 
-            Case AppFrame.AF_Utils.Message.OpenPSLog
+            Case PC_Main.PC_NotifyMessages.PC_NM_LBE_Current
                 If me_PSLog Is Nothing Then
                     ' The caller reads pObject after return. It is Nothing when no log book window
                     ' is open.
@@ -238,7 +238,7 @@ Public Class PhotoCat
                     msgBlock.pObject = me_PSLog.CurrentLBE
                 End If
 
-            Case AppFrame.AF_Utils.Message.SyncPSLog
+            Case PC_Main.PC_NotifyMessages.PC_NM_LBE_AddingImage
                 If Not me_PSLog Is Nothing Then me_PSLog.Notify(msgBlock)
 
         End Select
@@ -266,7 +266,7 @@ Public Class PhotoCat
 
     Private Sub mnuHelpContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpContents.Click
         '... Show the help file...
-        If PC_Main.g_RunMode = AppFrame.AF_DAL.DA_RunModes.RT_Normal Then
+        If PC_Main.g_RunMode = AppFrame.AF_DAL.DA_RunModes.DA_RunMode_Production Then
             ' Run modes other than normal look for the help file one folder above the executable.
             Help.ShowHelp(Me, Path.GetDirectoryName(Application.ExecutablePath) & "\Help\PhotoCat.chm")
         Else
@@ -302,7 +302,7 @@ Public Class PhotoCat
 
         'Pass option to sub-forms: 
         Dim lo_Notify As New AppFrame.AF_Notify(Me, Me)
-        lo_Notify.Message = AppFrame.AF_Utils.Message.OptionVal
+        lo_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_OptionChange
         ' The value is always "yes" or "no", so it can be placed in the attribute unescaped.
         lo_Notify.Params = "<Data Option=""ShowCameraData"" Value=""" & ls_ShowCamData & """ />"
         If Not me_CtgMain Is Nothing Then
@@ -332,7 +332,7 @@ Public Class PhotoCat
 
         'Pass option to sub-forms: 
         Dim lo_Notify As New AppFrame.AF_Notify(Me, Me)
-        lo_Notify.Message = AppFrame.AF_Utils.Message.OptionVal
+        lo_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_OptionChange
         lo_Notify.Params = "<Data Option=""ShowCustomData"" Value=""" & ls_ShowCustomData & """ />"
         If Not me_CtgMain Is Nothing Then
             me_CtgMain.Notify(lo_Notify)
@@ -361,7 +361,7 @@ Public Class PhotoCat
         'Disk Catalogue applies to Search
         If Not me_Search Is Nothing Then
             Dim lo_Notify As New AppFrame.AF_Notify(Me, Me)
-            lo_Notify.Message = AppFrame.AF_Utils.Message.OptionVal
+            lo_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_OptionChange
             lo_Notify.Params = "<Data Option=""ShowDiskCatalogue"" Value=""" & ls_ShowDiskCatalogue & """ />"
             me_Search.Notify(lo_Notify)
             lo_Notify = Nothing
@@ -403,7 +403,7 @@ Public Class PhotoCat
 
         'Pass option to sub-forms: 
         Dim lo_Notify As New AppFrame.AF_Notify(Me, Me)
-        lo_Notify.Message = AppFrame.AF_Utils.Message.OptionVal
+        lo_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_OptionChange
         lo_Notify.Params = "<Data Option=""UseImageSubjects"" Value=""" & ls_UseIS & """ />"
         If Not me_CtgMain Is Nothing Then
             me_CtgMain.Notify(lo_Notify)
@@ -417,7 +417,7 @@ Public Class PhotoCat
     Private Sub mnuPageSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPageSetup.Click
         If Not (me_Search Is Nothing) Then
             Dim lo_Notify As New AppFrame.AF_Notify(Me, Me)
-            lo_Notify.Message = AppFrame.AF_Utils.Message.DoPageSetup
+            lo_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_PageSetup
             lo_Notify.Params = ""
             me_Search.Notify(lo_Notify)
             lo_Notify = Nothing
@@ -473,7 +473,7 @@ Public Class PhotoCat
             ' it was.
             If PeldeRex.RegNum.VersionIsOK( _
                 Application.ProductVersion, PC_Main.gt_ReleaseDate, _
-                me_Licence, 2) = PeldeRex.RegNum.RN_VersionMatchErrors.IsOverFixLimit Then
+                me_Licence, 2) = PeldeRex.RegNum.RN_VersionMatchErrors.RN_VME_Version Then
                 PC_Main.gb_IsRegistered = False
                 ls_Msg = "Your licence file does not cover this version of PhotoCat!" & vbCr & vbCr & _
                          "No Image Number > " & CStr(100) & " can be entered."
@@ -492,7 +492,7 @@ Public Class PhotoCat
         End If
 
         '... Are we in some sort of TEST mode?
-        PC_Main.g_RunMode = AppFrame.AF_DAL.DA_RunModes.RT_Normal
+        PC_Main.g_RunMode = AppFrame.AF_DAL.DA_RunModes.DA_RunMode_Production
 
         ' A "/rN" argument sets the run mode, for example "/r2" sets mode 2 if it lies within
         ' RT_Normal..RT_Development. Non-numeric or out-of-range values are ignored, and a later
@@ -503,8 +503,8 @@ Public Class PhotoCat
                 If ls_Arg.Substring(0, 2) = "/r" Then
                     lo_Test = ls_Arg.Substring(2, ls_Arg.Length - 2)
                     If IsNumeric(lo_Test) Then
-                        If (lo_Test >= AppFrame.AF_DAL.DA_RunModes.RT_Normal) AndAlso _
-                            (lo_Test <= AppFrame.AF_DAL.DA_RunModes.RT_Development) Then
+                        If (lo_Test >= AppFrame.AF_DAL.DA_RunModes.DA_RunMode_Production) AndAlso _
+                            (lo_Test <= AppFrame.AF_DAL.DA_RunModes.DA_RunMode_Develop) Then
                             PC_Main.g_RunMode = CInt(lo_Test)
                         End If
                     End If
@@ -609,11 +609,11 @@ Public Class PhotoCat
 
         ' The title shows any run mode other than normal.
         Select Case PC_Main.g_RunMode
-            Case AppFrame.AF_DAL.DA_RunModes.RT_Development
+            Case AppFrame.AF_DAL.DA_RunModes.DA_RunMode_Develop
                 Me.Text = Me.Text & " (DEVELOPMENT)"
-            Case AppFrame.AF_DAL.DA_RunModes.RT_Test
+            Case AppFrame.AF_DAL.DA_RunModes.DA_RunMode_Test
                 Me.Text = Me.Text & " (TEST)"
-            Case AppFrame.AF_DAL.DA_RunModes.RT_Training
+            Case AppFrame.AF_DAL.DA_RunModes.DA_RunMode_Training
                 Me.Text = Me.Text & " (TRAINING)"
         End Select
 
@@ -690,7 +690,7 @@ Public Class PhotoCat
 
             Case "Print Preview"
                 lo_Notify = New AppFrame.AF_Notify(Me, Me)
-                lo_Notify.Message = AppFrame.AF_Utils.Message.OutputResults
+                lo_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_DoCommand
                 lo_Notify.Params = "<Data Command=""PrintPreview"" />"
                 ' The request goes to whichever child is active, through a late-bound Notify, so
                 ' every child form must provide Notify.

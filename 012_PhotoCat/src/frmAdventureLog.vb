@@ -155,10 +155,10 @@ Public Class frmAdventureLog
 
         ' Column order fixes the mci_colIdx constants. The EntryNum column has zero width, so it
         ' holds the key without showing it.
-        dgLBEntries.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.NoEdit_EnsureSelected, "EntryNum", "")
-        dgLBEntries.AddColumn(100, "Title", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.NoEdit_EnsureSelected, "Title", "")
-        dgLBEntries.AddColumn(120, "When", "dd MMM yyyy HH:mm", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.NoEdit_EnsureSelected, "EntryDate", "")
-        dgLBEntries.AddColumn(319, "Notes", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.NoEdit_EnsureSelected, "Notes", "")
+        dgLBEntries.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "EntryNum", "")
+        dgLBEntries.AddColumn(100, "Title", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Title", "")
+        dgLBEntries.AddColumn(120, "When", "dd MMM yyyy HH:mm", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "EntryDate", "")
+        dgLBEntries.AddColumn(319, "Notes", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Notes", "")
 
         _XML_OUT = me_DAL.DataRead(47, "")
         ' Loading the combo sets up the log books. Selecting one runs
@@ -329,7 +329,7 @@ Public Class frmAdventureLog
         ' An EntryNum of -1 means the entry was never saved. The reply row becomes a new grid row,
         ' and p_SetEntry then takes the stored EntryNum from it, so later saves update that entry.
         If mi_LBEEntryNum = -1 Then
-            dgLBEntries.AddItem(l_XML_OUT, DataGrid.DataGrid.DG_ItemStructure.TopLevel, DataGrid.DataGrid.DG_ItemStatus.Unchanged, True)
+            dgLBEntries.AddItem(l_XML_OUT, DataGrid.DataGrid.DG_ItemStructure.DG_IS_XML_Attributes, DataGrid.DataGrid.DG_ItemStatus.DG_IS_NoChange, True)
             dgLBEntries.SelectedIndex = dgLBEntries.Rows - 1
             p_SetEntry()
         Else

@@ -113,7 +113,7 @@ Public Class frmAutoLoadOptions
             End If
         End With
 
-        dgImageFiles.AddColumn(500, "Image File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_EditNone, "IFile", "")
+        dgImageFiles.AddColumn(500, "Image File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "IFile", "")
 
         Me.Show()
         dsImageDir.ShowDS()
@@ -188,7 +188,8 @@ Public Class frmAutoLoadOptions
                         End If
 
                         If s_AddFile Then
-                            dgImageFiles.AddItem(s_File, DataGrid.DataGrid.DG_ItemStructure.DG_ItemRegular, DataGrid.DataGrid.DG_ItemStatus.DG_FLAGCHECKED, True)
+                            dgImageFiles.AddItem(s_File, DataGrid.DataGrid.DG_ItemStructure.DG_IS_TabDelimited, DataGrid.DataGrid.DG_ItemStatus.DG_IS_NoChange, True)
+                            dgImageFiles.Checked(dgImageFiles.Rows - 1) = True
                         End If
                     Next i_Child
                 Next s_ImageType

@@ -196,15 +196,15 @@ Public Class frmCameraData
         ' The column check lets both Load and LoadData call this without adding the columns twice.
         If dgFrames.Cols = 0 Then
             'Add columns for the grids
-            dgFrames.AddColumn(50L, "Frame", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "FrameNum", "")
-            dgFrames.AddColumn(85L, "Shutter Speed", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "SS", "")
-            dgFrames.AddColumn(45L, "fStop", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "fS", "")
-            dgFrames.AddColumn(130L, "Mode", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "Mode", "")
-            dgFrames.AddColumn(100L, "Meter", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "Meter", "")
-            dgFrames.AddColumn(110L, "Flash Sync.", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "FSync", "")
-            dgFrames.AddColumn(76L, "Focal Length", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "FLength", "")
-            dgFrames.AddColumn(80L, "Exposure +/-", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "EC", "")
-            dgFrames.AddColumn(65L, "Flash +/-", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.Add_Edit, "FC", "")
+            dgFrames.AddColumn(50L, "Frame", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "FrameNum", "")
+            dgFrames.AddColumn(85L, "Shutter Speed", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "SS", "")
+            dgFrames.AddColumn(45L, "fStop", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "fS", "")
+            dgFrames.AddColumn(130L, "Mode", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "Mode", "")
+            dgFrames.AddColumn(100L, "Meter", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "Meter", "")
+            dgFrames.AddColumn(110L, "Flash Sync.", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "FSync", "")
+            dgFrames.AddColumn(76L, "Focal Length", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "FLength", "")
+            dgFrames.AddColumn(80L, "Exposure +/-", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "EC", "")
+            dgFrames.AddColumn(65L, "Flash +/-", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_Manual, "FC", "")
         End If
     End Sub
 

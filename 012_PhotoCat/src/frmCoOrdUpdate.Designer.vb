@@ -45,7 +45,7 @@ Partial Class frmCoOrdUpdate
         '
         'llbLon
         '
-        Me.llbLon.Dimension = AstroTBox.AstroTBox.LLTypeEnum.Longitude
+        Me.llbLon.Dimension = AstroTBox.AstroTBox.LLTypeEnum.LL_Longitude
         Me.llbLon.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.llbLon.Location = New System.Drawing.Point(272, 8)
         Me.llbLon.Name = "llbLon"
@@ -54,7 +54,7 @@ Partial Class frmCoOrdUpdate
         '
         'llbLat
         '
-        Me.llbLat.Dimension = AstroTBox.AstroTBox.LLTypeEnum.Latitude
+        Me.llbLat.Dimension = AstroTBox.AstroTBox.LLTypeEnum.LL_Latitude
         Me.llbLat.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.llbLat.Location = New System.Drawing.Point(56, 8)
         Me.llbLat.Name = "llbLat"

@@ -209,7 +209,7 @@ Partial Public Class frmCtgMain
                 lo_Element.AppendChild(lo_DSID)
 
                 me_CustomDatasets.ChildNodes(0).AppendChild(lo_Element)
-                dpCustomData.AddField(DataPanel.DataPanel.DP_FieldTypes.DP_FT_Custom, lsNewCDSID, lfrm_New.InputText, True)
+                dpCustomData.AddField(DataPanel.DataPanel.DP_FieldTypes.DP_FT_DataCombo, lsNewCDSID, lfrm_New.InputText, True)
                 p_CustomDataButtons_Set()
 
                 '---Send out a notification.

@@ -52,19 +52,19 @@ Partial Public Class frmCtgMain
                 ' frame, camera and film ids come from the record node itself.
                 Dim s_SS As String = AppFrame.AF_Utils.GetXMLText(xmlCM.ChildNodes(0).ChildNodes(0), "SS", False, "", "")
                 Dim s_Sqnc As String = frmGeneralDataMaint.CalcShutterSpeedSequence(s_SS)
-                p_LoadNewLookup(s_SS, "Shutter Speed", PC_DAL.PC_ProcessIdentifiers.PC_ssp, PC_DAL.PC_ProcessIdentifiers.PC_ssp_SSp, dcSSpeed, "SSDsc", "SSDsc", _
+                p_LoadNewLookup(s_SS, "Shutter Speed", PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeeds_Insert, PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeeds_List, dcSSpeed, "SSDsc", "SSDsc", _
                                 "<Data><SSDsc>" & s_SS & "</SSDsc><Sqnc>" & s_Sqnc & "</Sqnc></Data>")
                 s_SS = AppFrame.AF_Utils.GetXMLText(xmlCM.ChildNodes(0).ChildNodes(0), "fS", False, "", "")
-                p_LoadNewLookup(s_SS, "fStop", PC_DAL.PC_ProcessIdentifiers.PC_fsp, PC_DAL.PC_ProcessIdentifiers.PC_fsp_FSp, dcfStop, "fSDsc", "fSDsc", _
+                p_LoadNewLookup(s_SS, "fStop", PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_Insert, PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_List, dcfStop, "fSDsc", "fSDsc", _
                                 "<Data><fSDsc>" & s_SS & "</fSDsc></Data>")
                 s_SS = AppFrame.AF_Utils.GetXMLText(xmlCM.ChildNodes(0).ChildNodes(0), "Meter", False, "", "")
-                p_LoadNewLookup(s_SS, "Meter Setting", PC_DAL.PC_ProcessIdentifiers.PC_msp, PC_DAL.PC_ProcessIdentifiers.PC_msp_MSp, dcMeterSettings, "Description", "Description", _
+                p_LoadNewLookup(s_SS, "Meter Setting", PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSettings_Insert, PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSettings_List, dcMeterSettings, "Description", "Description", _
                                 "<Data><Description>" & s_SS & "</Description></Data>")
                 s_SS = AppFrame.AF_Utils.GetXMLText(xmlCM.ChildNodes(0).ChildNodes(0), "Mode", False, "", "")
-                p_LoadNewLookup(s_SS, "Program Mode", PC_DAL.PC_ProcessIdentifiers.PC_pmp, PC_DAL.PC_ProcessIdentifiers.PC_pmp_PMp, dcPMode, "Description", "Description", _
+                p_LoadNewLookup(s_SS, "Program Mode", PC_DAL.PC_ProcessIdentifiers.PC_PI_ProgramModes_Insert, PC_DAL.PC_ProcessIdentifiers.PC_PI_ProgramModes_List, dcPMode, "Description", "Description", _
                                 "<Data><Description>" & s_SS & "</Description></Data>")
                 s_SS = AppFrame.AF_Utils.GetXMLText(xmlCM.ChildNodes(0).ChildNodes(0), "FSync", False, "", "")
-                p_LoadNewLookup(s_SS, "Flash Sync", PC_DAL.PC_ProcessIdentifiers.PC_fsy, PC_DAL.PC_ProcessIdentifiers.PC_fsy_FSy, dcFSync, "Description", "Description", _
+                p_LoadNewLookup(s_SS, "Flash Sync", PC_DAL.PC_ProcessIdentifiers.PC_PI_FlashSync_Insert, PC_DAL.PC_ProcessIdentifiers.PC_PI_FlashSync_List, dcFSync, "Description", "Description", _
                                 "<Data><Description>" & s_SS & "</Description></Data>")
                 txtEComp.Text = AppFrame.AF_Utils.GetXMLText(xmlCM.ChildNodes(0).ChildNodes(0), "EC", False, "", "")
                 txtFComp.Text = AppFrame.AF_Utils.GetXMLText(xmlCM.ChildNodes(0).ChildNodes(0), "FC", False, "", "")
@@ -136,7 +136,7 @@ Partial Public Class frmCtgMain
             If n_ASA <> dcASA.ItemData("FSpeedID", -1) Then
                 dcASA.ScrollTo("FSpeedID", n_ASA)
                 _RqNotify = New AppFrame.AF_Notify(Me, Me)
-                _RqNotify.Message = AppFrame.AF_Notifications.Idle
+                _RqNotify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
                 _RqNotify.Params = "<Data Interval=""2"" Text=""Film Speed has changed."" Beep=""Y"" />"
                 Me.Controller.Notify(_RqNotify)
                 _RqNotify = Nothing
@@ -147,7 +147,7 @@ Partial Public Class frmCtgMain
     Private Sub diThumbnail_RefreshEnded(ByVal sender As DataImage.DataImage, ByVal e As DataImage.DataImage.RefreshEventArgs) Handles diThumbnail.RefreshEnded
         Dim _Notify As New AppFrame.AF_Notify(Me, Me)
 
-        _Notify.Message = AppFrame.AF_Notifications.Idle
+        _Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
         ' The status text is cleared even when the refresh was cancelled. The image facts are only
         ' filled in when it was not.
         _Notify.Params = "<Data Interval=""0"" Text="""" />"
@@ -174,7 +174,7 @@ Partial Public Class frmCtgMain
         Dim _Msg As String
         Dim _Notify As New AppFrame.AF_Notify(Me, Me)
 
-        _Notify.Message = AppFrame.AF_Notifications.Idle
+        _Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
         ' An auto-load message, when set, replaces the default refresh text.
         If ms_AutoLoadMessage = "" Then
             _Msg = "Refreshing image: " & txtINum.Text & " ..."
@@ -213,11 +213,11 @@ Partial Public Class frmCtgMain
         ' Set the status line
         '---------------------
         _RqNotify = New AppFrame.AF_Notify(Me, Me)
-        _RqNotify.Message = AppFrame.AF_Notifications.SetStatusLine
+        _RqNotify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_FormActivated
         Me.Controller.Notify(_RqNotify)
         ' The same notify object is reused, so Params is reset before the second request, and the
         ' logbook extract comes back in pObject.
-        _RqNotify.Message = AppFrame.AF_Notifications.GetLogbookExtract
+        _RqNotify.Message = PC_Main.PC_NotifyMessages.PC_NM_LBE_Current
         _RqNotify.Params = ""
         Me.Controller.Notify(_RqNotify)
         me_xmlLBE = DirectCast(_RqNotify.pObject, Xml.XmlDocument)
@@ -282,29 +282,29 @@ Partial Public Class frmCtgMain
             ' Set up all the first table lookups from ProcessCodes
             '------------------------------------------------------
             .ClearForm(Me.Controls)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_cmr, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Cameras_List, Nothing)
             dcCameras.LoadFromXML(_Data, "MfrDsc,~ ,CmrTypeDsc,~ ,SerialNo", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_flm, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Film_List, Nothing)
             dcFilm.LoadFromXML(_Data, "MfrDsc,~ ,FilmDsc", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_fsp_Lookup, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_List, Nothing)
             dcfStop.LoadFromXML(_Data, "fSDsc", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_lnr_Lookup, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Lens_List, Nothing)
             ' btnSelectData_Click reads FocalLengthMin, FocalLengthMax and LensID from these
             ' items, so this lookup must supply them.
             dcLens.LoadFromXML(_Data, "MfrDsc,~ ,FocalLength,~mm  f,fSMin,~-,fSMax,~ ,SerialNo", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_ssp_Lookup, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeeds_List, Nothing)
             dcSSpeed.LoadFromXML(_Data, "SSDsc", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_stb, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobes_List, Nothing)
             dcStrobes.LoadFromXML(_Data, "MfrDsc,~ ,StrobeTypeDsc,~ ,SerialNo", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.CR_ctr_Lookup, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Creators_List, Nothing)
             dcCreators.LoadFromXML(_Data, "Name", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_msp_Lookup, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSettings_List, Nothing)
             dcMeterSettings.LoadFromXML(_Data, "Description", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_pmp_Lookup, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_ProgramModes_List, Nothing)
             dcPMode.LoadFromXML(_Data, "Description", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_fsy_Lookup, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FlashSync_List, Nothing)
             dcFSync.LoadFromXML(_Data, "Description", False)
-            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_fsd_Lookup, Nothing)
+            _Data = .DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_List, Nothing)
             dcASA.LoadFromXML(_Data, "Description", False)
             ' The locations tree is sized to fill its tab page before its data is loaded.
             dtLocations.Size = New System.Drawing.Size(tpLocations.ClientRectangle.Width, tpLocations.ClientRectangle.Height)
@@ -319,7 +319,7 @@ Partial Public Class frmCtgMain
         ' Set the default form size.
         '----------------------------
         _RqNotify = New AppFrame.AF_Notify(Me, Me)
-        _RqNotify.Message = AppFrame.AF_Notifications.SetFormSize
+        _RqNotify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_GetWindowSize
         Me.Controller.Notify(_RqNotify)
         Me.Size = CType(_RqNotify.pObject, System.Drawing.Size)
         dwKeywords.DBParams = me_DAL.DBParams
@@ -343,7 +343,7 @@ Partial Public Class frmCtgMain
         '--------------------------------------------------------------------
         ' In non-commercial mode, hide the select data button.
         '--------------------------------------------------------------------
-        btnSelectData.Visible = (PC_Main.g_RunMode = AppFrame.AF_DAL.DA_RunModes.AF_LT_Commercial)
+        btnSelectData.Visible = PC_Main.gb_IsCommercial
         '--------------------------------------------------------
         ' Check whether the Custom Data sheet is to be displayed
         '--------------------------------------------------------
@@ -364,7 +364,7 @@ Partial Public Class frmCtgMain
         If _ShowCD = "no" Then
             tcMain.TabPages.Remove(me_tpCustomData)
         Else
-            _Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_cdc, Nothing)
+            _Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSets_List, Nothing)
             me_CustomDatasets.LoadXml(_Data)
             AppFrame.AF_Utils.SetXMLAttribute(me_CustomDatasets.ChildNodes(0), "DSType", 1)
             PC_Main.CustomData_LoadFields(me_CustomDatasets, dpCustomData, me_DAL, True)

@@ -386,8 +386,8 @@ Partial Public Class frmCtgMain
                 ' that point are always shown.
                 If e_LoadErrors.ChildNodes(0).ChildNodes.Count > 0 Then
                     Dim f_LoadErrors As New frmDataList
-                    ' Set on the root before LoadData so the list is loaded with no dataset type.
-                    AF_Utils.SetXMLAttribute(e_LoadErrors.ChildNodes(0), "DSType", PC_DataListXMLDSTypes.PC_DLDS_NONE)
+                    ' Set on the root before LoadData so the list is loaded as auto-load errors.
+                    AF_Utils.SetXMLAttribute(e_LoadErrors.ChildNodes(0), "DSType", frmDataList.DataSelectors.DS_AutoLoadErrors)
                     f_LoadErrors.LoadData(e_LoadErrors, True)
 
                     a_Notify.Params = "<Data Interval=""2"" Text=""Some images did not load correctly."" Beep=""Y"" />"

@@ -58,11 +58,11 @@ Partial Public Class frmCtgMain
                 ' LoadXml below then fails.
                 Select Case i_Offset
                     Case -1
-                        s_OutputXML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PI_FormDataPrevious, s_InputXML)
+                        s_OutputXML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Image_Previous, s_InputXML)
                     Case 0
-                        s_OutputXML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PI_FormDataGet, s_InputXML)
+                        s_OutputXML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Image_Read, s_InputXML)
                     Case 1
-                        s_OutputXML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PI_FormDataNext, s_InputXML)
+                        s_OutputXML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Image_Next, s_InputXML)
                 End Select
 
                 o_XML = New XmlDocument
@@ -205,7 +205,7 @@ Partial Public Class frmCtgMain
                             Dim o_XML_Frame As XmlDocument
 
                             s_FRollID = AF_Utils.GetXMLText(x_FD, "FRollID", True, "", "")
-                            s_XML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PI_FilmProcess, "<Data FRollID=""" & s_FRollID & """ />")
+                            s_XML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmRoll_Read_ByID, "<Data FRollID=""" & s_FRollID & """ />")
 
                             o_XML_Frame = New XmlDocument
                             o_XML_Frame.LoadXml(s_XML)
@@ -343,7 +343,7 @@ Partial Public Class frmCtgMain
         Dim s_Params As String
 
         s_Params = "<Data ImageNum=""" & s_ImageNum & """ TreeID=""" & s_TreeID & """ />"
-        s_Data = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PI_TreeSelectedItemsGet, s_Params)
+        s_Data = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageMVCD_Read, s_Params)
         e_MVCD.LoadSelected(s_Data)
     End Sub
 
@@ -555,7 +555,7 @@ Partial Public Class frmCtgMain
                 ' New images are inserted and take the number assigned in the reply. Existing ones
                 ' are updated under their current number.
                 If Me.mb_IsNew Then
-                    Me.me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PI_FormDataInsert, o_XML.InnerXml, s_Params, Nothing)
+                    Me.me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Image_Insert, o_XML.InnerXml, s_Params, Nothing)
 
                     o_XMLHold = New XmlDocument
                     o_XMLHold.LoadXml(s_Params)
@@ -573,7 +573,7 @@ Partial Public Class frmCtgMain
                         Me.txtINum.Text = CType(Me.mi_ImageNum, String)
                     End If
                 Else
-                    Me.me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PI_FormDataUpdate, o_XML.InnerXml, s_Params, Nothing)
+                    Me.me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Image_Update, o_XML.InnerXml, s_Params, Nothing)
                 End If
             Catch ex As Exception
                 MessageBox.Show(ex.Message)

@@ -49,8 +49,8 @@ Public Class frmDataList
                Case DataSelectors.DS_CustomData
                    ' The zero-width column keeps the ID in each row's XML, so SelectedData
                    ' carries it without showing it.
-                   dgData.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "CDSID", "")
-                   dgData.AddColumn(251, "Data Set", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "Label", "")
+                   dgData.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "CDSID", "")
+                   dgData.AddColumn(251, "Data Set", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Label", "")
 
                    Me.Text = "Select A Data Set"
                    dgData.Size = New Size(272, Me.dgData.Height)
@@ -58,26 +58,26 @@ Public Class frmDataList
                    ' The form is kept 24 wider than the grid, as in 272 to 296 and 706 to 730.
                    Me.Size = New Size(296, Me.Height)
                Case DataSelectors.DS_Portfolios
-                   dgData.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "PFID", "")
-                   dgData.AddColumn(251, "Portfolio", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "PFDsc", "")
+                   dgData.AddColumn(0, "", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "PFID", "")
+                   dgData.AddColumn(251, "Portfolio", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "PFDsc", "")
 
                    Me.Text = "Select A Portfolio"
                    dgData.Size = New Size(272, Me.dgData.Height)
 
                    Me.Size = New Size(296, Me.Height)
                Case DataSelectors.DS_AutoLoadErrors
-                   dgData.AddColumn(85, "Image Number", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "ImageNum", "")
-                   dgData.AddColumn(350, "Image File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "ImageFile", "")
-                   dgData.AddColumn(250, "Error", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "Error", "")
+                   dgData.AddColumn(85, "Image Number", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "ImageNum", "")
+                   dgData.AddColumn(350, "Image File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "ImageFile", "")
+                   dgData.AddColumn(250, "Error", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Error", "")
 
                    Me.Text = "Auto-load Errors"
                    dgData.Size = New Size(706, Me.dgData.Height)
 
                    Me.Size = New Size(730, Me.Height)
                Case DataSelectors.DS_ExportErrors
-                   dgData.AddColumn(85, "Image Number", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "ImageNum", "")
-                   dgData.AddColumn(350, "Source File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "ImageFile", "")
-                   dgData.AddColumn(250, "Error", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.EO_ReadOnly, "Error", "")
+                   dgData.AddColumn(85, "Image Number", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "ImageNum", "")
+                   dgData.AddColumn(350, "Source File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "ImageFile", "")
+                   dgData.AddColumn(250, "Error", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Error", "")
 
                    Me.Text = "Export Errors"
                    dgData.Size = New Size(706, Me.dgData.Height)

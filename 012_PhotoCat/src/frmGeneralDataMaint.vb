@@ -87,7 +87,7 @@ Public Class frmGeneralDataMaint
     ''' </summary>
     Private Const mcs_Format_LensType As String = "FocalLength,~mm f,fSMin,~-,fSMax"
 
-    Private WithEvents me_DAL As New PC_DAL("Software\Lumenvale\PhotoCat")
+    Private WithEvents me_DAL As New PC_DAL("Software\Conquest\PhotoCat")
 
     Private mi_GDMType As GeneralDataMaintenanceTypes
 
@@ -264,16 +264,16 @@ Public Class frmGeneralDataMaint
         ' with drop down entries.
 
         ' Setup the columns.
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "CmrID", "") ' 0
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "") ' 1
-        dgGeneralData.AddColumn(120, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "MfrDsc", "") ' 2
-        dgGeneralData.AddColumn(0, "CmrTypeID", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "CmrTypeID", "") ' 3
-        dgGeneralData.AddColumn(100, "Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "CmrTypeDsc", "") ' 4
-        dgGeneralData.AddColumn(100, "Serial Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "SerialNo", "") ' 5
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CmrID", "") ' 0
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "") ' 1
+        dgGeneralData.AddColumn(120, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "MfrDsc", "") ' 2
+        dgGeneralData.AddColumn(0, "CmrTypeID", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CmrTypeID", "") ' 3
+        dgGeneralData.AddColumn(100, "Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "CmrTypeDsc", "") ' 4
+        dgGeneralData.AddColumn(100, "Serial Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "SerialNo", "") ' 5
 
         ' Load the data.
         Dim s_Data As String
-        s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Camera_List, "")
+        s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Cameras_List, "")
         dgGeneralData.LoadXML(s_Data, "", True, False)
 
         ' Set a column to have a drop down list.
@@ -304,10 +304,10 @@ Public Class frmGeneralDataMaint
         ' column.
         If mi_ID = -1 Then
             ' Setup the columns.
-            dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "CmrTypeID", "") ' 0
-            dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "") ' 1
-            dgGeneralData.AddColumn(114, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "MfrDsc", "") ' 2
-            dgGeneralData.AddColumn(113, "Camera Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "CmrTypeDsc", "") ' 3
+            dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CmrTypeID", "") ' 0
+            dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "") ' 1
+            dgGeneralData.AddColumn(114, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "MfrDsc", "") ' 2
+            dgGeneralData.AddColumn(113, "Camera Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "CmrTypeDsc", "") ' 3
 
             ' Load the data.
             s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CmrTypes_List, "")
@@ -320,9 +320,9 @@ Public Class frmGeneralDataMaint
             dgGeneralData.LoadDropDown(2, "MfrID", "MfrDsc", s_Data, False, True)
         Else
             ' Setup the columns.
-            dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "CmrTypeID", "") ' 0
-            dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "") ' 1
-            dgGeneralData.AddColumn(227, "Camera Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "CmrTypeDsc", "") ' 2
+            dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CmrTypeID", "") ' 0
+            dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "") ' 1
+            dgGeneralData.AddColumn(227, "Camera Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "CmrTypeDsc", "") ' 2
 
             ' Load the data.
             s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CmrTypes_ForMfr_List, "<Data MfrID=""" & CStr(mi_ID) & """ />")
@@ -341,9 +341,9 @@ Public Class frmGeneralDataMaint
 
         Dim xmlSubset As XmlDocument    ' where the xml used to populate the grid and control the form Name etc...
 
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "CDID", "") ' 0
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "CDSID", "") ' 1
-        dgGeneralData.AddColumn(227, "Data Value", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "DataValue", "") ' 2
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CDID", "") ' 0
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CDSID", "") ' 1
+        dgGeneralData.AddColumn(227, "Data Value", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "DataValue", "") ' 2
 
         ' Setup the form size.
         dgGeneralData.Size = New System.Drawing.Size(248, dgGeneralData.Height)
@@ -356,19 +356,19 @@ Public Class frmGeneralDataMaint
         mi_ID = AF_Utils.GetXMLText(xmlSubset.ChildNodes(0), "CDSID", True, "", "")
 
         Dim s_Data As String
-        s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_CustomData_List, s_Params)
+        s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_List, s_Params)
         dgGeneralData.LoadXML(s_Data, "", True, False)
     End Sub
 
     Private Sub p_Setup_Films()
         Dim s_Data As String
 
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "FilmID", "") ' 0
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "") ' 1
-        dgGeneralData.AddColumn(114, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "MfrDsc", "") ' 2
-        dgGeneralData.AddColumn(113, "Film", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "FilmDsc", "") ' 3
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "FSpeedID", "") ' 4
-        dgGeneralData.AddColumn(80, "Speed", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "FSpeed", "FSpeedID") ' 5
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "FilmID", "") ' 0
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "") ' 1
+        dgGeneralData.AddColumn(114, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "MfrDsc", "") ' 2
+        dgGeneralData.AddColumn(113, "Film", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "FilmDsc", "") ' 3
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "FSpeedID", "") ' 4
+        dgGeneralData.AddColumn(80, "Speed", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "FSpeed", "FSpeedID") ' 5
         s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Film_List, "")
         dgGeneralData.LoadXML(s_Data, "", True, False)
 
@@ -392,13 +392,13 @@ Public Class frmGeneralDataMaint
         ' with drop down entries.
 
         ' Setup the columns.
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "LensID", "")
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "")
-        dgGeneralData.AddColumn(120, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "MfrDsc", "")
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "LensTypeID", "")
-        dgGeneralData.AddColumn(150, "Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, _
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "LensID", "")
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "")
+        dgGeneralData.AddColumn(120, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "MfrDsc", "")
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "LensTypeID", "")
+        dgGeneralData.AddColumn(150, "Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, _
                 mcs_Format_LensType, "")
-        dgGeneralData.AddColumn(100, "Serial Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "SerialNo", "")
+        dgGeneralData.AddColumn(100, "Serial Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "SerialNo", "")
 
         ' Load the data.
         Dim s_Data As String
@@ -428,14 +428,14 @@ Public Class frmGeneralDataMaint
         mi_ID = AF_Utils.GetXMLText(xmlSubset.ChildNodes(0), "MfrID", True, "", "")
 
         ' Setup the columns.
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "LensTypeID", "") ' 0
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "") ' 1
-        dgGeneralData.AddColumn(110, "Focal Length Min.", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "FocalLengthMin", "") ' 2
-        dgGeneralData.AddColumn(110, "Focal Length Max.", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "FocalLengthMax", "") ' 3
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "fSIDMin", "") ' 4
-        dgGeneralData.AddColumn(65, "f-Stop Min.", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "fSMin", "fSIDMin") ' 5
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "fSIDMax", "") ' 6
-        dgGeneralData.AddColumn(65, "f-Stop Max.", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "fSMax", "fSIDMax") ' 7
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "LensTypeID", "") ' 0
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "") ' 1
+        dgGeneralData.AddColumn(110, "Focal Length Min.", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "FocalLengthMin", "") ' 2
+        dgGeneralData.AddColumn(110, "Focal Length Max.", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "FocalLengthMax", "") ' 3
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "fSIDMin", "") ' 4
+        dgGeneralData.AddColumn(65, "f-Stop Min.", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "fSMin", "fSIDMin") ' 5
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "fSIDMax", "") ' 6
+        dgGeneralData.AddColumn(65, "f-Stop Max.", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "fSMax", "fSIDMax") ' 7
 
         ' Load the data.
         Dim s_Data As String
@@ -458,12 +458,12 @@ Public Class frmGeneralDataMaint
     Private Sub p_Setup_SSpeeds()
         Dim s_Data As String
 
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "SSID", "") ' 0
-        dgGeneralData.AddColumn(227, "Shutter Speed", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "SSDsc", "") ' 1
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "Sqnc", "") ' 2
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "SSID", "") ' 0
+        dgGeneralData.AddColumn(227, "Shutter Speed", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "SSDsc", "") ' 1
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "Sqnc", "") ' 2
 
         ' Load the data.
-        s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeed_List, "")
+        s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeeds_List, "")
         dgGeneralData.LoadXML(s_Data, "", True, False)
 
         ' Setup the form size.
@@ -478,16 +478,16 @@ Public Class frmGeneralDataMaint
         ' with drop down entries.
 
         ' Setup the columns.
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "StrobeID", "")
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "")
-        dgGeneralData.AddColumn(120, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "MfrDsc", "")
-        dgGeneralData.AddColumn(0, "StrobeTypeID", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "StrobeTypeID", "")
-        dgGeneralData.AddColumn(100, "Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_NONEdit, "StrobeTypeDsc", "")
-        dgGeneralData.AddColumn(100, "Serial Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "SerialNo", "")
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "StrobeID", "")
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "")
+        dgGeneralData.AddColumn(120, "Manufacturer", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "MfrDsc", "")
+        dgGeneralData.AddColumn(0, "StrobeTypeID", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "StrobeTypeID", "")
+        dgGeneralData.AddColumn(100, "Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_DropDown, "StrobeTypeDsc", "")
+        dgGeneralData.AddColumn(100, "Serial Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "SerialNo", "")
 
         ' Load the data.
         Dim s_Data As String
-        s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobe_List, "")
+        s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobes_List, "")
         dgGeneralData.LoadXML(s_Data, "", True, False)
 
         ' Set a column to have a drop down list.
@@ -511,9 +511,9 @@ Public Class frmGeneralDataMaint
         mi_ID = AF_Utils.GetXMLText(xmlSubset.ChildNodes(0), "MfrID", True, "", "")
 
         ' Setup the columns.
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "StrobeTypeID", "")
-        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "")
-        dgGeneralData.AddColumn(227, "Strobe Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_PartialEditB, "StrobeTypeDsc", "")
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "StrobeTypeID", "")
+        dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "")
+        dgGeneralData.AddColumn(227, "Strobe Type", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_Manual, "StrobeTypeDsc", "")
 
         ' Load the data.
         Dim s_Data As String
@@ -612,7 +612,7 @@ Public Class frmGeneralDataMaint
             End Select
 
             ' Add the new item to the grid.
-            dgGeneralData.AddItem(s_BlankRow, DG_ItemStructure.DG_ISTR_Attributes, DG_ItemStatus.DG_ISTAT_New, False)
+            dgGeneralData.AddItem(s_BlankRow, DG_ItemStructure.DG_IS_XML_Attributes, DG_ItemStatus.DG_IS_New, False)
             dgGeneralData.EnsureVisible(dgGeneralData.Rows - 1)
         End If
 
@@ -634,7 +634,7 @@ Public Class frmGeneralDataMaint
         xmlData = dgGeneralData.GetXML(-1, False, "Data")
         i_DataRow = 0
         ' i_DataRow advances once per XML child, so it names the matching grid row only while
-        ' GetXML returns every grid row, deleted ones included, in grid order. GridRowIsForNew
+        ' GetXML returns every grid row in grid order. GridRowIsForNew
         ' reads the grid, not the XML.
         For Each xmlCurr In xmlData.ChildNodes(0).ChildNodes
             ' Determine how the record is to be updated.
@@ -643,113 +643,113 @@ Public Class frmGeneralDataMaint
 
                 Case GeneralDataMaintenanceTypes.GDM_Cameras
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Camera_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Cameras_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             ' A new row that still holds a placeholder in any cell is skipped
                             ' rather than saved, so a half-filled row is dropped when OK is
                             ' pressed. The same test guards every Add below.
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Camera_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Cameras_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_CameraTypes
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CmrTypes_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CmrTypes_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
 
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CmrTypes_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CmrTypes_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_CustomData
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_CustomData_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_CustomData_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_Film
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Film_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Film_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Film_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Film_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_FilmSpeeds
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_fStops
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_FSync
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FSync_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FlashSync_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FSync_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FlashSync_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_ImageCreators
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Creator_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Creators_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Creator_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Creators_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_Lenses
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Lens_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Lens_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Lens_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Lens_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
 
                     End Select
@@ -782,13 +782,13 @@ Public Class frmGeneralDataMaint
                         xmlNode.InnerText = s_High
 
                         Select Case DGStatus
-                            Case DG_ItemStatus.DG_ISTAT_Deleted
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LensTypes_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                            Case DG_ItemStatus.DG_ISTAT_New
+                            Case DG_ItemStatus.DG_IS_IsModified
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LensTypes_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                            Case DG_ItemStatus.DG_IS_New
                                 If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                     ' Skip blank vlues more or less.
                                 Else
-                                    me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LensTypes_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                    me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LensTypes_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                                 End If
                         End Select
 
@@ -796,74 +796,74 @@ Public Class frmGeneralDataMaint
 
                 Case GeneralDataMaintenanceTypes.GDM_Manufacturers
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Mfr_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Mfr_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Mfr_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Mfr_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_MeterSettings
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSetting_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSettings_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSetting_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSettings_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
 
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_ProgrmMode
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PMode_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_ProgramModes_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PMode_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_ProgramModes_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_SSpeeds
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeed_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeeds_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeed_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeeds_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_Strobes
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobe_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobes_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobe_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobes_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
                 Case GeneralDataMaintenanceTypes.GDM_StrobeTypes
                     Select Case DGStatus
-                        Case DG_ItemStatus.DG_ISTAT_Deleted
-                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_STypes_Del, xmlCurr.OuterXml, s_Msg, Nothing)
-                        Case DG_ItemStatus.DG_ISTAT_New
+                        Case DG_ItemStatus.DG_IS_IsModified
+                            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_STypes_Update, xmlCurr.OuterXml, s_Msg, Nothing)
+                        Case DG_ItemStatus.DG_IS_New
                             If GridRowIsForNew(dgGeneralData, i_DataRow) Then
                                 ' Skip blank vlues more or less.
                             Else
-                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_STypes_Add, xmlCurr.OuterXml, s_Msg, Nothing)
+                                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_STypes_Insert, xmlCurr.OuterXml, s_Msg, Nothing)
                             End If
                     End Select
 
@@ -1065,9 +1065,9 @@ Public Class frmGeneralDataMaint
                 p_Setup_Films()
 
             Case GeneralDataMaintenanceTypes.GDM_FilmSpeeds
-                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "FSpeedID", "") ' 0
+                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "FSpeedID", "") ' 0
                 dgGeneralData.AddColumn(227, "Film Speed (iso/asa)", "", HorizontalAlignment.Left, _
-                                        DG_ColEditOptions.DG_EOPT_PartialEditB, "Description", "") ' 1
+                                        DG_ColEditOptions.DG_CE_Manual, "Description", "") ' 1
                 s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_List, "")
                 dgGeneralData.LoadXML(s_Data, "", True, False)
                 dgGeneralData.Size = New System.Drawing.Size(248, dgGeneralData.Height)
@@ -1075,9 +1075,9 @@ Public Class frmGeneralDataMaint
                 Me.Text = "Film Speed Maintenance"
 
             Case GeneralDataMaintenanceTypes.GDM_fStops
-                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "fSID", "") ' 0
+                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "fSID", "") ' 0
                 dgGeneralData.AddColumn(227, "fStop", "", HorizontalAlignment.Left, _
-                                        DG_ColEditOptions.DG_EOPT_PartialEditB, "fSDsc", "") ' 1
+                                        DG_ColEditOptions.DG_CE_Manual, "fSDsc", "") ' 1
                 s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_List, "")
                 dgGeneralData.LoadXML(s_Data, "", True, False)
                 dgGeneralData.Size = New System.Drawing.Size(248, dgGeneralData.Height)
@@ -1085,20 +1085,20 @@ Public Class frmGeneralDataMaint
                 Me.Text = "f-Stop Maintenance"
 
             Case GeneralDataMaintenanceTypes.GDM_FSync
-                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "FSyncID", "") ' 0
+                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "FSyncID", "") ' 0
                 dgGeneralData.AddColumn(227, "Flash Sync.", "", HorizontalAlignment.Left, _
-                                        DG_ColEditOptions.DG_EOPT_PartialEditB, "Description", "") ' 1
-                s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FSync_List, "")
+                                        DG_ColEditOptions.DG_CE_Manual, "Description", "") ' 1
+                s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FlashSync_List, "")
                 dgGeneralData.LoadXML(s_Data, "", True, False)
                 dgGeneralData.Size = New System.Drawing.Size(248, dgGeneralData.Height)
                 Me.Size = New Drawing.Size(272, mci_FormHeight)
                 Me.Text = "Flash Sync. Maintenance"
 
             Case GeneralDataMaintenanceTypes.GDM_ImageCreators
-                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "CreatorID", "") ' 0
+                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CreatorID", "") ' 0
                 dgGeneralData.AddColumn(227, "Image Creator", "", HorizontalAlignment.Left, _
-                                        DG_ColEditOptions.DG_EOPT_PartialEditB, "Name", "") ' 1
-                s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Creator_List, "")
+                                        DG_ColEditOptions.DG_CE_Manual, "Name", "") ' 1
+                s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Creators_List, "")
                 dgGeneralData.LoadXML(s_Data, "", True, False)
                 dgGeneralData.Size = New System.Drawing.Size(248, dgGeneralData.Height)
                 Me.Size = New Drawing.Size(272, mci_FormHeight)
@@ -1108,9 +1108,9 @@ Public Class frmGeneralDataMaint
                 p_Setup_Lenses()
 
             Case GeneralDataMaintenanceTypes.GDM_Manufacturers
-                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MfrID", "") ' 0
+                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrID", "") ' 0
                 dgGeneralData.AddColumn(227, "Manufacturer Description", "", HorizontalAlignment.Left, _
-                                        DG_ColEditOptions.DG_EOPT_PartialEditB, "MfrDsc", "") ' 1
+                                        DG_ColEditOptions.DG_CE_Manual, "MfrDsc", "") ' 1
                 s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Mfr_List, "")
                 dgGeneralData.LoadXML(s_Data, "", True, False)
                 dgGeneralData.Size = New System.Drawing.Size(248, dgGeneralData.Height)
@@ -1118,20 +1118,20 @@ Public Class frmGeneralDataMaint
                 Me.Text = "Manufacturer Maintenance"
 
             Case GeneralDataMaintenanceTypes.GDM_MeterSettings
-                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "MeterID", "") ' 0
+                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MeterID", "") ' 0
                 dgGeneralData.AddColumn(227, "Meter Setting", "", HorizontalAlignment.Left, _
-                                        DG_ColEditOptions.DG_EOPT_PartialEditB, "Description", "") ' 1
-                s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSetting_List, "")
+                                        DG_ColEditOptions.DG_CE_Manual, "Description", "") ' 1
+                s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_MeterSettings_List, "")
                 dgGeneralData.LoadXML(s_Data, "", True, False)
                 dgGeneralData.Size = New System.Drawing.Size(248, dgGeneralData.Height)
                 Me.Size = New Drawing.Size(272, mci_FormHeight)
                 Me.Text = "Meter Setting Maintenance"
 
             Case GeneralDataMaintenanceTypes.GDM_ProgrmMode
-                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_EOPT_None, "PModeID", "") ' 0
+                dgGeneralData.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "PModeID", "") ' 0
                 dgGeneralData.AddColumn(227, "Program Mode", "", HorizontalAlignment.Left, _
-                                        DG_ColEditOptions.DG_EOPT_PartialEditB, "Description", "") ' 1
-                s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_PMode_List, "")
+                                        DG_ColEditOptions.DG_CE_Manual, "Description", "") ' 1
+                s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_ProgramModes_List, "")
                 dgGeneralData.LoadXML(s_Data, "", True, False)
                 dgGeneralData.Size = New System.Drawing.Size(248, dgGeneralData.Height)
                 Me.Size = New Drawing.Size(272, mci_FormHeight)

@@ -41,7 +41,7 @@ Public Class frmHelpCards
 
         ' notify main form about option changes
         Dim NewNotify As AF_Notify = New AF_Notify(Me, Me)
-        NewNotify.Message = AF_Notify.NotifyTypes.USER_NOTIFY
+        NewNotify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_OptionChange
         ' Sends the same "yes"/"no" text written to the registry, e.g. <Data Option="SHAS"
         ' Value="no" />.
         NewNotify.Params = "<Data Option=""SHAS"" Value=""" & lv_SHAS & """ />"

@@ -492,7 +492,7 @@ Partial Public Class frmPTBox
         Me.llbLon.Degrees = 0
         Me.llbLon.DegreesDec = 0.0R
         Me.llbLon.DegreesDec_R = 0.0R
-        Me.llbLon.Dimension = AstroTBox.AstroTBox.LLTypeEnum.LONGITUDE
+        Me.llbLon.Dimension = AstroTBox.AstroTBox.LLTypeEnum.LL_Longitude
         Me.llbLon.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.llbLon.Location = New System.Drawing.Point(608, 8)
         Me.llbLon.Minutes = 0
@@ -508,7 +508,7 @@ Partial Public Class frmPTBox
         Me.llbLat.Degrees = 0
         Me.llbLat.DegreesDec = 0.0R
         Me.llbLat.DegreesDec_R = 0.0R
-        Me.llbLat.Dimension = AstroTBox.AstroTBox.LLTypeEnum.LATITUDE
+        Me.llbLat.Dimension = AstroTBox.AstroTBox.LLTypeEnum.LL_Latitude
         Me.llbLat.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.llbLat.Location = New System.Drawing.Point(400, 8)
         Me.llbLat.Minutes = 0

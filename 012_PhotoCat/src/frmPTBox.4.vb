@@ -584,7 +584,7 @@ Partial Public Class frmPTBox
     Private Sub p_Recall_FDs()
 
 
-        Dim e_REGDir As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\ExampleSoft\PhotoCat\PTB")
+        Dim e_REGDir As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\PTB")
         Dim s_Val As String
 
         s_Val = CType(e_REGDir.GetValue("FocusDistances", ""), String)
@@ -625,7 +625,7 @@ Partial Public Class frmPTBox
     ''' </summary>
     Private Sub p_Recall_fStops()
 
-        Dim e_REGDir As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\ExampleSoft\PhotoCat\PTB")
+        Dim e_REGDir As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\PTB")
         Dim s_Val As String
 
         s_Val = CType(e_REGDir.GetValue("fStops", ""), String)
@@ -679,7 +679,7 @@ Partial Public Class frmPTBox
         Next
 
         Dim e_REGDir As Microsoft.Win32.RegistryKey
-        e_REGDir = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\ExampleSoft\PhotoCat\PTB")
+        e_REGDir = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\PTB")
         e_REGDir.SetValue("FocusDistances", s_Val)
         e_REGDir = Nothing
 
@@ -704,7 +704,7 @@ Partial Public Class frmPTBox
         Next
 
         Dim e_REGDir As Microsoft.Win32.RegistryKey
-        e_REGDir = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\ExampleSoft\PhotoCat\PTB")
+        e_REGDir = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\PTB")
         e_REGDir.SetValue("fStops", s_Val)
         e_REGDir = Nothing
 

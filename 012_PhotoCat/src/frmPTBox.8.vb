@@ -450,7 +450,7 @@ Partial Public Class frmPTBox
 			If IsDate(sender.text) = False Then
 				Dim WithEv_Message As AF_Notify
 				WithEv_Message = New AF_Notify(Me, Me)
-				WithEv_Message.Message = NotifyType.InputError
+				WithEv_Message.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
 				WithEv_Message.Params = "<Data Text=""" & "Invalid date" & """ Interval=""2"" Beep=""Y"" />"
 				Controller.Notify(WithEv_Message)
 				WithEv_Message = Nothing

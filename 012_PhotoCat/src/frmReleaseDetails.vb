@@ -94,7 +94,7 @@ Public Class frmReleaseDetails
                 ' The returned number replaces -1 in the sent XML so the new grid row carries the
                 ' saved copy number.
                 xmlDoc.ChildNodes(0).SelectSingleNode("CopyNum").InnerText = CStr(mi_CopyNum)
-                dgReleaseDetails.AddItem(xmlDoc.ChildNodes(0).OuterXml, DataGrid.DataGrid.DG_ItemStructure.XMLNode, DataGrid.DataGrid.DG_ItemStatus.Normal, True)
+                dgReleaseDetails.AddItem(xmlDoc.ChildNodes(0).OuterXml, DataGrid.DataGrid.DG_ItemStructure.DG_IS_XML_Nodes, DataGrid.DataGrid.DG_ItemStatus.DG_IS_NoChange, True)
                 ' Select the appended last row before p_SetEntry so the fields show the saved
                 ' entry.
                 dgReleaseDetails.SelectedIndex = dgReleaseDetails.Rows - 1
@@ -128,8 +128,8 @@ Public Class frmReleaseDetails
         ' Columns are added only once, so calling LoadDetails again does not duplicate them.
         If dgReleaseDetails.Cols = 0 Then
             'Set linkages
-            dgReleaseDetails.AddColumn(60, "Copy #", "", System.Windows.Forms.HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.NoEdit, "CopyNum", "")
-            dgReleaseDetails.AddColumn(600, "Notes", "", System.Windows.Forms.HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.NoEdit, "Notes", "")
+            dgReleaseDetails.AddColumn(60, "Copy #", "", System.Windows.Forms.HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "CopyNum", "")
+            dgReleaseDetails.AddColumn(600, "Notes", "", System.Windows.Forms.HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Notes", "")
         End If
 
         txtINum.Text = CStr(ImageNum)

@@ -45,7 +45,7 @@ Partial Public Class frmSearch
                 ' button turns into a Refresh prompt.
                 dgPortfolios.SelectedIndex = mi_PFRowIdx
                 e_Notify = New AF_Notify(Me, Me)
-                e_Notify.Message = AF_Notify.NotifyIDs.EM_ShowMessage
+                e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
                 e_Notify.Params = "<Data Text=""Portfolio " & dgPortfolios.CellText(mi_PFDestRow, 1) & " is on display, needs refreshing"" Interval=""2"" Beep=""Y"" />"
                 Controller.Notify(e_Notify)
                 e_Notify = Nothing
@@ -316,7 +316,7 @@ Partial Public Class frmSearch
         Dim s_Rating As String
 
         e_Notify = New AF_Notify(Me, Me)
-        e_Notify.Message = AF_Notify.NotifyIDs.EM_ShowMessage
+        e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
         ' This message repeats on every recursive call, once per folder level.
         If Not PC_Main.gb_IsRegistered Then
             e_Notify.Params = "<Data Interval=""2"" Text=""Un-registered search limited to image numbers &lt;= " & CStr(100) & "!"" Beep=""Y"" />"
@@ -350,7 +350,7 @@ Partial Public Class frmSearch
 
                         s_XML = "<Data ImageNum=""" & s_Value & """ Title=""" & s_Title & """ Rating=""" & s_Rating & """ />"
 
-                        dgResults.AddItem(s_XML, DataGrid.DataGrid.DG_ItemStructure.IS_Attributes, DataGrid.DataGrid.DG_ItemStatus.IS_Unchanged, True)
+                        dgResults.AddItem(s_XML, DataGrid.DataGrid.DG_ItemStructure.DG_IS_XML_Attributes, DataGrid.DataGrid.DG_ItemStatus.DG_IS_NoChange, True)
                     End If
                 End If
             End If
@@ -377,7 +377,7 @@ Partial Public Class frmSearch
         ' The flag is cleared first so the next load does not stop at once.
         mb_AbortSearch = False
         e_Notify = New AF_Notify(Me, Me)
-        e_Notify.Message = AF_Notify.NotifyIDs.EM_ShowMessage
+        e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
         e_Notify.Params = "<Data Interval=""5"" Text=""Image load aborted!"" Beep=""Y"" />"
         Controller.Notify(e_Notify)
         e_Notify = Nothing
@@ -543,7 +543,7 @@ Partial Public Class frmSearch
                 ms_SearchSQL = ms_SearchSQL & "WHERE " & s_WHERE
             Else
                 e_Notify = New AF_Notify(Me, Me)
-                e_Notify.Message = AF_Notify.NotifyIDs.EM_ShowMessage
+                e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
                 e_Notify.Params = "<Data Interval=""5"" Text=""Un-registered search limited to image numbers &lt;= " & CStr(100) & "!"" Beep=""Y"" />"
                 Controller.Notify(e_Notify)
                 e_Notify = Nothing
@@ -640,7 +640,7 @@ Partial Public Class frmSearch
         Next
 
         e_Notify = New AF_Notify(Me, Me)
-        e_Notify.Message = AF_Notify.NotifyIDs.EM_ShowMessage
+        e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
         ' Failed images were collected as Error elements and are listed in a dialog. Otherwise
         ' completion is reported.
         If e_XML.ChildNodes(0).ChildNodes.Count > 0 Then

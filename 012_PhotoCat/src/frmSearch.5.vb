@@ -270,7 +270,7 @@ Partial Public Class frmSearch
 		' abort.
 		tnvResults.AutoScroll = False
         o_Notify = New AF_Notify(Me, Me)
-        o_Notify.Message = AF_Notify.enumMessage.NOTIFY_STATUS
+        o_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
 		btnAbortSearch.Enabled = True
 		
 		' Each pass loads one batch of 20, with the batch fetched by its starting sequence number
@@ -315,7 +315,7 @@ Partial Public Class frmSearch
 		o_XMLIn.LoadXml(s_Data)
 		
         o_Notify = New AF_Notify(Me, Me)
-        o_Notify.Message = AF_Notify.enumMessage.NOTIFY_STATUS
+        o_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
 		o_Notify.Params = "<Data Text=""Unregistered limit exceeded!"" Interval=""2"" Beep=""N"" />"
 		For i = 0 To o_XMLIn.ChildNodes(0).ChildNodes.Count - 1
 			s_ImageNum = AF_Utils.GetXMLText(o_XMLIn.ChildNodes(0).ChildNodes(i), "ImageNum")
@@ -384,7 +384,7 @@ Partial Public Class frmSearch
 		o_PFData = dgResults.GetXML()
 		AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "PFID", CStr(i_PFID))
 		AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "PFDsc", s_PFName)
-		me_DAL.DataWrite(74, o_PFData.OuterXml)
+		me_DAL.DataWrite(74, o_PFData.OuterXml, s_Data)
 		dgPortfolios.CellText(mi_PFRowIdx, 2) = CStr(dgResults.Rows)
 		mb_IsNewSearch = False
 		mb_PFHasChanged = False
@@ -473,7 +473,7 @@ Partial Public Class frmSearch
 						txtNotes.Text = s_NewPFNotes
 					Else
 						txtNotes.Text = s_NewPFNotes
-						dgPortfolios.AddItem(s_Data, DG_ItemStructure.plain, DG_ItemStatus.curr_state, True)
+						dgPortfolios.AddItem(s_Data, DG_ItemStructure.DG_IS_XML_Attributes, DG_ItemStatus.DG_IS_NoChange, True)
 						dgPortfolios.SelectedIndex = dgPortfolios.Rows - 1
 						dgPortfolios.CellText(-2, 2) = CStr(i_PFCount)
 						
@@ -486,7 +486,7 @@ Partial Public Class frmSearch
                     End If
 
                     o_Notify = New AF_Notify(Me, Me)
-                    o_Notify.Message = AF_Notify.enumMessage.NOTIFY_SEARCHDATACOUNTCHANGED
+                    o_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_PortFolio_ListChange
                     o_Notify.Params = s_NewPFDsc
                     Controller.Notify(o_Notify)
                     o_Notify = Nothing
@@ -616,7 +616,7 @@ ExitProc:
 		
         Dim o_Notify As AF_Notify = New AF_Notify(Me, Me)
         Dim s_YesNo As String
-        o_Notify.Message = AF_Notify.enumMessage.NOTIFY_SEARCHPRINTPREVIEW
+        o_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_StatusChange
         ' Print preview is offered only in registered copies that have results.
         If PC_Main.gb_IsRegistered And dgResults.Rows > 0 Then
             s_YesNo = "yes"

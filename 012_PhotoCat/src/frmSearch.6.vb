@@ -270,7 +270,7 @@ Partial Public Class frmSearch
 
     Private Sub btnPFNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPFNew.Click
 
-        p_PFSaveAS(False)
+        p_PFSaveAS(False, False)
 
     End Sub
 
@@ -317,7 +317,7 @@ Partial Public Class frmSearch
 
     Private Sub btnPFSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPFSaveAs.Click
 
-        p_PFSaveAS(True)
+        p_PFSaveAS(True, False)
 
     End Sub
 
@@ -553,32 +553,32 @@ Partial Public Class frmSearch
         Me.Size = lo_Note.pObject
 
         'Set up Cameras Data Grid Control:
-        dgCameras.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "CmrID")
-        dgCameras.AddColumn(250, "Camera", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "MfrDsc,~ ,CmrTypeDsc,~ , SerialNo")
+        dgCameras.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CmrID")
+        dgCameras.AddColumn(250, "Camera", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrDsc,~ ,CmrTypeDsc,~ , SerialNo")
         ls_Results = me_DAL.DataRead(2, "")
         dgCameras.LoadXML(ls_Results, "", True)
 
         'Set up Creators Data Grid Control:
-        dgCreators.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "CreatorID")
-        dgCreators.AddColumn(171, "Creator", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "Name")
+        dgCreators.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CreatorID")
+        dgCreators.AddColumn(171, "Creator", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "Name")
         ls_Results = me_DAL.DataRead(5, "")
         dgCreators.LoadXML(ls_Results, "", True)
 
         'Set up Film Types Data Grid Control:
-        dgFilm.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "FilmID")
-        dgFilm.AddColumn(250, "Film", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "MfrDsc,~ ,FilmDsc")
+        dgFilm.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "FilmID")
+        dgFilm.AddColumn(250, "Film", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrDsc,~ ,FilmDsc")
         ls_Results = me_DAL.DataRead(19, "")
         dgFilm.LoadXML(ls_Results, "", True)
 
         'Set up Lenses Data Grid Control:
-        dgLens.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "LensID")
-        dgLens.AddColumn(250, "Lens", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "MfrDsc,~ ,FocalLength,~mm f,fSMin,~-,fSMax")
+        dgLens.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "LensID")
+        dgLens.AddColumn(250, "Lens", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrDsc,~ ,FocalLength,~mm f,fSMin,~-,fSMax")
         ls_Results = me_DAL.DataRead(58, "")
         dgLens.LoadXML(ls_Results, "", True)
 
         'Set up Strobes Data Grid Control:
-        dgStrobes.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "StrobeID")
-        dgStrobes.AddColumn(250, "Strobe", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "MfrDsc,~ ,StrobeTypeDsc,~ ,SerialNo")
+        dgStrobes.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "StrobeID")
+        dgStrobes.AddColumn(250, "Strobe", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrDsc,~ ,StrobeTypeDsc,~ ,SerialNo")
         ls_Results = me_DAL.DataRead(88, "")
         dgStrobes.LoadXML(ls_Results, "", True)
 
@@ -594,15 +594,15 @@ Partial Public Class frmSearch
         dcSSTo.LoadFromXML(ls_Results, "SSDsc")
 
         'Set up the labels/headers for the Results DataGrid Control:
-        dgResults.AddColumn(83.0!, "Image Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "ImageNum")
-        dgResults.AddColumn(292.0!, "Title", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "Title")
-        dgResults.AddColumn(44.0!, "Rating", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "Rating")
+        dgResults.AddColumn(83.0!, "Image Number", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "ImageNum")
+        dgResults.AddColumn(292.0!, "Title", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "Title")
+        dgResults.AddColumn(44.0!, "Rating", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "Rating")
 
         'Set up the labels/headers for the Portfolio DataGrid Control:
-        dgPortfolios.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "PFID")
-        dgPortfolios.AddColumn(340, "Portfolios", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "PFDsc")
-        dgPortfolios.AddColumn(47, "Images", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "NumImages")
-        dgPortfolios.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_ReadOnly, "Notes")
+        dgPortfolios.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "PFID")
+        dgPortfolios.AddColumn(340, "Portfolios", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "PFDsc")
+        dgPortfolios.AddColumn(47, "Images", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "NumImages")
+        dgPortfolios.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "Notes")
         ls_Results = me_DAL.DataRead(76, "")
         dgPortfolios.LoadXML(ls_Results, "", True)
 
@@ -625,7 +625,7 @@ Partial Public Class frmSearch
 
         ' CreateSubKey opens the key for writing and creates it if it is absent, so the options
         ' key always exists after this line.
-        lo_RegKey = Registry.LocalMachine.CreateSubKey("Software\Fabrikam\PhotoCat\Options")
+        lo_RegKey = Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\Options")
 
         ' The page reference is kept in a field so the page is still reachable after it leaves its
         ' tab control.

@@ -59,7 +59,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
         s_LBEntry = AppFrame.AF_Utils.GetXMLText(xmlLBE.ChildNodes(0), "EntryNum", True, "", "")
         s_XML = "<Data LBID=""" & s_LBID & """ EntryNum=""" & s_LBEntry & """ ImageNum=""" & s_ImageNum & """ />"
         Try
-          me_DAL.DataWrite(AppFrame.AF_Utils.DataWriteTypes.DW_LBE_Attach_Image, s_XML, s_Return, Nothing)
+          me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LBE_Image_Save, s_XML, s_Return, Nothing)
 
           ' Message 11 is sent only after the write succeeds, and it carries the same XML that was
           ' written.
@@ -89,7 +89,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
     s_XML = "<Data PFID=""" & mi_PFDestID & """ Index=""-1"" ><ImageNum>" & s_ImageNum & "</ImageNum></Data>"
     Try
       'Can produce an error if image already exists in destination portfolio...
-      me_DAL.DataWrite(AppFrame.AF_Utils.DataWriteTypes.DW_Portfolio_AddImage, s_XML, s_Return, Nothing)
+      me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_AddImage, s_XML, s_Return, Nothing)
 
       ' The image is removed from the list only after the write succeeds. Any failure is reported
       ' as "Already exists!" and the list stays unchanged.
@@ -312,7 +312,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
           me_PageSettings = New PageSettings
           me_PageSettings.Margins = New Margins(defaultMargin, defaultMargin, defaultMargin, defaultMargin)
           'load from registry
-          Dim rkSub As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Fabrikam\PhotoCat")
+          Dim rkSub As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat")
           ' Stored as "Bottom,Top,Left,Right". The save below writes the same order, so both must
           ' change together. Missing, empty or non-numeric parts keep the default.
           Dim s_Val As String = rkSub.GetValue("Margins", "")
@@ -351,7 +351,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
         ' unchanged.
         If psdMain.ShowDialog = Windows.Forms.DialogResult.OK Then
           'Save to registry...
-          Dim rkSub As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Fabrikam\PhotoCat")
+          Dim rkSub As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat")
           Dim s_Val As String
           With me_PageSettings.Margins
             s_Val = .Bottom & "," & .Top & "," & .Left & "," & .Right
@@ -388,7 +388,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
             ' Custom datasets are read from the database only while the cached document is empty.
             ' Later "yes" messages only show the group again.
             If s_Value = "yes" And me_CustomDatasets.ChildNodes.Count = 0 Then
-              Dim s_Result As String = me_DAL.DataRead(AppFrame.AF_Utils.DataReadTypes.DR_GetCustomDatasets, "")
+              Dim s_Result As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSets_List, "")
               me_CustomDatasets.LoadXml(s_Result)
               AppFrame.AF_Utils.SetXMLAttribute(me_CustomDatasets.ChildNodes(0), "DSType", 1)
               PC_Main.CustomData_LoadFields(me_CustomDatasets, dpCustomData, me_DAL, True)
@@ -455,7 +455,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
         '<Data CDSID=""/>
         s_CDSID = AppFrame.AF_Utils.GetXMLText(xmlTemp.ChildNodes(0), "CDSID", True, "", "")
 
-        s_DDLook = me_DAL.DataRead(AppFrame.AF_Utils.DataReadTypes.DR_GetCDS_OptionsForID, "<Data CDSID=""" & s_CDSID & """ />")
+        s_DDLook = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_List, "<Data CDSID=""" & s_CDSID & """ />")
 
         dpCustomData.LoadDDData(s_CDSID, s_DDLook, "CDID", "DataValue", False)
 

@@ -73,7 +73,7 @@ Public Class frmSplash
         objTempProcess = Nothing
     End Sub
 
-    Public Sub LoadData(ByVal e_Licence As PeldeRex.ZallaroLicenseProvider.ZallaroLicence)
+    Public Sub LoadData(ByVal e_Licence As PeldeRex.ConquestLicenseProvider.ConquestLicence)
         ' Without the registered flag or a licence, the screen shows "UNREGISTERED".
         If PC_Main.gb_IsRegistered And Not e_Licence Is Nothing Then
 
