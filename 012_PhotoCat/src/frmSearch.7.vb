@@ -244,7 +244,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
     mb_SettingChecks = False
   End Sub
 
-  Private Sub dtMVCD_Click(ByVal sender As DataTree.DataTree, ByVal e As DataTree.DataTree.SelectNodeEventArgs) Handles dtSubjects.Click
+  Private Sub dtMVCD_Click(ByVal sender As DataTree.DataTree, ByVal e As DataTree.DataTree.SelectNodeEventArgs) Handles dtSubjects.Selected
     Dim s_Temp As String
 
     ' Labels treat a single & as a mnemonic marker, so it is doubled to show it literally.
