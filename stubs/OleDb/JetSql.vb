@@ -53,6 +53,35 @@ Friend Module JetSql
     End Function
 
     ''' <summary>
+    ''' Jet names an index within its table, SQLite within the file: an index whose name an index of
+    ''' another table holds is made as Table_Name, and a constraint is dropped under the name that its
+    ''' own table holds it by (none there: the DROP fails, as Jet's does).
+    ''' </summary>
+    Friend Function IndexNames(ByVal o_Cmd As SqliteCommand) As String
+        Dim o As RegexOptions = RegexOptions.IgnoreCase
+        Dim m As Match = Regex.Match(o_Cmd.CommandText, "^(\s*CREATE\s+(UNIQUE\s+)?INDEX\s+)(\w+)(\s+ON\s+(\w+).*)$", o Or RegexOptions.Singleline)
+        If m.Success Then
+            Dim s_Table As String = p_IndexTable(o_Cmd, m.Groups(3).Value)
+            If s_Table Is Nothing OrElse String.Compare(s_Table, m.Groups(5).Value, True) = 0 Then Return o_Cmd.CommandText
+            Return m.Groups(1).Value & m.Groups(5).Value & "_" & m.Groups(3).Value & m.Groups(4).Value
+        End If
+        m = Regex.Match(o_Cmd.CommandText, "^DROP INDEX (\w+) ON (\w+)\s*$")
+        If Not m.Success Then Return o_Cmd.CommandText
+        Dim s_Name As String = m.Groups(2).Value & "_" & m.Groups(1).Value
+        If p_IndexTable(o_Cmd, s_Name) Is Nothing And String.Compare(p_IndexTable(o_Cmd, m.Groups(1).Value), m.Groups(2).Value, True) = 0 Then s_Name = m.Groups(1).Value
+        Return "DROP INDEX " & s_Name
+    End Function
+
+    Private Function p_IndexTable(ByVal o_Cmd As SqliteCommand, ByVal s_Index As String) As String
+        Using o_Find As SqliteCommand = o_Cmd.Connection.CreateCommand()
+            o_Find.Transaction = o_Cmd.Transaction
+            o_Find.CommandText = "SELECT tbl_name FROM sqlite_master WHERE type = 'index' AND name = @name COLLATE NOCASE"
+            o_Find.Parameters.AddWithValue("@name", s_Index)
+            Return TryCast(o_Find.ExecuteScalar(), String)
+        End Using
+    End Function
+
+    ''' <summary>
     ''' Replaces each '...' and "..." literal by a mark holding its number; the list keeps each as
     ''' a SQLite literal ('...').
     ''' </summary>
@@ -157,7 +186,7 @@ Friend Module JetSql
         ' Jet compares and sorts text without regard to case.
         s = Regex.Replace(s, "\b((VAR)?CHAR\s*\(\s*\d+\s*\)|TEXT\b)", "$1 COLLATE NOCASE", o)
         s = Regex.Replace(s, "\bDEFAULT\s+Now\s*\(\s*\)", "DEFAULT (datetime(" & p_Literal(o_Literals, "now") & ", " & p_Literal(o_Literals, "localtime") & "))", o)
-        s = Regex.Replace(s, "^\s*ALTER\s+TABLE\s+(\w+)\s+DROP\s+CONSTRAINT\s+(\w+)", "DROP INDEX $2", o)
+        s = Regex.Replace(s, "^\s*ALTER\s+TABLE\s+(\w+)\s+DROP\s+CONSTRAINT\s+(\w+)", "DROP INDEX $2 ON $1", o)
 
         Dim m As Match = Regex.Match(s, "^\s*ALTER\s+TABLE\s+(\w+)\s+ADD\s+COLUMN\s+(.*)$", o Or RegexOptions.Singleline)
         If m.Success Then

@@ -164,6 +164,7 @@ Public Class OleDbCommand
         Dim o_Cmd As SqliteCommand = me_Connection.Inner.CreateCommand()
         o_Cmd.CommandText = JetSql.Translate(ms_CommandText)
         If Not me_Transaction Is Nothing Then o_Cmd.Transaction = me_Transaction.Inner
+        o_Cmd.CommandText = JetSql.IndexNames(o_Cmd)
         For i As Integer = 0 To me_Parameters.Count - 1
             o_Cmd.Parameters.AddWithValue("@p" & (i + 1), CType(me_Parameters(i), OleDbParameter).BoundValue)
         Next
