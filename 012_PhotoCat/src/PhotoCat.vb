@@ -84,7 +84,16 @@ Public Class PhotoCat
     ''' This is the entry point. Closing this form ends the message loop and the application.
     ''' </summary>
     Public Shared Sub Main()
+        ' Windows answers an exception left by a window's event with its ThreadExceptionDialog and
+        ' goes on; Mono ends the program instead. So that the windows that refuse without their
+        ' licence files (the help cards, the last form) leave the main window open, Mono is given
+        ' the same dialog.
+        AddHandler System.Windows.Forms.Application.ThreadException, AddressOf p_ThreadException
         System.Windows.Forms.Application.Run(New PhotoCat)
+    End Sub
+
+    Private Shared Sub p_ThreadException(ByVal sender As Object, ByVal e As System.Threading.ThreadExceptionEventArgs)
+        If New ThreadExceptionDialog(e.Exception).ShowDialog() = DialogResult.Abort Then Application.Exit()
     End Sub
 
     '********************
