@@ -504,8 +504,8 @@ Public Class PhotoCat
         PC_Main.g_RunMode = AppFrame.AF_DAL.DA_RunModes.DA_RunMode_Production
 
         ' A "/rN" argument sets the run mode, for example "/r2" sets mode 2 if it lies within
-        ' RT_Normal..RT_Development. Non-numeric or out-of-range values are ignored, and a later
-        ' valid switch overrides an earlier one.
+        ' DA_RunMode_Production..DA_RunMode_Develop. Non-numeric or out-of-range values are
+        ' ignored, and a later valid switch overrides an earlier one.
         lo_Args = System.Environment.GetCommandLineArgs()
         For Each ls_Arg In lo_Args
             If ls_Arg.Length > 2 Then
