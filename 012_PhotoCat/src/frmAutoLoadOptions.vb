@@ -189,7 +189,6 @@ Public Class frmAutoLoadOptions
 
                         If s_AddFile Then
                             dgImageFiles.AddItem(s_File, DataGrid.DataGrid.DG_ItemStructure.DG_IS_TabDelimited, DataGrid.DataGrid.DG_ItemStatus.DG_IS_NoChange, True)
-                            dgImageFiles.Checked(dgImageFiles.Rows - 1) = True
                         End If
                     Next i_Child
                 Next s_ImageType
