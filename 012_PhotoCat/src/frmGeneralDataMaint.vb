@@ -634,8 +634,7 @@ Public Class frmGeneralDataMaint
         xmlData = dgGeneralData.GetXML(-1, False, "Data")
         i_DataRow = 0
         ' i_DataRow advances once per XML child, so it names the matching grid row only while
-        ' GetXML returns every grid row in grid order. GridRowIsForNew
-        ' reads the grid, not the XML.
+        ' GetXML returns every grid row in grid order. GridRowIsForNew reads the grid, not the XML.
         For Each xmlCurr In xmlData.ChildNodes(0).ChildNodes
             ' Determine how the record is to be updated.
             DGStatus = AF_Utils.GetXMLText(xmlCurr, "Status", True, "", "")
