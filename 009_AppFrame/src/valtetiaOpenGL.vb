@@ -437,5 +437,30 @@ Public Class valtetiaOpenGL
         glRotated(longitude, 0.0, 0.0, 1.0)
     End Sub
 
+    ''' <summary>
+    ''' Returns a new vector: v turned by angle degrees about the X axis, from Y towards Z. The
+    ''' eye (0, 0, 5) turned by 90 gives (0, -5, 0), so a view from it looks straight up.
+    ''' </summary>
+    Shared Function RotateX(ByVal angle As Double, ByVal v As Vector) As Vector
+        Dim ld_Rad As Double = angle * Math.PI / 180
+        RotateX = New Vector
+        RotateX.X = v.X
+        RotateX.Y = v.Y * Math.Cos(ld_Rad) - v.Z * Math.Sin(ld_Rad)
+        RotateX.Z = v.Y * Math.Sin(ld_Rad) + v.Z * Math.Cos(ld_Rad)
+    End Function
+
+    ''' <summary>
+    ''' Returns a new vector: v turned by angle degrees about the Y axis, from X towards Z, which
+    ''' is clockwise on the compass of the sky plot (east +X, south +Z). The eye (0, 0, 5) south of
+    ''' the centre turned by 90 gives (-5, 0, 0), west, so a view from it faces bearing 90.
+    ''' </summary>
+    Shared Function RotateY(ByVal angle As Double, ByVal v As Vector) As Vector
+        Dim ld_Rad As Double = angle * Math.PI / 180
+        RotateY = New Vector
+        RotateY.X = v.X * Math.Cos(ld_Rad) - v.Z * Math.Sin(ld_Rad)
+        RotateY.Y = v.Y
+        RotateY.Z = v.X * Math.Sin(ld_Rad) + v.Z * Math.Cos(ld_Rad)
+    End Function
+
 
 End Class
