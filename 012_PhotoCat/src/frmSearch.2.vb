@@ -22,11 +22,6 @@ Partial Public Class frmSearch
     Private ms_KeyWords As String = ""
     Private mb_OwnerUNION As Boolean = False
     Private mb_AbortSearch As Boolean = False
-    ''' <summary>
-    ''' Each window builds its own data-access object at construction, passing it this fixed key
-    ''' path.
-    ''' </summary>
-    Private Property me_DAL As New PC_DAL("Software\ExampleSoft\PhotoCat")
     Private mb_IsNewSearch As Boolean = False
     Private mb_PFHasChanged As Boolean = False
     Private mb_SettingChecks As Boolean = False
@@ -46,6 +41,7 @@ Partial Public Class frmSearch
 
     Public Sub New()
         MyBase.New(True, True)
+        me_DAL = New PC_DAL("Software\Conquest\PhotoCat")
         InitializeComponent()
     End Sub
 
