@@ -490,10 +490,10 @@ Public Class LogiBox
         Dim exo_Expr As [Expression]
         Dim s_Text As String
 
-        ' Rebuilds the text as each expression's c value in braces, dropping every operator and
+        ' Rebuilds the text as each expression's display text in braces, dropping every operator and
         ' parenthesis, and moves the caret to the start.
         For Each exo_Expr In me_Expressions
-            s_Text = s_Text & "{" & exo_Expr.c & "}"
+            s_Text = s_Text & "{" & exo_Expr.Expression & "}"
         Next exo_Expr
         mb_DoingSelChange = True
         rtbMain.Text = s_Text
@@ -509,21 +509,11 @@ Public Class LogiBox
     ''' Does nothing while mb_DoingSelChange is set or when the selection is empty.
     ''' </summary>
     Private Sub p_SelectionChange()
-        ' Each change of SelectionStart or SelectionLength made below raises SelectionChanged
-        ' again. This counter skips exactly that many re-entries, so the widened selection is not
-        ' widened again.
-        Static i_DoSelChange As Integer = 0
         Dim i_LSPos As Integer
         Dim i_RSPos As Integer
         Dim o_Length As Object
 
         If mb_DoingSelChange Then Exit Sub
-
-
-        If i_DoSelChange > 0 Then
-            i_DoSelChange -= 1
-            Exit Sub
-        End If
 
         If rtbMain.SelectionLength = 0 Then Exit Sub
 
@@ -535,14 +525,16 @@ Public Class LogiBox
 
             p_FindLeftSide(o_Length, rtbMain.SelectionStart, i_LSPos)
             p_FindRightSide(i_LSPos, o_Length, i_RSPos)
+            ' Changing the selection here may raise SelectionChanged again (on Mono not for
+            ' every change), so the flag keeps the widened selection from being widened again.
+            mb_DoingSelChange = True
             If rtbMain.SelectionStart <> i_LSPos Then
-                i_DoSelChange += 1
                 rtbMain.SelectionStart = i_LSPos
             End If
             If rtbMain.SelectionLength <> i_RSPos - i_LSPos + 1 Then
-                i_DoSelChange += 1
                 rtbMain.SelectionLength = i_RSPos - i_LSPos + 1
             End If
+            mb_DoingSelChange = False
 
         End If
 
@@ -664,11 +656,11 @@ Public Class LogiBox
 
     Private Sub rtbMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles rtbMain.KeyDown
         Select Case e.KeyCode
-            ' Delete is not marked handled, so the box removes the selected text after the
-            ' matching expressions are dropped. Home and End move the caret, and every other key
-            ' is swallowed.
+            ' Delete does what the delete button does, which also tidies the joining " AND " in
+            ' Simple mode. Home and End move the caret, and every other key is swallowed.
             Case Keys.Delete
-                p_DoDelete()
+                btnDeleteExpr_Click(btnDeleteExpr, EventArgs.Empty)
+                e.Handled = True
             Case Keys.Home, Keys.End
             Case Else
                 e.Handled = True
@@ -707,6 +699,7 @@ Public Class LogiBox
     Public Enum LB_Modes
         LB_MD_Simple = 0
         LB_MD_Advanced
+        Off = LB_MD_Simple
     End Enum
 
     Private mi_Mode As LB_Modes = LB_Modes.LB_MD_Simple
@@ -836,7 +829,7 @@ Public Class LogiBox
                 If (i_BracePos >= 0) Then
                     exo_Expr = me_Expressions(i_ExprIdx)
                     i_ExprIdx += 1
-                    If (i_StartPos = 0) Then
+                    If (i_BracePos = i_StartPos) Then
                         s_TextAll &= exo_Expr.WHERE
                     Else
                         s_TextAll = s_TextAll & s_TextKeyPos.Substring(i_StartPos, i_BracePos - i_StartPos) & exo_Expr.WHERE
