@@ -241,7 +241,10 @@ Public Class CatalogueWindowTests
       SaveNew("4", "Kept", 3, "")
       Dim s_Errors As String = ""
       Answer("Browse For Folder", Press("OK"))
-      Answer("frmAutoLoadOptions", Press("btnOK", "rbINOFromName", "checked", "chkUFN", "checked"))
+      Answer("frmAutoLoadOptions", Sub(f)
+                                      Press("btnSelectAll")(f)
+                                      Press("btnOK", "rbINOFromName", "checked", "chkUFN", "checked")(f)
+                                   End Sub)
       Answer("frmSelectMagnifierSize", Press("btnOK"))
       Answer("frmOverwriteOptions", Press("btnOK", "rbOWYesAndPrompt", "checked"))
       Answer("frmDataList", Sub(f)
@@ -666,7 +669,10 @@ Public Class CatalogueWindowTests
       End Using
       Open()
       Answer("Browse For Folder", Press("OK"))
-      Answer("frmAutoLoadOptions", Press("btnOK", "rbINOAutoCalc", "checked"))
+      Answer("frmAutoLoadOptions", Sub(f)
+                                      Press("btnSelectAll")(f)
+                                      Press("btnOK", "rbINOAutoCalc", "checked")(f)
+                                   End Sub)
       Answer("frmSelectMagnifierSize", Press("btnOK"))
       ' The user presses Abort while the first image loads.
       AddHandler C(Of DataImage.DataImage)("diThumbnail").RefreshStarted, Sub(s, e) If C(Of Button)("btnAutoLoad").Text = "Abort" Then C(Of Button)("btnAutoLoad").PerformClick()

@@ -146,8 +146,6 @@ Public Class frmAutoLoadOptions
             MessageBox.Show("Invalid image directory", "Image Auto Load", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Else
             dgImageFiles.Clear()
-            ' Reset before the files are added, so ItemCheck counts each file checked below.
-            lblSelected.Text = CStr(0)
 
             s_ImageFiles(0) = "*.jpg"
             s_ImageFiles(1) = "*.jpeg"
@@ -201,8 +199,10 @@ Public Class frmAutoLoadOptions
             End Try
         End If
 
-        ' This runs even for a missing directory.
+        ' These run even for a missing directory, so the selected count always holds a number that
+        ' ItemCheck can parse.
         lblInList.Text = CStr(dgImageFiles.Rows)
+        lblSelected.Text = CStr(0)
     End Sub
 
 #End Region
