@@ -165,7 +165,7 @@ Public Class PhotoCat
                 ElseIf (lo_OldSender Is me_Search) Or (lo_OldSender Is me_PTBox) Then
                     Dim ls_PPOn As String = AppFrame.AF_Utils.GetXMLText(lo_XMLDoc1.ChildNodes(0), "PPOn", True, "no")
                     btnPrintPreview.Enabled = (ls_PPOn = "yes")
-                    mnuPageSetup.Enabled = True
+                    mnuPageSetup.Enabled = (lo_OldSender Is me_Search)
                 End If
 
                 'Record last-position-in-use, to retrieve it on re-start
