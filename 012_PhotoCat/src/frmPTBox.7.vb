@@ -13,6 +13,8 @@ Partial Public Class frmPTBox
 
 	Private Sub btnDOFCalc_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDOFCalc.Click
 
+		p_DoCalcs()
+
 	End Sub 'btnDOFCalc_Click
 
 	Private Sub btnUseDefaults_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnUseDefaults.Click
@@ -190,6 +192,12 @@ Partial Public Class frmPTBox
 		wbRSWithin.Location = New Point(wbIsWithin.Left, wbIsWithin.Top)
 		wbDT.Navigate("about:blank") : wbDT.Size = New Size(512, 448)
 		wbDT.Location = New Point(wbIsWithin.Left, wbIsWithin.Top)
+		' The result documents are the browsers' own; the depth-of-field table is built and
+		' calculated for the recalled lists.
+		me_DOFDoc = wbPhotoTBox.Document : me_AstroDoc = wbIsWithin.Document : me_LPDoc = wbLunaPhases.Document
+		me_RSDoc = wbRS.Document : me_RSWithinDoc = wbRSWithin.Document : me_DTDoc = wbDT.Document
+		p_BuildDOFTable()
+		p_DoCalcs()
 		btnOK.Visible = False
 
 		' These controls are enabled only when gb_IsRegistered is set.

@@ -494,14 +494,18 @@ Partial Public Class frmPTBox
 
 	End Sub
 
-	Private Function wb_Document_onContextMenu_None(ByVal pEvtObj As IHTMLEventObj) As Boolean
+	Private Function wb_Document_onContextMenu_None(ByVal pEvtObj As IHTMLEventObj) As Boolean _
+		Handles me_AstroDoc.HTMLDocumentEvents2_Event_oncontextmenu, me_LPDoc.HTMLDocumentEvents2_Event_oncontextmenu, _
+		me_DTDoc.HTMLDocumentEvents2_Event_oncontextmenu, me_RSDoc.HTMLDocumentEvents2_Event_oncontextmenu, _
+		me_RSWithinDoc.HTMLDocumentEvents2_Event_oncontextmenu
 		'turn off the right click menu
 		wb_Document_onContextMenu_None = False
 		pEvtObj.cancelBubble = True
 
 	End Function
 
-	Private Function wbPhotoTBox_Document_onContextMenu(ByVal pEvtObj As mshtml.IHTMLEventObj) As Boolean
+	Private Function wbPhotoTBox_Document_onContextMenu(ByVal pEvtObj As mshtml.IHTMLEventObj) As Boolean _
+		Handles me_DOFDoc.HTMLDocumentEvents2_Event_oncontextmenu
 		Dim ls_ID As String
 		Dim ls_fS As String
 		Dim ls_FD As String
