@@ -380,6 +380,8 @@ Partial Public Class frmPTBox
 
     Dim dF As Date = Date.Parse(txtDateFrom.Text)
     Dim dT As Date = Date.Parse(txtDateTo.Text)
+    ' The positions run to the end of the To day, as the day plot's do.
+    dT = New Date(dT.Year, dT.Month, dT.Day, 23, 59, 59)
     Dim i_MinutesNext As Integer = CInt(txtIWInterval.Text)
 
     Dim oCursor As Cursor
