@@ -17,6 +17,9 @@ Public Class HTMLDocumentClass
         me_Body = New HTMLElement(Me, "")
     End Sub
 
+    ' The document's right-click (HTMLDocumentEvents2's oncontextmenu), raised by the host.
+    Public Event HTMLDocumentEvents2_Event_oncontextmenu(ByVal pEvtObj As IHTMLEventObj)
+
     Public ReadOnly Property body() As HTMLElement
         Get
             Return me_Body
