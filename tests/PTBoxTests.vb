@@ -94,6 +94,7 @@ Public Class PTBoxTests
             Menu(s_Item).PerformClick()
          End Sub)), Nothing, 100, 100)
       l_Event.DynamicInvoke(New RightClick With {.srcElement = l_Doc.all.item(s_ID)})
+      l_Timer.Dispose()
    End Function
 
    ' Answers the next input box as the user would.
@@ -233,10 +234,14 @@ Public Class PTBoxTests
    ' right-click menu item s_Item, as the user does.
    Private Shared Sub ChooseFromPlaces(ByVal s_Label As String, ByVal s_Item As String)
       Dim l_Timer As New Timer With {.Interval = 50}
+      Dim li_Ticks As Integer = 0
       AddHandler l_Timer.Tick, Sub()
                                   For Each l_Form In Application.OpenForms.OfType(Of Global.PhotoCat.frmCoOrdinates)().Where(Function(f) f.Visible)
-                                     l_Timer.Dispose()
                                      Dim l_Tree = l_Form.Controls.OfType(Of DataTree.DataTree)().First()
+                                     ' The dialog may show before its tree has loaded (given 5 s).
+                                     li_Ticks += 1
+                                     If CType(l_Tree.Controls(0), TabControl).SelectedTab Is Nothing And li_Ticks < 100 Then Exit Sub
+                                     l_Timer.Dispose()
                                      Dim l_View = CType(CType(l_Tree.Controls(0), TabControl).SelectedTab.Controls(0), TreeView)
                                      l_View.SelectedNode = l_View.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith(s_Label))
                                      CType(GetType(DataTree.DataTree).GetProperty(s_Item, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(l_Tree), MenuItem).PerformClick()
