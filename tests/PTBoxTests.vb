@@ -323,6 +323,31 @@ Public Class PTBoxTests
    End Sub
 
    <Fact>
+   Public Sub RiseAndSetWithinMinutesMarksTheDayAndItsEvents()
+      Open()
+      Place("21 Jun 2024", "22 Jun 2024", "1", 51.5074, -0.1278)
+      CType(F("rbRSWithin"), RadioButton).Checked = True
+      CType(F("btnCalc"), Button).PerformClick()
+      ' On 21 June moonrise (21:44) comes within 30 minutes of sunset (21:22): the day is bold
+      ' and both events red.
+      Assert.Contains("STYLE='COLOR:WHITE; FONT-WEIGHT:BOLD;'>21</TD><TD VALIGN='CENTER' BGCOLOR='SILVER'  STYLE='FONT-WEIGHT:BOLD; COLOR:RED'>21:44</TD>", Table("wbRSWithin"))
+      Assert.Contains("BGCOLOR='CYAN'  STYLE='FONT-WEIGHT:BOLD; COLOR:RED'>21:22</TD>", Table("wbRSWithin"))
+   End Sub
+
+   <Fact>
+   Public Sub TheDaysTransitionsAreTabledAndPlotted()
+      Open()
+      Place("21 Jun 2024", "21 Jun 2024", "1", 51.5074, -0.1278)
+      CType(F("rbDTPlot"), RadioButton).Checked = True
+      CType(F("btnCalc"), Button).PerformClick()
+      ' The sun hour by hour above the horizon, the first at 05:00 (altitude 1° 11', azimuth 52° 11').
+      Assert.Contains("<TD>05:00</TD><TD>1 11</TD><TD>52 11</TD>", Table("wbDT"))
+      Assert.True(CType(F("pbAstro"), Control).Visible)
+      ' The plot's eye is set: the scene went through the OpenGL stand-in.
+      Assert.NotEqual(-1.0, CDbl(F("mi_ZEye")))
+   End Sub
+
+   <Fact>
    Public Sub PrintPreviewOfTheDepthOfFieldTableDrawsItsRowsOnTheLandscapePage()
       Open(True)
       F("txtFLength").Text = "50"
