@@ -72,6 +72,7 @@ Public Class frmAdventureLog
 
     Private Sub p_SetEntry()
         mi_LBEEntryNum = dgLBEntries.CellText(-2, mci_colIdx_LBE_EntryNum)
+        mi_LBERow = dgLBEntries.SelectedIndex
         txtLBENotes.Text = dgLBEntries.CellText(-2, mci_colIdx_LBE_Notes)
         txtLBETitle.Text = dgLBEntries.CellText(-2, mci_colIdx_LBE_Title)
         ' Both pickers get the full When value. dtpDate shows only the date and dtpTime shows only
@@ -103,8 +104,9 @@ Public Class frmAdventureLog
     End Property
 
     ''' <summary>
-    ''' Only message 11 is acted on. It records which entry changed so the form can offer Refresh on
-    ''' its next GotFocus. Nothing is reloaded here. Params that fail to parse leave l_XMLDoc empty.
+    ''' Only message 11 is acted on. It records which entry changed and offers Refresh at once if
+    ''' that entry is on screen, as GotFocus does (which may never fire on an MDI child). Nothing is
+    ''' reloaded here. Params that fail to parse leave l_XMLDoc empty.
     ''' </summary>
     Public Overrides Sub Notify(ByRef e_Msg As AppFrame.AF_Notify)
         Dim l_XMLDoc As New XmlDocument
@@ -119,6 +121,7 @@ Public Class frmAdventureLog
             Case 11
                 mi_LBID_Refresh = CInt(AF_Utils.GetXMLText(l_XMLDoc.ChildNodes(0), "LBID", True, "", ""))
                 mi_EntryNum_Refresh = CInt(AF_Utils.GetXMLText(l_XMLDoc.ChildNodes(0), "EntryNum", True, "", ""))
+                If mi_EntryNum_Refresh = mi_LBEEntryNum And mi_LBID_Refresh = mi_LBID Then btnRefresh.Visible = True
         End Select
     End Sub
 
@@ -260,7 +263,8 @@ Public Class frmAdventureLog
             l_XMLDoc.LoadXml("<Data />")
 
             ' LBID -1 asks write 50 to create a log book. btnSaveS uses the same write with the
-            ' real LBID. The root of the reply is added to the combo as the new item.
+            ' real LBID. The root of the reply is added to the combo as the new item, unless the
+            ' reply is the refusal of a duplicate name (a row-less <Data LBID="-1" />).
             AF_Utils.SetXMLAttribute(l_XMLDoc.ChildNodes(0), "LBID", -1)
             AF_Utils.SetXMLAttribute(l_XMLDoc.ChildNodes(0), "Name", l_Inputbox.InputText)
             AF_Utils.SetXMLAttribute(l_XMLDoc.ChildNodes(0), "Notes", "")
@@ -268,8 +272,10 @@ Public Class frmAdventureLog
             me_DAL.DataWrite(50, l_XMLDoc.ChildNodes(0).OuterXml, l_XML_OUT, Nothing)
 
             l_XMLDoc.LoadXml(l_XML_OUT)
-            dcLogBooks.AddItem(l_XMLDoc.ChildNodes(0).InnerXml, -1, "Name", False)
-            dcLogBooks.ScrollTo("Name", l_Inputbox.InputText)
+            If l_XMLDoc.ChildNodes(0).HasChildNodes Then
+                dcLogBooks.AddItem(l_XMLDoc.ChildNodes(0).InnerXml, -1, "Name", False)
+                dcLogBooks.ScrollTo("Name", l_Inputbox.InputText)
+            End If
 
             'Also need to clear down the LBE section too for the new log book selection
             mi_LBEEntryNum = -1
@@ -333,8 +339,8 @@ Public Class frmAdventureLog
             dgLBEntries.SelectedIndex = dgLBEntries.Rows - 1
             p_SetEntry()
         Else
-            ' An existing entry is updated in place at mi_LBERow rather than reloaded. mi_LBERow
-            ' is set only by dgLBEntries_Click.
+            ' An existing entry is updated in place at mi_LBERow (the row p_SetEntry last set)
+            ' rather than reloaded.
             dgLBEntries.CellText(mi_LBERow, mci_colIdx_LBE_Notes) = txtLBENotes.Text
             dgLBEntries.CellText(mi_LBERow, mci_colIdx_LBE_When) = l_DateTime
             dgLBEntries.CellText(mi_LBERow, mci_colIdx_LBE_Title) = txtLBETitle.Text
@@ -359,10 +365,11 @@ Public Class frmAdventureLog
         AF_Utils.SetXMLAttribute(l_XMLDoc.ChildNodes(0), "Name", txtPSName.Text)
         AF_Utils.SetXMLAttribute(l_XMLDoc.ChildNodes(0), "Notes", txtNotes.Text)
 
-        ' Only the Name is pushed back into the combo item. Notes are kept on the server and
-        ' reread on the next selection.
+        ' Only the Name is pushed back into the combo item, and not when the write refused it as
+        ' a duplicate (LBID -1). Notes are kept on the server and reread on the next selection.
         me_DAL.DataWrite(50, l_XMLDoc.OuterXml, l_XML_OUT, Nothing)
-        dcLogBooks.ItemData("Name", -1) = txtPSName.Text
+        l_XMLDoc.LoadXml(l_XML_OUT)
+        If AF_Utils.GetXMLText(l_XMLDoc.ChildNodes(0), "LBID", True, "", "") <> "-1" Then dcLogBooks.ItemData("Name", -1) = txtPSName.Text
     End Sub
 
     Private Sub dcLogBooks_SelectedIndexChanged(ByVal sender As DataCombo.DataCombo, ByVal e As System.EventArgs) Handles dcLogBooks.SelectedIndexChanged
