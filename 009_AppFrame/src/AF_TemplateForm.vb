@@ -49,9 +49,10 @@ Public Class AF_TemplateForm
     End Sub
 
     ''' <summary>
-    ''' This only sets the result, so a modeless form stays open after OK or Save.
+    ''' This only sets the result, so a modeless form stays open after OK or Save. A form that
+    ''' saves on OK overrides it, so that only its own handler runs.
     ''' </summary>
-    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Protected Overridable Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Me.DialogResult = DialogResult.OK
     End Sub
 End Class

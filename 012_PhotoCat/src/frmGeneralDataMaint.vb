@@ -618,7 +618,7 @@ Public Class frmGeneralDataMaint
 
     End Sub
 
-    Shadows Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Protected Overrides Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim s_Msg As String
         Dim s_MsgCaption As String
@@ -967,6 +967,13 @@ Public Class frmGeneralDataMaint
                 frmNewDropDown = New frmGeneralDataMaint(Me, GeneralDataMaintenanceTypes.GDM_fStops)
                 If frmNewDropDown.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
+                    ' The controller chain is told that the f-stop list may have changed, as
+                    ' p_NewDropDownItem tells it for the other lists.
+                    Dim Msg As New AppFrame.AF_Notify(Me, Me)
+                    Msg.Message = 13
+                    Msg.Params = "<Data DataType=""" & GeneralDataMaintenanceTypes.GDM_fStops & """ />"
+                    Controller.Notify(Msg)
+
                     ' Reload all fStop lists in case new entries were created.
                     s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_List, "")
                     dgGeneralData.LoadDropDown(mci_colIdx_LT_fSMin, "fSID", "fSDsc", s_Data, False, True)
@@ -1046,7 +1053,9 @@ Public Class frmGeneralDataMaint
 #End Region ' DataGrid Functions
 
     Private Sub frmGeneralDataMaint_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' me_DAL is Nothing from here on, so no read or write may follow Close on this form.
+        ' me_DAL is Nothing from here on, so no read or write may follow Close on this form; a
+        ' second Close (a caller's, after ShowDialog) finds it released already.
+        If me_DAL Is Nothing Then Exit Sub
         me_DAL.Detach()
         me_DAL = Nothing
     End Sub
