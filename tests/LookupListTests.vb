@@ -242,4 +242,41 @@ Public Class LookupListTests
       Assert.Equal("?ISO/ASA,25,50,64,100,200,400,800,1600,3200", s_Catalogue)
    End Sub
 
+   <Fact>
+   Public Sub ALensOfANewTypeWithANewFStopAppearsInTheCataloguesLensCombo()
+      Catalogue.Run(ms_File, "INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Canon'), ('Nikon')")
+      Dim s_Types As String = Nothing
+      InList("Lens Maintenance",
+         Sub(l_Lenses)
+            Dim l_Grid = Grid(l_Lenses)
+            Press(l_Lenses, "btnNew")
+            Choose(l_Grid, 0, "Manufacturer", 2, "Nikon")
+            InList("Lens Type Maintenance - for Nikon",
+               Sub(l_Types)
+                  Press(l_Types, "btnNew")
+                  TypeIn(Grid(l_Types), 0, "Focal Length Min.", "50")
+                  TypeIn(Grid(l_Types), 0, "Focal Length Max.", "50")
+                  InList("f-Stop Maintenance",
+                     Sub(l_Stops)
+                        Press(l_Stops, "btnNew")
+                        TypeIn(Grid(l_Stops), 0, "fStop", "1.4")
+                        Press(l_Stops, "btnOK")
+                     End Sub)
+                  Choose(Grid(l_Types), 0, "f-Stop Min.", 5, "<NEW/UPDATE>")
+                  Choose(Grid(l_Types), 0, "f-Stop Min.", 5, "1.4")
+                  Choose(Grid(l_Types), 0, "f-Stop Max.", 7, "1.4")
+                  Press(l_Types, "btnOK")
+               End Sub)
+            Choose(l_Grid, 0, "Type", 4, "<NEW/UPDATE>")
+            Dim l_List = l_Grid.Controls.OfType(Of DataCombo.DataCombo)().Single(Function(d) d.Visible).Controls.OfType(Of ComboBox)().Single
+            s_Types = String.Join(",", l_List.Items.Cast(Of Object).Select(Function(o) l_List.GetItemText(o)))
+            Choose(l_Grid, 0, "Type", 4, "50mm f1.4-1.4")
+            TypeIn(l_Grid, 0, "Serial Number", "L123")
+            Press(l_Lenses, "btnOK")
+         End Sub)
+      PressOnCatalogue("btnMaintLenses")
+      Assert.Equal("50mm f1.4-1.4,<NEW/UPDATE>", s_Types)
+      Assert.Equal("Nikon 50mm  f1.4-1.4 L123", Combo("dcLens"))
+   End Sub
+
 End Class
