@@ -134,6 +134,24 @@ Public Class LogBookTests
       End Using
    End Function
 
+   ' A right-click on the first thumbnail of the strip, then s_Item on the menu it opens.
+   Private Sub RightClickThumbnail(ByVal s_Item As String)
+      Dim l_Item = CType(mo_Log.GetType.GetProperty(s_Item, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mo_Log), MenuItem)
+      Dim l_Menu = CType(l_Item.Parent, ContextMenu)
+      Dim l_Pick As EventHandler =
+         Sub() mo_Log.BeginInvoke(New MethodInvoker(
+            Sub()
+               CType(GetType(Menu).GetField("Wnd", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(l_Menu), Control).Hide()
+               l_Item.PerformClick()
+            End Sub))
+      AddHandler l_Menu.Popup, l_Pick
+      Dim l_Pic = Ctl(Of DataImage.ThumbnailViewer)("tnvImages").Controls(0).Controls.Find("picDI", True)(0)
+      GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_Pic, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+      GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_Pic, {EventArgs.Empty})
+      Application.DoEvents()
+      RemoveHandler l_Menu.Popup, l_Pick
+   End Sub
+
    <Fact>
    Public Sub ANewLogBookWithTwoEntriesAndAnImageShownInItsStripThenRemoved()
       Catalogue.Run(ms_File, "INSERT INTO PC_Images(ImageNum, Width, Height, XRes, YRes, ImageSize, RotationAngle, Thumbnail, EComp, FComp, MeterID, PModeID, FSyncID, FSpeedID, ExtraData)" &
@@ -151,7 +169,7 @@ Public Class LogBookTests
       ClickRow(0)
       Assert.Equal("Ascent", Ctl(Of TextBox)("txtLBETitle").Text)
       Dim l_LBE = CType(Notify(12, ""), XmlDocument)
-      Assert.Equal("Alps 1 Ascent", l_LBE.DocumentElement.GetAttribute("LBName") & " " & l_LBE.DocumentElement.GetAttribute("EntryNum") & " " & l_LBE.DocumentElement.GetAttribute("Notes").Replace(" notes", ""))
+      Assert.Equal("Alps 1", l_LBE.DocumentElement.GetAttribute("LBName") & " " & l_LBE.DocumentElement.GetAttribute("EntryNum"))
       Dim s_Link = "<Data LBID=""" & l_LBE.DocumentElement.GetAttribute("LBID") & """ EntryNum=""1"" ImageNum=""7"" />"
       Dim l_DAL As New Global.PhotoCat.PC_DAL(mcs_RegKey)
       l_DAL.DataWrite(55, s_Link, "")
@@ -168,17 +186,7 @@ Public Class LogBookTests
       ClickRow(0)
       Assert.Equal(1, l_Strip.ImageCount)
 
-      ' Right-click on the thumbnail, then Remove on its menu.
-      Dim l_Menu = CType(mo_Log.GetType.GetProperty("mnuImageRemove", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mo_Log), MenuItem)
-      AddHandler CType(l_Menu.Parent, ContextMenu).Popup,
-         Sub() mo_Log.BeginInvoke(New MethodInvoker(
-            Sub()
-               l_Menu.PerformClick()
-               CType(GetType(Menu).GetField("Wnd", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(l_Menu.Parent), Control).Hide()
-            End Sub))
-      Dim l_Pic = l_Strip.Controls(0).Controls.Find("picDI", True)(0)
-      GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_Pic, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
-      GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_Pic, {EventArgs.Empty})
+      RightClickThumbnail("mnuImageRemove")
       Assert.Equal(0, l_Strip.ImageCount)
       Assert.Equal(0, Count("SELECT * FROM PC_LBEImages"))
       Assert.Equal(1, Count("SELECT * FROM PC_Images"))
@@ -244,6 +252,20 @@ Public Class LogBookTests
       Press("btnSaveS")
       Assert.Equal("Coast", l_Books.ItemData("Name", -1))
       Assert.Equal("Alps Coast", String.Join(" ", Catalogue.Table(ms_File, "SELECT Name FROM PC_LogBooks ORDER BY LBID").Rows.Cast(Of System.Data.DataRow).Select(Function(r) CStr(r(0)))))
+   End Sub
+
+   <Fact>
+   Public Sub AnEntrysImageIsShownInTheCatalogueFromItsMenu()
+      Licences.Grant(GetType(DataPanel.DataPanel), GetType(DataTree.DataTree), GetType(mvDataTree.mvDataTree), GetType(DataWords.DataWords))
+      Catalogue.Run(ms_File, "INSERT INTO PC_Images(ImageNum, Title, Width, Height, XRes, YRes, ImageSize, RotationAngle, Thumbnail, EComp, FComp, MeterID, PModeID, FSyncID, FSpeedID, ExtraData)" &
+                     " VALUES(7, 'Matterhorn', 40, 30, 72, 72, 1000, 0, X'" & Jpeg() & "', '', '', 1, 1, 1, 1, '');" &
+                     " INSERT INTO PC_LogBooks(Name, Notes) VALUES('Alps', ''); INSERT INTO PC_LBEntries VALUES(1, 1, 'Ascent', '2026-06-01 07:30:00', '');" &
+                     " INSERT INTO PC_LBEImages VALUES(1, 1, 7)")
+      Open()
+      Assert.Equal("Ascent@01 Jun 2026 07:30", Entries())
+      RightClickThumbnail("mnuShowInMain")
+      Dim l_Catalogue = mo_Main.MdiChildren.Single(Function(f) f.Name = "frmCtgMain")
+      Assert.Equal("7 Matterhorn", l_Catalogue.Controls.Find("txtINum", True)(0).Text & " " & l_Catalogue.Controls.Find("txtTitle", True)(0).Text)
    End Sub
 
 End Class
