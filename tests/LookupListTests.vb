@@ -14,11 +14,16 @@ Public Class LookupListTests
       Catalogue.Register(mcs_RegKey, "Production", ms_File)
       Licences.Grant(GetType(DataCombo.DataCombo), GetType(DataGrid.DataGrid), GetType(DataImage.DataImage), GetType(DataPanel.DataPanel),
                      GetType(DataTree.DataTree), GetType(mvDataTree.mvDataTree), GetType(DataWords.DataWords))
-      ' A user who shows the camera data and has turned the help cards off; the unregistered
-      ' program's warning is answered.
+      OpenCatalogue()
+   End Sub
+
+   ' A user who shows the camera and custom data and has turned the help cards off opens the
+   ' catalogue window from the toolbar; the unregistered program's warning is answered.
+   Private Sub OpenCatalogue()
       Using l_Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
          l_Key.SetValue("ShowHelpAtStartup", "no")
          l_Key.SetValue("ShowCameraData", "yes")
+         l_Key.SetValue("ShowCustomData", "yes")
       End Using
       Using l_Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(mcs_RegKey)
          l_Key.DeleteValue("LastForm", False)
@@ -43,6 +48,7 @@ Public Class LookupListTests
       Using l_Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
          l_Key.DeleteValue("ShowHelpAtStartup", False)
          l_Key.DeleteValue("ShowCameraData", False)
+         l_Key.DeleteValue("ShowCustomData", False)
       End Using
       Catalogue.Unregister(mcs_RegKey, "Production")
       IO.File.Delete(ms_File)
@@ -277,6 +283,29 @@ Public Class LookupListTests
       PressOnCatalogue("btnMaintLenses")
       Assert.Equal("50mm f1.4-1.4,<NEW/UPDATE>", s_Types)
       Assert.Equal("Nikon 50mm  f1.4-1.4 L123", Combo("dcLens"))
+   End Sub
+
+   <Fact>
+   Public Sub ANewCustomDataValueIsInItsFieldOnTheCatalogue()
+      mo_Main.Dispose()
+      Catalogue.Run(ms_File, "INSERT INTO PC_CustomDataSets(Label, CDSTypeID) VALUES('Paper', 1)")
+      OpenCatalogue()
+      Dim l_Field = mo_Ctg.Controls.Find("dpCustomData", True)(0).Controls(0)
+      Dim l_Page = l_Field.Parent
+      While Not TypeOf l_Page Is TabPage
+         l_Page = l_Page.Parent
+      End While
+      CType(l_Page.Parent, TabControl).SelectedTab = CType(l_Page, TabPage)
+      InList("Custom Data Maintenance",
+         Sub(l_List)
+            Press(l_List, "btnNew")
+            TypeIn(Grid(l_List), 0, "Data Value", "Baryta")
+            Press(l_List, "btnOK")
+         End Sub)
+      l_Field.Controls.OfType(Of Button).Single(Function(b) CStr(b.Tag) = "<TAG ID=""1"" />").PerformClick()
+      Assert.Equal("1 Baryta", Column("SELECT CDSID || ' ' || DataValue FROM PC_CustomData"))
+      Dim l_Values = l_Field.Controls.OfType(Of DataCombo.DataCombo).Single.Controls.OfType(Of ComboBox).Single
+      Assert.Equal("Baryta", String.Join(",", l_Values.Items.Cast(Of Object)))
    End Sub
 
 End Class
