@@ -27,6 +27,7 @@ Public Class LogBookTests
       mo_Main.Show()
    End Sub
 
+   ' Opens the log books from the main window's toolbar, as the user does.
    Private Sub Open()
       Dim l_Bar = CType(mo_Main.Controls("tbrMain"), ToolBar)
       For Each l_Button As ToolBarButton In l_Bar.Buttons
