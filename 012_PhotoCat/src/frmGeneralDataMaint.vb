@@ -618,7 +618,7 @@ Public Class frmGeneralDataMaint
 
     End Sub
 
-    Shadows Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Protected Overrides Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim s_Msg As String
         Dim s_MsgCaption As String
@@ -870,7 +870,8 @@ Public Class frmGeneralDataMaint
             i_DataRow = i_DataRow + 1
         Next
 
-        ' All writes run before the form closes; me_DAL lives until the form is disposed.
+        ' All writes run before Close, and Close must stay after the loop because Closing releases
+        ' me_DAL.
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
 
@@ -966,6 +967,13 @@ Public Class frmGeneralDataMaint
                 frmNewDropDown = New frmGeneralDataMaint(Me, GeneralDataMaintenanceTypes.GDM_fStops)
                 If frmNewDropDown.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
+                    ' The controller chain is told that the f-stop list may have changed, as
+                    ' p_NewDropDownItem tells it for the other lists.
+                    Dim Msg As New AppFrame.AF_Notify(Me, Me)
+                    Msg.Message = 13
+                    Msg.Params = "<Data DataType=""" & GeneralDataMaintenanceTypes.GDM_fStops & """ />"
+                    Controller.Notify(Msg)
+
                     ' Reload all fStop lists in case new entries were created.
                     s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_List, "")
                     dgGeneralData.LoadDropDown(mci_colIdx_LT_fSMin, "fSID", "fSDsc", s_Data, False, True)
@@ -1044,10 +1052,11 @@ Public Class frmGeneralDataMaint
 
 #End Region ' DataGrid Functions
 
-    Private Sub frmGeneralDataMaint_Closing(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        ' me_DAL is Nothing once the form is disposed. Not on Closing: Mono raises Closing (and Closed)
-        ' as soon as the template's OK handler sets DialogResult, before btnOK_Click here saves. Mono's Close after the dialog disposes it once already.
-        If Not me_DAL Is Nothing Then me_DAL.Detach()
+    Private Sub frmGeneralDataMaint_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        ' me_DAL is Nothing from here on, so no read or write may follow Close on this form; a
+        ' second Close (a caller's, after ShowDialog) finds it released already.
+        If me_DAL Is Nothing Then Exit Sub
+        me_DAL.Detach()
         me_DAL = Nothing
     End Sub
 
