@@ -217,6 +217,12 @@ Public Class LogBookTests
       Assert.Equal("Ascent@01 Jun 2026 07:30", Entries())
       Assert.Equal("Ascent", Ctl(Of TextBox)("txtLBETitle").Text)
       Assert.Equal(1, Count("SELECT * FROM PC_LBEntries"))
+
+      ' Read back, the entries stand in date order, across months too.
+      NewEntry("Approach", #5/20/2026 6:00:00 AM#)
+      NewLogBook("Lakes")
+      Ctl(Of DataCombo.DataCombo)("dcLogBooks").SelectedIndex = 0
+      Assert.Equal("Approach@20 May 2026 06:00, Ascent@01 Jun 2026 07:30", Entries())
    End Sub
 
    <Fact>

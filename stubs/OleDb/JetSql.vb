@@ -72,6 +72,43 @@ Friend Module JetSql
         Return "DROP INDEX " & s_Name
     End Function
 
+    ''' <summary>
+    ''' The parameters (@p1, ...) that an INSERT or UPDATE binds to a DATETIME column: Jet stores
+    ''' date text sent for such a column as a date, which sorts as one.
+    ''' </summary>
+    Friend Function DateParams(ByVal o_Cmd As SqliteCommand) As List(Of String)
+        Dim o_Pairs As New List(Of String())
+        Dim o As RegexOptions = RegexOptions.IgnoreCase
+        Dim m As Match = Regex.Match(o_Cmd.CommandText, "^\s*INSERT\s+INTO\s+(\w+)\s*\(([^)]*)\)\s*VALUES\s*\(([^)]*)\)", o)
+        If m.Success Then
+            Dim s_Cols() As String = m.Groups(2).Value.Split(","c), s_Values() As String = m.Groups(3).Value.Split(","c)
+            For i As Integer = 0 To Math.Min(s_Cols.Length, s_Values.Length) - 1
+                o_Pairs.Add(New String() {s_Cols(i).Trim, s_Values(i).Trim})
+            Next
+        Else
+            m = Regex.Match(o_Cmd.CommandText, "^\s*UPDATE\s+(\w+)\s+SET\s", o)
+            For Each m_Set As Match In Regex.Matches(o_Cmd.CommandText, "(\w+)\s*=\s*(@p\d+)")
+                o_Pairs.Add(New String() {m_Set.Groups(1).Value, m_Set.Groups(2).Value})
+            Next
+        End If
+        Dim o_Names As New List(Of String)
+        If Not m.Success Then Return o_Names
+        Dim o_DateCols As New List(Of String)
+        Using o_Info As SqliteCommand = o_Cmd.Connection.CreateCommand()
+            o_Info.Transaction = o_Cmd.Transaction
+            o_Info.CommandText = "PRAGMA table_info(" & m.Groups(1).Value & ")"
+            Using o_Reader As SqliteDataReader = o_Info.ExecuteReader()
+                While o_Reader.Read()
+                    If o_Reader.GetString(2).ToUpper().Contains("DATE") Then o_DateCols.Add(o_Reader.GetString(1).ToUpper())
+                End While
+            End Using
+        End Using
+        For Each s_Pair() As String In o_Pairs
+            If s_Pair(1).StartsWith("@p") AndAlso o_DateCols.Contains(s_Pair(0).ToUpper()) Then o_Names.Add(s_Pair(1))
+        Next
+        Return o_Names
+    End Function
+
     Private Function p_IndexTable(ByVal o_Cmd As SqliteCommand, ByVal s_Index As String) As String
         Using o_Find As SqliteCommand = o_Cmd.Connection.CreateCommand()
             o_Find.Transaction = o_Cmd.Transaction

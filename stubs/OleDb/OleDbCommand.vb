@@ -168,6 +168,10 @@ Public Class OleDbCommand
         For i As Integer = 0 To me_Parameters.Count - 1
             o_Cmd.Parameters.AddWithValue("@p" & (i + 1), CType(me_Parameters(i), OleDbParameter).BoundValue)
         Next
+        For Each s_Name As String In JetSql.DateParams(o_Cmd)
+            Dim o_Value As Object = o_Cmd.Parameters(s_Name).Value
+            If TypeOf o_Value Is String AndAlso Not IsNumeric(o_Value) AndAlso IsDate(o_Value) Then o_Cmd.Parameters(s_Name).Value = CDate(o_Value).ToString("yyyy-MM-dd HH:mm:ss")
+        Next
         Return o_Cmd
     End Function
 
