@@ -113,7 +113,7 @@ Public Class frmAutoLoadOptions
             End If
         End With
 
-        dgImageFiles.AddColumn(500, "Image File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_EditNone, "IFile", "")
+        dgImageFiles.AddColumn(500, "Image File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "IFile", "")
 
         Me.Show()
         dsImageDir.ShowDS()
@@ -161,9 +161,9 @@ Public Class frmAutoLoadOptions
 
             Try
                 For Each s_ImageType In s_Files
-                    ' "*.tif" also returns ".tiff" files, because a three-character extension in a
-                    ' GetFiles pattern also matches longer extensions that begin with it.
-                    s_ChildFiles = System.IO.Directory.GetFiles(s_ImageDir, s_ImageType)
+                    ' Extensions match without regard to case, as on Windows, and "*.tif" also lists
+                    ' ".tiff" files, as a three-character extension in a Windows pattern does.
+                    s_ChildFiles = System.IO.Directory.GetFiles(s_ImageDir).Where(Function(f) System.IO.Path.GetExtension(f).ToLower.StartsWith(s_ImageType.Substring(1))).ToArray()
 
                     For i_Child = 0 To s_ChildFiles.Length - 1
                         s_File = s_ChildFiles(i_Child)
@@ -188,7 +188,7 @@ Public Class frmAutoLoadOptions
                         End If
 
                         If s_AddFile Then
-                            dgImageFiles.AddItem(s_File, DataGrid.DataGrid.DG_ItemStructure.DG_ItemRegular, DataGrid.DataGrid.DG_ItemStatus.DG_FLAGCHECKED, True)
+                            dgImageFiles.AddItem(s_File, DataGrid.DataGrid.DG_ItemStructure.DG_IS_TabDelimited, DataGrid.DataGrid.DG_ItemStatus.DG_IS_NoChange, True)
                         End If
                     Next i_Child
                 Next s_ImageType
