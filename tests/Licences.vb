@@ -33,4 +33,20 @@ Public Module Licences
       Next
    End Sub
 
+   ' A licence with the text the test gives: RegNum's version check and PhotoCat read its
+   ' attributes (Version, UMonths, RegDate, Commercial).
+   Private Class TextProvider
+      Inherits LicenseProvider
+      Public Text As String
+      Public Overrides Function GetLicense(ByVal context As LicenseContext, ByVal type As Type, ByVal instance As Object, ByVal allowExceptions As Boolean) As License
+         Return New PeldeRex.ConquestLicenseProvider.ConquestLicence(0, Date.MaxValue, 0, "", Text, False)
+      End Function
+   End Class
+
+   Public Sub GrantText(ByVal s_Text As String, ByVal ParamArray Types() As Type)
+      For Each l_Type In Types
+         Cache()(l_Type) = New TextProvider With {.Text = s_Text}
+      Next
+   End Sub
+
 End Module

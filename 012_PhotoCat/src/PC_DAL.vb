@@ -1294,8 +1294,8 @@ Public Class PC_DAL
 
 
 	''' <summary>
-	''' Returns one page of up to 20 thumbnails from the current search. BETWEEN includes both ends,
-	''' so Sequence 41 gives rows 41 to 60.
+	''' Returns one page of up to 20 thumbnails from the current search, in the search's order. BETWEEN
+	''' includes both ends, so Sequence 41 gives rows 41 to 60.
 	''' </summary>
 	Private Function p_LoadThumbnails(ByVal s_Params As String) As String
 
@@ -1306,7 +1306,7 @@ Public Class PC_DAL
 		Dim s_SQL As String = "SELECT IM.ImageNum, Thumbnail, RotationAngle FROM PC_Images IM, PC_SearchResults SR" & _
 		" WHERE IM.ImageNum = SR.ImageNum AND SR.SearchID = " & _
 		mi_SearchID & " AND SR.Sequence BETWEEN " & i_Start & " AND " & _
-		(i_Start + 19)
+		(i_Start + 19) & " ORDER BY SR.Sequence"
 		Dim s_Return As String
 		s_Cmd = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_SQL)
 		s_Return = p_DoCommand(s_Cmd)

@@ -46,7 +46,7 @@ Partial Public Class frmSearch
                 dgPortfolios.SelectedIndex = mi_PFRowIdx
                 e_Notify = New AF_Notify(Me, Me)
                 e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
-                e_Notify.Params = "<Data Text=""Portfolio " & dgPortfolios.CellText(mi_PFDestRow, 1) & " is on display, needs refreshing"" Interval=""2"" Beep=""Y"" />"
+                e_Notify.Params = "<Data Text=""Portfolio " & dgPortfolios.CellText(i_Row, 1) & " is on display, needs refreshing"" Interval=""2"" Beep=""Y"" />"
                 Controller.Notify(e_Notify)
                 e_Notify = Nothing
                 btnPFShow.BackColor = Color.Salmon

@@ -203,20 +203,20 @@ Partial Public Class frmSearch
 		If rbfStopE.Checked Then
 			s_Expression = "fStop equals " & s_Value01
 			' Equality matches on the stored fSID. The range forms compare the item text against
-			' PC_fStops.fSDsc.
+			' PC_fStops.fSDsc as a number.
 			s_SQL = "fSID = " & dcfStopsA.ItemData("fSID", -1)
 			
 		ElseIf rbfStopNE.Checked Then
 			s_Expression = "fStop is narrower than or equal to " & s_Value01
-			s_SQL = "PC_fStops|(PC_fStops.fSDsc >= " & s_Value01 & ")"
+			s_SQL = "PC_fStops|(CDbl(PC_fStops.fSDsc) >= " & s_Value01 & ")"
 			
 		ElseIf rbfStopWE.Checked Then
 			s_Expression = "fStop is wider than or equal to " & s_Value01
-			s_SQL = "PC_fStops|(PC_fStops.fSDsc <= " & s_Value01 & ")"
+			s_SQL = "PC_fStops|(CDbl(PC_fStops.fSDsc) <= " & s_Value01 & ")"
 			
 		ElseIf rbfStopBetween.Checked Then
 			s_Expression = "fStop is between " & s_Value01 & " and " & s_Value02
-			s_SQL = "PC_fStops|(PC_fStops.fSDsc BETWEEN " & s_Value01 & " AND " & s_Value02 & ")"
+			s_SQL = "PC_fStops|(CDbl(PC_fStops.fSDsc) BETWEEN " & s_Value01 & " AND " & s_Value02 & ")"
 		End If
 		
 		lbMain.AddExpression(s_Expression, "", s_SQL)
