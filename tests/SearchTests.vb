@@ -517,15 +517,17 @@ Public Class SearchTests
       Assert.Equal("New Search", Text("lblOnShow"))
    End Sub
 
-   <Fact>
-   Public Sub ShowingAPortfolioUnregisteredStopsAtImage100()
+   <Theory>
+   <InlineData(Nothing, "1")>
+   <InlineData("<Licence UMonths=""-1"" />", "150 1")>
+   Public Sub AShownPortfolioStopsAtImage100OnlyUnregistered(ByVal s_Licence As String, ByVal s_Images As String)
       AddImage("Alpha")
       AddImage("Big", "ImageNum=150")
-      mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Save, "<Data PFID=""-1"" PFDsc=""Both"" Notes=""""><Row><ImageNum>150</ImageNum></Row><Row><ImageNum>1</ImageNum></Row></Data>", "")
-      Open()
+      mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Save, "<Data PFID=""-1"" PFDsc=""Both"" Notes=""""><Row Index=""0""><ImageNum>150</ImageNum></Row><Row Index=""1""><ImageNum>1</ImageNum></Row></Data>", "")
+      Open(s_Licence)
       ShowPortfolio(0)
-      Assert.Equal("1", Rows("dgResults"))
-      Assert.Equal("1", Thumbs())
+      Assert.Equal(s_Images, Rows("dgResults"))
+      Assert.Equal(s_Images, Thumbs())
    End Sub
 
    <Fact>

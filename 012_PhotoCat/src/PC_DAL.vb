@@ -1798,7 +1798,7 @@ Public Class PC_DAL
 		' PFID, and MaxImageNum when given, go through CInt before they are concatenated.
 		s_SQL = "FROM PC_PFImages PF, PC_Images WHERE PF.PFID = " & _
 		CInt(GetXMLText(xmlParams.ChildNodes(0), "PFID", True, "", "")) & _
-		IIf(GetXMLText(xmlParams.ChildNodes(0), "MaxImageNum", True, "", "") = "", "", " AND PF.ImageNum <= " & CInt(GetXMLText(xmlParams.ChildNodes(0), "MaxImageNum", True, "0", ""))) & _
+		IIf(GetXMLText(xmlParams.ChildNodes(0), "MaxImageNum", True, "-1", "") = "-1", "", " AND PF.ImageNum <= " & CInt(GetXMLText(xmlParams.ChildNodes(0), "MaxImageNum", True, "-1", ""))) & _
 		" AND PC_Images.ImageNum = PF.ImageNum ORDER BY PF.Sqnc, PF.ImageNum"
 		p_ShowPortfolio = p_DoSearch(s_SQL)
 
