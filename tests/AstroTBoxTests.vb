@@ -60,6 +60,23 @@ Public Class AstroTBoxTests
    End Sub
 
    <Fact>
+   Public Sub AMoonPhaseOnTheLastDayOfTheRangeIsListed()
+      ' Full moon 25 Jan 2024 17:54 UT.
+      Dim l_Last = CType(NewAstroTBox().LunaPhases(#1/18/2024#, #1/25/2024#, London(0)).DocumentElement.LastChild, XmlElement)
+      Assert.Equal({"FM", #1/25/2024#.ToString("dd MMM yyyy")}, {l_Last.GetAttribute("Name"), l_Last.GetAttribute("Date")})
+   End Sub
+
+   <Fact>
+   Public Sub MoonPhasesAreListedAndRangedInLocalTime()
+      ' The full moon of 25 Jan 2024 17:54 UT is 26 Jan 03:54 at GMT+10.
+      Dim l_Phases = NewAstroTBox().LunaPhases(#1/26/2024#, #1/27/2024#, London(10)).DocumentElement.SelectNodes("Phase")
+      Assert.Equal(1, l_Phases.Count)
+      Dim l_Phase = CType(l_Phases(0), XmlElement)
+      Assert.Equal(#1/26/2024#.ToString("dd MMM yyyy"), l_Phase.GetAttribute("Date"))
+      Assert.InRange(Minutes(l_Phase.GetAttribute("Time")), Minutes("03:54") - 3, Minutes("03:54") + 3)
+   End Sub
+
+   <Fact>
    Public Sub MoonriseAndMoonsetAreWhereTheMoonCrossesTheHorizon()
       ' At rise and set the moon's centre stands at +8' (geocentric), rising in the east and
       ' setting in the west.

@@ -35,4 +35,15 @@ Public Class LicenceTests
       End Try
    End Sub
 
+   ' PhotoCat's start asks whether its licence covers this version (depth 2) at the release date:
+   ' an older version's licence whose update months have run out does not.
+   <Fact>
+   Public Sub AnOlderVersionsLicenceOutOfUpdateMonthsIsRefused()
+      Dim s_Text = "<Licence Version=""{0}"" UMonths=""12"" RegDate=""2003-01-01"" />"
+      Dim l_Old As New ConquestLicenseProvider.ConquestLicence(0, Date.MaxValue, 0, "", String.Format(s_Text, "0.9.0"), False)
+      Dim l_Current As New ConquestLicenseProvider.ConquestLicence(0, Date.MaxValue, 0, "", String.Format(s_Text, "1.0.0"), False)
+      Assert.Equal(RegNum.RN_VersionMatchErrors.RN_VME_Version, RegNum.VersionIsOK("1.0.0", Global.PhotoCat.PC_Main.gt_ReleaseDate, l_Old, 2))
+      Assert.Equal(RegNum.RN_VersionMatchErrors.RN_VME_IsValid, RegNum.VersionIsOK("1.0.0", Global.PhotoCat.PC_Main.gt_ReleaseDate, l_Current, 2))
+   End Sub
+
 End Class

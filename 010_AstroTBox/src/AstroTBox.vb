@@ -2051,7 +2051,8 @@ Partial Public Class AstroTBox
         Dim XDoc As New XmlDocument()
 
         d_MJDStartDate = MJD(DateFrom.Year, DateFrom.Month, DateFrom.Day, 0, 0, 0.0)
-        d_MJDEndDate = MJD(DateTo.Year, DateTo.Month, DateTo.Day, 0, 0, 0.0)
+        ' The range ends at the end of the To day.
+        d_MJDEndDate = MJD(DateTo.Year, DateTo.Month, DateTo.Day, 0, 0, 0.0) + 1.0
 
         'Pegasus doesn't seem to like to find the phase that straddles the immediate date BEFORE the 
         'DateFrom
@@ -2092,10 +2093,11 @@ Partial Public Class AstroTBox
                 ' Centuries back to MJD, less Delta T to go from ephemeris time to UT. E.g. 0.01
                 ' gives 0.01 * 36525 + 51544.5 = 51909.75; Delta T = 67.32 s = 0.000779 d, so
                 ' 51909.74922. Outside ETminUT's range Delta T is 0 and no correction is made.
-                d_ActualDate = d_OnTheDate * mcd_100Years_J_b + mcd_MJD_J2000 - (d_DeltaT / mcd_SecsPerDay)
+                ' Then plus the GMT offset (hours ahead of UT), to local time as the range is.
+                d_ActualDate = d_OnTheDate * mcd_100Years_J_b + mcd_MJD_J2000 - (d_DeltaT / mcd_SecsPerDay) + Location.UTDeviation / 24.0
 
                 'Only add the phases to the XMLDoc if it is in the DateRange to display
-                If d_ActualDate >= d_MJDStartDate And d_ActualDate <= d_MJDEndDate Then
+                If d_ActualDate >= d_MJDStartDate And d_ActualDate < d_MJDEndDate Then
                     X_El = XDoc.CreateElement("Phase")
                     X_El.SetAttribute("Date", DateString(d_ActualDate, DateFormat.DMY))
                     X_El.SetAttribute("Name", LunaPhaseString(lo_NewM, True))

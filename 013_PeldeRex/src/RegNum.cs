@@ -1077,7 +1077,7 @@ namespace PeldeRex
 			{ 
 				i_Match = RN_VersionMatch.RN_NM_Higher ;
 			}
-			if (i_Depth>1)
+			if (i_Depth>1 && i_Match==RN_VersionMatch.RN_VM_Equal)
 			{
 				if (Convert.ToInt32(a_ver1[1])<Convert.ToInt32(a_ver2[1]))
 				{ 
@@ -1087,7 +1087,7 @@ namespace PeldeRex
 				{ 
 					i_Match = RN_VersionMatch.RN_NM_Higher ;
 				}
-				if (i_Depth>2)
+				if (i_Depth>2 && i_Match==RN_VersionMatch.RN_VM_Equal)
 				{
 					if (Convert.ToInt32(a_ver1[2])<Convert.ToInt32(a_ver2[2]))
 					{ 
