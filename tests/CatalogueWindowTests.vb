@@ -208,6 +208,20 @@ Public Class CatalogueWindowTests
    End Sub
 
    <Fact>
+   Public Sub ANewImageSavedAsNewIsFoundByAKeywordSearch()
+      Catalogue.Run(ms_File, mcs_Locations)
+      Licences.Grant(GetType(LogiBox.LogiBox))
+      Open()
+      SaveNew("new", "Market", 4, "stalls market")
+      Toolbar("Search")
+      Dim l_Search = mo_Main.ActiveMdiChild
+      l_Search.Controls.Find("txtKeywords", True)(0).Text = "stalls market"
+      CType(l_Search.Controls.Find("btnSearch", True)(0), Button).PerformClick()
+
+      Assert.Equal(1, CType(l_Search.Controls.Find("dgResults", True)(0), DataGrid.DataGrid).Rows)
+   End Sub
+
+   <Fact>
    Public Sub AnImageAbove100IsRefusedWhileUnregistered()
       Catalogue.Run(ms_File, mcs_Locations)
       Open()

@@ -494,9 +494,13 @@ Partial Public Class frmCtgMain
       Dim xml_Incoming As New XmlDocument
       xml_Incoming.LoadXml(e.Params)
       ' The image number from the committed record becomes the keywords' owner so a newly created
-      ' image gets its keywords.
+      ' image gets its keywords: the box is empty while the owner changes, so that its words are
+      ' still new to the Save below.
       Dim int_ImageNumber As Integer = GetXMLText(xml_Incoming.ChildNodes(0), "ImageNum", True, "", "")
+      Dim s_Words As String = dwKeywords.Words
+      dwKeywords.Words = ""
       dwKeywords.OwnerID = int_ImageNumber
+      dwKeywords.Words = s_Words
       xml_Incoming = Nothing
     End If
     ' Keywords are saved on every commit. When Params is empty, the OwnerID set earlier is kept,
