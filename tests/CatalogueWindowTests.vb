@@ -222,6 +222,26 @@ Public Class CatalogueWindowTests
    End Sub
 
    <Fact>
+   Public Sub AnImageWithoutCustomDataLoadedAfterOneWithItShowsAndSavesNone()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_CustomDataSets(Label, CDSTypeID) VALUES('Agency', 1); INSERT INTO PC_CustomData(CDSID, DataValue) VALUES(1, 'AP'), (1, 'Reuters')")
+      Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
+         l_Key.SetValue("ShowCustomData", "yes")
+      End Using
+      Open()
+      SaveNew("5", "Harbour", 3, "")
+      SaveNew("6", "Market", 3, "")
+      Catalogue.Run(ms_File, "DELETE FROM PC_CustomImageData; INSERT INTO PC_CustomImageData(ImageNum, CDID) VALUES(5, 2)")
+      Enter("txtINum", "5")
+      Dim l_Field = Descendants(C(Of Control)("dpCustomData")).OfType(Of DataCombo.DataCombo).Single
+      Assert.Equal("Reuters", l_Field.ItemText())
+      Enter("txtINum", "6")
+      Assert.Equal("", l_Field.ItemText())
+      C(Of Button)("btnOK").PerformClick()
+
+      Assert.Equal("5,2", Rows("SELECT ImageNum, CDID FROM PC_CustomImageData"))
+   End Sub
+
+   <Fact>
    Public Sub AnImageAbove100IsRefusedWhileUnregistered()
       Catalogue.Run(ms_File, mcs_Locations)
       Open()

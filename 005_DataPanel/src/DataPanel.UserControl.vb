@@ -338,6 +338,10 @@ Partial Public Class DataPanel
         Dim s_ID, s_CDID As String
         Dim s_ListID As String
 
+        ' Every field is cleared first, so a field that Data does not name shows no value.
+        For Each l_Data In Me.me_Fields.Values
+            l_Data.SelectedIndex = -1
+        Next
         ' Expects a root whose children each carry a CDSID and a CDID. Children whose CDSID
         ' matches no field are skipped.
         For Each l_Node In x_XML.ChildNodes(0).ChildNodes
