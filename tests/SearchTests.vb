@@ -695,6 +695,21 @@ Public Class SearchTests
    End Sub
 
    <Fact>
+   Public Sub ReturningToTheSearchAfterTheCatalogueEnablesPageSetup()
+      ' PhotoCat starts with the catalogue window, the one last used; back to the search by the
+      ' toolbar, then by a click (Mono activates the clicked MDI child as Activate does).
+      Registry.LocalMachine.CreateSubKey(mcs_Root).SetValue("LastForm", "frmCtgMain")
+      Open()
+      Tool("Images")
+      Assert.False(CType(Main("mnuPageSetup"), MenuItem).Enabled)
+      Tool("Search")
+      Assert.True(CType(Main("mnuPageSetup"), MenuItem).Enabled)
+      Tool("Images")
+      mo_Search.Activate()
+      Assert.True(CType(Main("mnuPageSetup"), MenuItem).Enabled)
+   End Sub
+
+   <Fact>
    Public Sub TheOptionsShowAndHideTheirPartsOfTheWindow()
       Write(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_Insert, "<CDSID>1</CDSID><DataValue>France</DataValue>")
       mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSet_Save, "<Data CDSID=""-1"" CDSTypeID=""1"" Label=""Country"" />", "")
