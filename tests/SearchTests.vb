@@ -573,6 +573,17 @@ Public Class SearchTests
    End Sub
 
    <Fact>
+   Public Sub TheShowButtonReadsShowAgainAfterTheRefresh()
+      AddImage("Alpha")
+      mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Save, "<Data PFID=""-1"" PFDsc=""Trip"" Notes=""""><Row><ImageNum>1</ImageNum></Row></Data>", "")
+      Open()
+      ShowPortfolio(0)
+      mo_Main.Notify(New AppFrame.AF_Notify(mo_Main, mo_Main) With {.Message = PC_Main.PC_NotifyMessages.PC_NM_Portfolio_AddingImage, .Params = "<Data PFID=""1"" />"})
+      ShowPortfolio(0)
+      Assert.Equal("Show", Text("btnPFShow"))
+   End Sub
+
+   <Fact>
    Public Sub ADeletedPortfolioIsGoneAndMessage16GoesToTheCatalogue()
       AddImage("Alpha")
       mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Save, "<Data PFID=""-1"" PFDsc=""Keep"" Notes=""""><Row><ImageNum>1</ImageNum></Row></Data>", "")

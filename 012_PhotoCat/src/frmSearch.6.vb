@@ -235,8 +235,9 @@ Partial Public Class frmSearch
             Controller.Notify(lo_Note)
             lo_Note = Nothing
 
-            ' Copying Save's colour returns the Show button to its normal colour.
+            ' Copying Save's colour returns the Show button to its normal colour and caption.
             btnPFShow.BackColor = btnPFSave.BackColor
+            btnPFShow.Text = "Show"
 
             ' Deleting the transfer destination also disables Copy and Move, since they have
             ' nowhere to go.
@@ -405,6 +406,7 @@ Partial Public Class frmSearch
 
         lo_XMLDoc = Nothing
         btnPFShow.BackColor = btnPFSave.BackColor
+        btnPFShow.Text = "Show"
 
         mb_IsNewSearch = False
 
