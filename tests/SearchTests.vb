@@ -762,6 +762,15 @@ Public Class SearchTests
    End Sub
 
    <Fact>
+   Public Sub CustomDataShownWhileTheSearchIsOpenHasNoUpdateButtons()
+      mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSet_Save, "<Data CDSID=""-1"" CDSTypeID=""1"" Label=""Country"" />", "")
+      Open()
+      Menu("mnuOptions_CustomData")
+      Assert.Single(AllControls(CType(S("dpCustomData"), Control)).OfType(Of DataCombo.DataCombo)())
+      Assert.Empty(AllControls(CType(S("dpCustomData"), Control)).OfType(Of Button)().Where(Function(b) b.Tag IsNot Nothing))
+   End Sub
+
+   <Fact>
    Public Sub ACommercialLicenceAddsTheOtherTreesAsCriteria()
       Catalogue.Run(ms_File, "INSERT INTO PC_DTTrees(TreeID, Name, SubTreeName, NodeName, Category) VALUES(4, 'Gear', 'Kind', 'Item', 'I');" &
          "INSERT INTO PC_DTNodes(TreeID, ID, ParentID, Label, SqncNum, Generation, SubTree, Data) VALUES(4, 10, 0, 'Bags', 0, 0, 1, ''), (4, 11, 10, 'Small', 1, 1, 1, '');")

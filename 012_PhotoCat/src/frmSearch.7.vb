@@ -393,7 +393,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
               Dim s_Result As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSets_List, "")
               me_CustomDatasets.LoadXml(s_Result)
               AppFrame.AF_Utils.SetXMLAttribute(me_CustomDatasets.ChildNodes(0), "DSType", 1)
-              PC_Main.CustomData_LoadFields(me_CustomDatasets, dpCustomData, me_DAL, True)
+              PC_Main.CustomData_LoadFields(me_CustomDatasets, dpCustomData, me_DAL, False)
             End If
             gbCustomData.Visible = s_Value = "yes"
 
