@@ -573,6 +573,17 @@ Public Class SearchTests
    End Sub
 
    <Fact>
+   Public Sub TheShowButtonReadsShowAgainAfterTheRefresh()
+      AddImage("Alpha")
+      mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Save, "<Data PFID=""-1"" PFDsc=""Trip"" Notes=""""><Row><ImageNum>1</ImageNum></Row></Data>", "")
+      Open()
+      ShowPortfolio(0)
+      mo_Main.Notify(New AppFrame.AF_Notify(mo_Main, mo_Main) With {.Message = PC_Main.PC_NotifyMessages.PC_NM_Portfolio_AddingImage, .Params = "<Data PFID=""1"" />"})
+      ShowPortfolio(0)
+      Assert.Equal("Show", Text("btnPFShow"))
+   End Sub
+
+   <Fact>
    Public Sub ADeletedPortfolioIsGoneAndMessage16GoesToTheCatalogue()
       AddImage("Alpha")
       mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Save, "<Data PFID=""-1"" PFDsc=""Keep"" Notes=""""><Row><ImageNum>1</ImageNum></Row></Data>", "")
@@ -695,6 +706,21 @@ Public Class SearchTests
    End Sub
 
    <Fact>
+   Public Sub ReturningToTheSearchAfterTheCatalogueEnablesPageSetup()
+      ' PhotoCat starts with the catalogue window, the one last used; back to the search by the
+      ' toolbar, then by a click (Mono activates the clicked MDI child as Activate does).
+      Registry.LocalMachine.CreateSubKey(mcs_Root).SetValue("LastForm", "frmCtgMain")
+      Open()
+      Tool("Images")
+      Assert.False(CType(Main("mnuPageSetup"), MenuItem).Enabled)
+      Tool("Search")
+      Assert.True(CType(Main("mnuPageSetup"), MenuItem).Enabled)
+      Tool("Images")
+      mo_Search.Activate()
+      Assert.True(CType(Main("mnuPageSetup"), MenuItem).Enabled)
+   End Sub
+
+   <Fact>
    Public Sub TheOptionsShowAndHideTheirPartsOfTheWindow()
       Write(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_Insert, "<CDSID>1</CDSID><DataValue>France</DataValue>")
       mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSet_Save, "<Data CDSID=""-1"" CDSTypeID=""1"" Label=""Country"" />", "")
@@ -733,6 +759,15 @@ Public Class SearchTests
       Assert.Equal({"tpLocations"}, CType(S("tcDataTrees"), TabControl).TabPages.Cast(Of TabPage).Select(Function(t) t.Name))
       Assert.Equal({"tpSearch"}, CType(S("tcResults"), TabControl).TabPages.Cast(Of TabPage).Select(Function(t) t.Name))
       Assert.False(CType(S("gbCustomData"), Control).Visible)
+   End Sub
+
+   <Fact>
+   Public Sub CustomDataShownWhileTheSearchIsOpenHasNoUpdateButtons()
+      mo_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSet_Save, "<Data CDSID=""-1"" CDSTypeID=""1"" Label=""Country"" />", "")
+      Open()
+      Menu("mnuOptions_CustomData")
+      Assert.Single(AllControls(CType(S("dpCustomData"), Control)).OfType(Of DataCombo.DataCombo)())
+      Assert.Empty(AllControls(CType(S("dpCustomData"), Control)).OfType(Of Button)().Where(Function(b) b.Tag IsNot Nothing))
    End Sub
 
    <Fact>

@@ -235,8 +235,9 @@ Partial Public Class frmSearch
             Controller.Notify(lo_Note)
             lo_Note = Nothing
 
-            ' Copying Save's colour returns the Show button to its normal colour.
+            ' Copying Save's colour returns the Show button to its normal colour and caption.
             btnPFShow.BackColor = btnPFSave.BackColor
+            btnPFShow.Text = "Show"
 
             ' Deleting the transfer destination also disables Copy and Move, since they have
             ' nowhere to go.
@@ -405,6 +406,7 @@ Partial Public Class frmSearch
 
         lo_XMLDoc = Nothing
         btnPFShow.BackColor = btnPFSave.BackColor
+        btnPFShow.Text = "Show"
 
         mb_IsNewSearch = False
 
@@ -510,6 +512,13 @@ Partial Public Class frmSearch
         me_DAL = Nothing
         me_CustomDatasets = Nothing
 
+    End Sub
+
+    ' Under Mono the toolbar, the Window menu or a click that brings this window back gives its
+    ' window the focus (WM_SETFOCUS, &H7), which it hands on to its active control without GotFocus.
+    Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
+        MyBase.WndProc(m)
+        If m.Msg = &H7 And Not Me.Focused Then frmSearch_GotFocus(Me, EventArgs.Empty)
     End Sub
 
     Private Sub frmSearch_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
