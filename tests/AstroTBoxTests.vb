@@ -6,9 +6,8 @@ Public Class AstroTBoxTests
 
    ' AstroTBox also asks that the process be started by PhotoCat's own assembly. Under the test
    ' host there is none, so the constructor shows its refusal and calls Application.Exit (which has
-   ' no message loop to end here); the box is closed as a user would close it.
-   Private Function NewAstroTBox() As AstroTBox.AstroTBox
-      Licences.Grant(GetType(AstroTBox.AstroTBox))
+   ' no message loop to end here); f_New runs with that box closed as a user would close it.
+   Friend Shared Function PastItsRefusal(Of T)(ByVal f_New As Func(Of T)) As T
       Using l_Timer As New Timer With {.Interval = 100}
          AddHandler l_Timer.Tick, Sub()
                                      For Each l_Form As Form In Application.OpenForms
@@ -16,8 +15,13 @@ Public Class AstroTBoxTests
                                      Next
                                   End Sub
          l_Timer.Start()
-         NewAstroTBox = New AstroTBox.AstroTBox
+         Return f_New()
       End Using
+   End Function
+
+   Private Function NewAstroTBox() As AstroTBox.AstroTBox
+      Licences.Grant(GetType(AstroTBox.AstroTBox))
+      NewAstroTBox = PastItsRefusal(Function() New AstroTBox.AstroTBox)
       ' Takes the quit message that Application.Exit posted.
       Application.DoEvents()
    End Function

@@ -495,10 +495,7 @@ Public Class CatalogueWindowTests
 
    ' A click on the main window's toolbar button s_Tip.
    Private Sub Toolbar(ByVal s_Tip As String)
-      Dim l_Bar = M(Of ToolBar)("tbrMain")
-      Dim l_Args As New ToolBarButtonClickEventArgs(l_Bar.Buttons.Cast(Of ToolBarButton).First(Function(b) b.ToolTipText = s_Tip))
-      GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l_Bar, {l_Args})
-      Application.DoEvents()
+      PressTool(M(Of ToolBar)("tbrMain"), s_Tip)
    End Sub
 
    <Fact>

@@ -39,12 +39,7 @@ Public Class DataImageTests
    End Function
 
    Private Sub Press(ByVal DI As DataImage.DataImage, ByVal ToolTip As String)
-      Dim l_Bar = CType(DI.Controls.Find("tbrDI", True)(0), ToolBar)
-      For Each l_Button As ToolBarButton In l_Bar.Buttons
-         If l_Button.ToolTipText = ToolTip Then
-            GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_Bar, {New ToolBarButtonClickEventArgs(l_Button)})
-         End If
-      Next
+      PressTool(CType(DI.Controls.Find("tbrDI", True)(0), ToolBar), ToolTip)
    End Sub
 
    ' Runs Body; when it opens a modal window, hands that window to Answer (which closes it).

@@ -1,4 +1,5 @@
-' Test helper: answers the next modal dialog as a user would.
+' Test helpers: what a user does to the windows: answers the next modal dialog, presses a
+' toolbar button.
 Public Module Dialogs
 
    ' Answers the next dialog as the user would: fills its text boxes (name, text, ...) and
@@ -19,6 +20,13 @@ Public Module Dialogs
             Next
          End Sub
       l_Timer.Start()
+   End Sub
+
+   ' Presses the button of l_Bar whose tooltip is s_ToolTip, as a click on it does.
+   Public Sub PressTool(ByVal l_Bar As ToolBar, ByVal s_ToolTip As String)
+      Dim l_Button = l_Bar.Buttons.Cast(Of ToolBarButton).First(Function(b) b.ToolTipText = s_ToolTip)
+      GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l_Bar, {New ToolBarButtonClickEventArgs(l_Button)})
+      Application.DoEvents()
    End Sub
 
 End Module

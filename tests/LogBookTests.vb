@@ -29,12 +29,7 @@ Public Class LogBookTests
 
    ' Opens the log books from the main window's toolbar, as the user does.
    Private Sub Open()
-      Dim l_Bar = CType(mo_Main.Controls("tbrMain"), ToolBar)
-      For Each l_Button As ToolBarButton In l_Bar.Buttons
-         If l_Button.ToolTipText = "Log Books" Then
-            GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_Bar, {New ToolBarButtonClickEventArgs(l_Button)})
-         End If
-      Next
+      PressTool(CType(mo_Main.Controls("tbrMain"), ToolBar), "Log Books")
       mo_Log = CType(mo_Main.ActiveMdiChild, Global.PhotoCat.frmAdventureLog)
    End Sub
 

@@ -31,12 +31,7 @@ Public Class LookupListTests
       mo_Main = New Global.PhotoCat.PhotoCat
       Answer("OK")
       mo_Main.Show()
-      Dim l_Bar = CType(mo_Main.Controls("tbrMain"), ToolBar)
-      For Each l_Button As ToolBarButton In l_Bar.Buttons
-         If l_Button.ToolTipText = "Images" Then
-            GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_Bar, {New ToolBarButtonClickEventArgs(l_Button)})
-         End If
-      Next
+      PressTool(CType(mo_Main.Controls("tbrMain"), ToolBar), "Images")
       mo_Ctg = mo_Main.ActiveMdiChild
    End Sub
 

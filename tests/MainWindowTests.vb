@@ -67,10 +67,7 @@ Public Class MainWindowTests
    End Function
 
    Private Sub Click(ByVal s_Button As String)
-      Dim l_ToolBar = Member(Of ToolBar)(me_Main, "tbrMain")
-      Dim l_Button = l_ToolBar.Buttons.Cast(Of ToolBarButton).First(Function(b) b.ToolTipText = s_Button)
-      GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_ToolBar, {New ToolBarButtonClickEventArgs(l_Button)})
-      Application.DoEvents()
+      PressTool(Member(Of ToolBar)(me_Main, "tbrMain"), s_Button)
    End Sub
 
    Private Sub Send(ByVal o_Sender As Object, ByVal i_Message As Integer, ByVal s_Params As String)

@@ -35,15 +35,7 @@ Public Class PTBoxTests
       Finally
          Licences.Revoke(GetType(Global.PhotoCat.PhotoCat))
       End Try
-      Using l_Timer As New Timer With {.Interval = 100}
-         AddHandler l_Timer.Tick, Sub()
-                                     For Each l_Form As Form In Application.OpenForms
-                                        If l_Form.Text = "AstroTBox Licencing" Then l_Form.Close() : Exit For
-                                     Next
-                                  End Sub
-         l_Timer.Start()
-         mo_Box = New Global.PhotoCat.frmPTBox
-      End Using
+      mo_Box = AstroTBoxTests.PastItsRefusal(Function() New Global.PhotoCat.frmPTBox)
       Application.DoEvents()
       mo_Box.Controller = mo_Main
       mo_Box.Show()

@@ -115,10 +115,7 @@ Public Class SearchTests
 
    ' Presses a button of PhotoCat's toolbar.
    Private Sub Tool(ByVal s_ToolTip As String)
-      Dim l_ToolBar = CType(Main("tbrMain"), ToolBar)
-      Dim l_Button = l_ToolBar.Buttons.Cast(Of ToolBarButton).First(Function(b) b.ToolTipText = s_ToolTip)
-      GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l_ToolBar, {New ToolBarButtonClickEventArgs(l_Button)})
-      Application.DoEvents()
+      PressTool(CType(Main("tbrMain"), ToolBar), s_ToolTip)
    End Sub
 
    Private Sub Menu(ByVal s_Name As String)

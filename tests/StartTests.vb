@@ -81,10 +81,7 @@ Public Class StartTests
             Assert.Contains(l_Dialogs.Seen, Function(s) s.Contains(": Invalid Licence:"))
             Assert.Empty(l_Main.MdiChildren)
 
-            Dim l_ToolBar = CType(GetType(PhotoCat).GetProperty("tbrMain", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(l_Main), ToolBar)
-            Dim l_Button = l_ToolBar.Buttons.Cast(Of ToolBarButton).First(Function(b) b.ToolTipText = "Log Books")
-            GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l_ToolBar, {New ToolBarButtonClickEventArgs(l_Button)})
-            Application.DoEvents()
+            PressTool(CType(GetType(PhotoCat).GetProperty("tbrMain", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(l_Main), ToolBar), "Log Books")
 
             Assert.Equal("frmAdventureLog", Assert.Single(l_Main.MdiChildren).Name)
             Assert.Equal("frmAdventureLog", Registry.LocalMachine.OpenSubKey(TestRegistry.Root).GetValue("LastForm"))
