@@ -703,18 +703,42 @@ Public Class SearchTests
    End Sub
 
    <Fact>
-   Public Sub ReturningToTheSearchAfterTheCatalogueEnablesPageSetup()
-      ' PhotoCat starts with the catalogue window, the one last used; back to the search by the
-      ' toolbar, then by a click (Mono activates the clicked MDI child as Activate does).
+   Public Sub ReturningToAWindowSetsPageSetupAndTheLastForm()
+      ' PhotoCat starts with the catalogue window, the one last used (with a location tree in it,
+      ' Mono raises no GotFocus on its return); after the search and the log books the catalogue
+      ' and the search are brought back by the toolbar, and the search by a click (Mono activates
+      ' the clicked MDI child as Activate does).
+      Catalogue.Run(ms_File, mcs_Nodes)
       Registry.LocalMachine.CreateSubKey(mcs_Root).SetValue("LastForm", "frmCtgMain")
       Open()
+      Tool("Log Books")
       Tool("Images")
       Assert.False(CType(Main("mnuPageSetup"), MenuItem).Enabled)
+      Assert.Equal("frmCtgMain", Registry.LocalMachine.OpenSubKey(mcs_Root).GetValue("LastForm"))
       Tool("Search")
       Assert.True(CType(Main("mnuPageSetup"), MenuItem).Enabled)
       Tool("Images")
       mo_Search.Activate()
       Assert.True(CType(Main("mnuPageSetup"), MenuItem).Enabled)
+   End Sub
+
+   <Fact>
+   Public Sub ReturningToTheToolboxAfterTheSearchEnablesItsPrintPreview()
+      ' Registered, the toolbox opened by the toolbar after the search: AstroTBox refuses the test
+      ' host (its entry-assembly check); its box is closed as a user closes it, and the
+      ' Application.Exit that follows is cancelled by the main window, so the windows stay open.
+      Licences.Grant(GetType(AstroTBox.AstroTBox), GetType(AstroTBox.LatLonBox))
+      Open("<Licence UMonths=""-1"" />")
+      AddHandler mo_Main.FormClosing, Sub(s, e) e.Cancel = e.CloseReason = CloseReason.ApplicationExitCall
+      AstroTBoxTests.PastItsRefusal(Function()
+                                       Tool("Photographer's Toolbox")
+                                       Return mo_Main.ActiveMdiChild
+                                    End Function)
+      Assert.True(CType(Main("btnPrintPreview"), ToolBarButton).Enabled)
+      Tool("Search")
+      Assert.False(CType(Main("btnPrintPreview"), ToolBarButton).Enabled)
+      Tool("Photographer's Toolbox")
+      Assert.True(CType(Main("btnPrintPreview"), ToolBarButton).Enabled)
    End Sub
 
    <Fact>
