@@ -705,9 +705,9 @@ Public Class SearchTests
    <Fact>
    Public Sub ReturningToAWindowSetsPageSetupAndTheLastForm()
       ' PhotoCat starts with the catalogue window, the one last used (with a location tree in it,
-      ' Mono raises no GotFocus on its return); after the search and the log books the catalogue
-      ' and the search are brought back by the toolbar, and the search by a click (Mono activates
-      ' the clicked MDI child as Activate does).
+      ' Mono raises no GotFocus on its return); after the search and the log books each window is
+      ' brought back by the toolbar, and the search by a click (Mono activates the clicked MDI
+      ' child as Activate does).
       Catalogue.Run(ms_File, mcs_Nodes)
       Registry.LocalMachine.CreateSubKey(mcs_Root).SetValue("LastForm", "frmCtgMain")
       Open()
@@ -715,6 +715,8 @@ Public Class SearchTests
       Tool("Images")
       Assert.False(CType(Main("mnuPageSetup"), MenuItem).Enabled)
       Assert.Equal("frmCtgMain", Registry.LocalMachine.OpenSubKey(mcs_Root).GetValue("LastForm"))
+      Tool("Log Books")
+      Assert.Equal("frmAdventureLog", Registry.LocalMachine.OpenSubKey(mcs_Root).GetValue("LastForm"))
       Tool("Search")
       Assert.True(CType(Main("mnuPageSetup"), MenuItem).Enabled)
       Tool("Images")
