@@ -26,6 +26,13 @@ Public Class AF_TemplateForm
 
     End Sub
 
+    ' Under Mono the toolbar, the Window menu or a click that brings a child window back gives its
+    ' window the focus (WM_SETFOCUS, &H7), which it hands on to its active control without GotFocus.
+    Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
+        MyBase.WndProc(m)
+        If m.Msg = &H7 And Not Me.Focused Then OnGotFocus(EventArgs.Empty)
+    End Sub
+
     Public Property Controller() As Object
         Get
             Controller = Me.me_Controller

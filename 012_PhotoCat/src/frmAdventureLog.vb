@@ -131,13 +131,6 @@ Public Class frmAdventureLog
         me_DAL = Nothing
     End Sub
 
-    ' Under Mono the toolbar, the Window menu or a click that brings this window back gives its
-    ' window the focus (WM_SETFOCUS, &H7), which it hands on to its active control without GotFocus.
-    Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        MyBase.WndProc(m)
-        If m.Msg = &H7 And Not Me.Focused Then frmAdventureLog_GotFocus(Me, EventArgs.Empty)
-    End Sub
-
     Private Sub frmAdventureLog_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.GotFocus
         Dim l_Msg As New AF_Notify(Me, Me)
 

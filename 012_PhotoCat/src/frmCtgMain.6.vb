@@ -205,13 +205,6 @@ Partial Public Class frmCtgMain
         End If
     End Sub
 
-    ' Under Mono the toolbar, the Window menu or a click that brings this window back gives its
-    ' window the focus (WM_SETFOCUS, &H7), which it hands on to its active control without GotFocus.
-    Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        MyBase.WndProc(m)
-        If m.Msg = &H7 And Not Me.Focused Then frmCtgMain_GotFocus(Me, EventArgs.Empty)
-    End Sub
-
     Private Sub frmCtgMain_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus, Me.Activated
         Dim _RqNotify As AppFrame.AF_Notify
 

@@ -149,13 +149,6 @@ Partial Public Class frmPTBox
 
 	End Sub 'frmPTBox_Closing
 
-	' Under Mono the toolbar, the Window menu or a click that brings this window back gives its
-	' window the focus (WM_SETFOCUS, &H7), which it hands on to its active control without GotFocus.
-	Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-		MyBase.WndProc(m)
-		If m.Msg = &H7 And Not Me.Focused Then frmPTBox_GotFocus(Me, EventArgs.Empty)
-	End Sub
-
 	Private Sub frmPTBox_GotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles Me.GotFocus
 
 		Dim loNotify As AF_Notify

@@ -514,13 +514,6 @@ Partial Public Class frmSearch
 
     End Sub
 
-    ' Under Mono the toolbar, the Window menu or a click that brings this window back gives its
-    ' window the focus (WM_SETFOCUS, &H7), which it hands on to its active control without GotFocus.
-    Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        MyBase.WndProc(m)
-        If m.Msg = &H7 And Not Me.Focused Then frmSearch_GotFocus(Me, EventArgs.Empty)
-    End Sub
-
     Private Sub frmSearch_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
 
         ' The disk catalogue reloads on focus only while its tab is still in tcResults; Load
