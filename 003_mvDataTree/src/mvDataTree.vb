@@ -377,6 +377,7 @@ Imports AppFrame.AF_Utils
         ' they were.
         If Me.dtMain.Delete Then
             Me.dgMain.Clear()
+            Me.me_xmlData.LoadXml("<Data />")
         Else
             Delete = False
         End If
