@@ -59,6 +59,7 @@ Public Class DataCombo
       End If
    End Sub
    Protected Overrides Sub OnFontChanged(ByVal e As System.EventArgs)
+      MyBase.OnFontChanged(e)
       cboMain.Font = Me.Font
    End Sub
 
@@ -169,11 +170,10 @@ Public Class DataCombo
          l_item = me_XML.ChildNodes(0).SelectSingleNode("Data[" & name & "=" & p_XPathLiteral(value) & "]")
       End If
       If l_item IsNot Nothing Then
+         Dim l_index As Integer = p_NodeIndex(l_item)
          me_XML.ChildNodes(0).RemoveChild(l_item)
-         Dim l_findText As String = AppFrame.AF_Utils.GetXMLText(l_item, ms_TextField, mb_AsAttributes, "", "")
-         ' The list entry is found by its display text, so the first entry with that exact text is
-         ' taken.
-         cboMain.Items.RemoveAt(cboMain.FindStringExact(l_findText))
+         ' The list entry is found by the row's position, as rows and entries share the same order.
+         cboMain.Items.RemoveAt(l_index)
          l_item = Nothing
       End If
    End Sub
@@ -185,8 +185,7 @@ Public Class DataCombo
          l_item = me_XML.ChildNodes(0).SelectSingleNode("Data[" & name & "=" & p_XPathLiteral(value) & "]")
       End If
       If l_item IsNot Nothing Then
-         Dim l_findText As String = AppFrame.AF_Utils.GetXMLText(l_item, ms_TextField, mb_AsAttributes, "", "")
-         cboMain.SelectedIndex = cboMain.FindStringExact(l_findText)
+         cboMain.SelectedIndex = p_NodeIndex(l_item)
       End If
    End Sub
    ''' <summary>
@@ -199,6 +198,15 @@ Public Class DataCombo
       If value.IndexOf(""""c) < 0 Then Return """" & value & """"
       If value.IndexOf("'"c) < 0 Then Return "'" & value & "'"
       Return "concat(""" & value.Replace("""", """,'""',""") & """)"
+   End Function
+   Private Shared Function p_NodeIndex(ByVal node As System.Xml.XmlNode) As Integer
+      Dim l_index As Integer = 0
+      Dim l_prev As System.Xml.XmlNode = node.PreviousSibling
+      While l_prev IsNot Nothing
+         l_index += 1
+         l_prev = l_prev.PreviousSibling
+      End While
+      Return l_index
    End Function
    Public ReadOnly Property Count() As Integer
       Get
@@ -246,7 +254,7 @@ Public Class DataCombo
             Else
                me_XML.ChildNodes(0).ChildNodes(index).SelectSingleNode(name).InnerText = value
             End If
-            cboMain.Items(index) = value
+            If name = ms_TextField Then cboMain.Items(index) = value
          End If
       End Set
    End Property
