@@ -265,7 +265,7 @@ Partial Public Class DataPanel
             Dim l_OldID As Integer
             ' An empty list, or a previous ID below zero, means there is no selection to
             ' restore after the reload. IDs must convert to Integer.
-            If l_Combo.Items.Count = 0 Then
+            If l_Combo.Items.Count = 0 OrElse l_Combo.ItemData(IDField, -1) Is Nothing Then
                 l_OldID = -1
             Else
                 l_OldID = CInt(l_Combo.ItemData(IDField, -1))
@@ -300,9 +300,11 @@ Partial Public Class DataPanel
         If (Not (l_Label Is Nothing)) AndAlso (Not (l_Field Is Nothing)) Then
             me_Labels.Remove(ID)
             Me.pnlMain.Controls.Remove(l_Label)
+            l_Label.Dispose()
             l_Label = Nothing
             me_Fields.Remove(ID)
             Me.pnlMain.Controls.Remove(l_Field)
+            l_Field.Dispose()
             l_Field = Nothing
 
             mi_NumFields = mi_NumFields - 1
@@ -314,6 +316,7 @@ Partial Public Class DataPanel
                 ' new one whenever it reuses a button.
                 If (Me.me_UpdateButtons.Values.Count > 0) Then
                     Me.pnlMain.Controls.Remove(l_UpdateButton)
+                    l_UpdateButton.Dispose()
                 Else
                     Me.me_LastButton = l_UpdateButton
                     Me.me_LastButton.Visible = False
