@@ -157,6 +157,7 @@ Public MustInherit Class AF_DAL
             oChild = me_FormControls.Item(me_Control.Name)
             If Not oChild Is Nothing Then
                 sb.Append("<" & oChild.DataField & ">")
+                s2 = ""
                 If me_Control.GetType.ToString.EndsWith("TextBox") Then
                     s2 = AF_Utils.ConvertXMLChars(me_Control.Text)
                 ElseIf me_Control.GetType.ToString.EndsWith("CheckBox") Then
@@ -215,6 +216,7 @@ Public MustInherit Class AF_DAL
         ' CreateSubKey opens the key or creates it. Creating a key under HKEY_LOCAL_MACHINE needs
         ' write rights; without them this throws.
         rgKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(s_Key)
+        Try
         s_Params = rgKey.GetValue(s1)
         If Not s_Params Is Nothing AndAlso s_Params.Length > 0 Then
             d1.LoadXml(s_Params)
@@ -223,6 +225,7 @@ Public MustInherit Class AF_DAL
             frm1 = New frmDataSources
             frm1.ShowDialog()
             s_Params = frm1.Params
+            frm1.Dispose()
             frm1 = Nothing
             ' Parsing before SetValue means text that is not valid XML throws here and is never
             ' stored, so the next start prompts again.
@@ -230,7 +233,9 @@ Public MustInherit Class AF_DAL
             ' Stored so that later starts in this run mode skip the dialog.
             rgKey.SetValue(s1, s_Params)
         End If
+        Finally
         rgKey.Close()
+        End Try
         p_GetConnectionParams = d1
     End Function
 #End Region
@@ -471,6 +476,7 @@ Public MustInherit Class AF_DAL
             fConnection = ConnectionDetails.Connection
         End If
 
+        Try
         Cmd.Connection = fConnection
         If ConnectionDetails Is Nothing Then
             If Not me_Transaction Is Nothing Then
@@ -487,6 +493,7 @@ Public MustInherit Class AF_DAL
             Dim rs As SqlClient.SqlDataReader
 
             rs = CType(Cmd.ExecuteReader, SqlClient.SqlDataReader)
+            Try
 
             ' Only the first column of the first row is read and wrapped in a Data element; no
             ' rows gives "<Data />".
@@ -496,7 +503,9 @@ Public MustInherit Class AF_DAL
                 GetData = "<Data />"
             End If
 
+            Finally
             rs.Close()
+            End Try
             rs = Nothing
             Case AF_DAL_Main.DA_ConnectionTypes.DA_CT_OLEDB
             Dim da As OleDb.OleDbDataAdapter
@@ -530,11 +539,13 @@ Public MustInherit Class AF_DAL
         Cmd.Connection = Nothing
         Cmd.Transaction = Nothing
 
+        Finally
         ' Close our connection if we made one
         ' If we've been passed a transaction, don't close the connection
         If ConnectionDetails Is Nothing AndAlso me_Connection Is Nothing Then
             fConnection.Close()
         End If
+        End Try
 
         fConnection = Nothing
 
@@ -630,8 +641,16 @@ Public MustInherit Class AF_DAL
         ' A handler that sets Cancel leaves no connection or transaction open, although the count
         ' was already raised. AfterTransactionBegin handlers receive Nothing for e.
         If Not c.Cancel Then
+            Try
             me_Connection = p_GetConnection()
             me_Transaction = me_Connection.BeginTransaction()
+            Catch
+            If Not me_Connection Is Nothing Then me_Connection.Close()
+            me_Connection = Nothing
+            me_Transaction = Nothing
+            mi_TranCount -= 1
+            Throw
+            End Try
             RaiseEvent AfterTransactionBegin(Me, e)
             e = Nothing
         End If
@@ -647,16 +666,20 @@ Public MustInherit Class AF_DAL
 
         mi_TranCount -= 1
         If mi_TranCount > 0 Then Exit Sub
+        If me_Transaction Is Nothing Then Exit Sub
 
         de = New DALEventArgs(s_Params)
         ' Raised before Commit, so handlers can still write inside the transaction through
         ' ConnectionDetails.
         RaiseEvent BeforeTransactionCommit(Me, de)
 
+        Try
         me_Transaction.Commit()
+        Finally
         me_Transaction = Nothing
         me_Connection.Close()
         me_Connection = Nothing
+        End Try
 
         ' Raised after the connection is closed and cleared, so handlers that read data get a new
         ' connection.
@@ -672,6 +695,7 @@ Public MustInherit Class AF_DAL
 
         mi_TranCount -= 1
         If mi_TranCount > 0 Then Exit Sub
+        If me_Transaction Is Nothing Then Exit Sub
 
         me_Transaction.Rollback()
         me_Transaction = Nothing
