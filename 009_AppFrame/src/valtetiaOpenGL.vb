@@ -284,9 +284,9 @@ Public Class valtetiaOpenGL
     Declare Sub glEndList Lib "opengl32.dll" ()
     Declare Sub glFlush Lib "opengl32.dll" ()
     Declare Sub glIndexi Lib "opengl32.dll" (ByVal c As Integer)
-    Declare Sub glLightfv Lib "opengl32.dll" (ByVal light As Integer, ByVal pname As Integer, ByRef params() As Single)
+    Declare Sub glLightfv Lib "opengl32.dll" (ByVal light As Integer, ByVal pname As Integer, ByVal params() As Single)
     Declare Sub glLoadIdentity Lib "opengl32.dll" ()
-    Declare Sub glMaterialfv Lib "opengl32.dll" (ByVal face As Integer, ByVal pname As Integer, ByRef params() As Single)
+    Declare Sub glMaterialfv Lib "opengl32.dll" (ByVal face As Integer, ByVal pname As Integer, ByVal params() As Single)
     Declare Sub glMatrixMode Lib "opengl32.dll" (ByVal mode As Integer)
 
     ''' <summary>
@@ -312,9 +312,9 @@ Public Class valtetiaOpenGL
     ' Glu32 Declarations for Win32
     '--------------------------------------------------------------------------
 
-    Declare Sub gluCylinder Lib "glu32.dll" (ByRef qobj As Integer, ByVal baseRadius As Double, ByVal topRadius As Double, ByVal height As Double, ByVal slices As Integer, ByVal stacks As Integer)
-    Declare Sub gluDeleteQuadric Lib "glu32.dll" (ByRef state As Integer)
-    Declare Sub gluDisk Lib "glu32.dll" (ByRef qobj As Integer, ByVal innerRadius As Double, ByVal outerRadius As Double, ByVal slices As Integer, ByVal loops As Integer)
+    Declare Sub gluCylinder Lib "glu32.dll" (ByVal qobj As Integer, ByVal baseRadius As Double, ByVal topRadius As Double, ByVal height As Double, ByVal slices As Integer, ByVal stacks As Integer)
+    Declare Sub gluDeleteQuadric Lib "glu32.dll" (ByVal state As Integer)
+    Declare Sub gluDisk Lib "glu32.dll" (ByVal qobj As Integer, ByVal innerRadius As Double, ByVal outerRadius As Double, ByVal slices As Integer, ByVal loops As Integer)
     Declare Sub gluLookAt Lib "glu32.dll" (ByVal eyeX As Double, ByVal eyeY As Double, ByVal eyeZ As Double, ByVal centreX As Double, ByVal centreY As Double, ByVal centreZ As Double, ByVal upX As Double, ByVal upY As Double, ByVal upZ As Double)
     ''' <summary>
     ''' Returns 0 if the quadric cannot be created; each quadric is freed with gluDeleteQuadric.
@@ -324,10 +324,10 @@ Public Class valtetiaOpenGL
     ''' aspect is width over height, so 640 by 480 gives 1.333; zNear must be greater than 0.
     ''' </summary>
     Declare Sub gluPerspective Lib "glu32.dll" (ByVal fovy As Double, ByVal aspect As Double, ByVal zNear As Double, ByVal zFar As Double)
-    Declare Sub gluQuadricDrawStyle Lib "glu32.dll" (ByRef qobj As Integer, ByVal drawStyle As Integer)
-    Declare Sub gluQuadricNormals Lib "glu32.dll" (ByRef qobj As Integer, ByVal normals As Integer)
-    Declare Sub gluQuadricTexture Lib "glu32.dll" (ByRef qobj As Integer, ByVal textureCoords As Boolean)
-    Declare Sub gluSphere Lib "glu32.dll" (ByRef qobj As Integer, ByVal radius As Double, ByVal slices As Integer, ByVal stacks As Integer)
+    Declare Sub gluQuadricDrawStyle Lib "glu32.dll" (ByVal qobj As Integer, ByVal drawStyle As Integer)
+    Declare Sub gluQuadricNormals Lib "glu32.dll" (ByVal qobj As Integer, ByVal normals As Integer)
+    Declare Sub gluQuadricTexture Lib "glu32.dll" (ByVal qobj As Integer, ByVal textureCoords As Boolean)
+    Declare Sub gluSphere Lib "glu32.dll" (ByVal qobj As Integer, ByVal radius As Double, ByVal slices As Integer, ByVal stacks As Integer)
     '--------------------------------------------------------------------------
 
 
