@@ -1095,7 +1095,7 @@ Partial Public Class AstroTBox
                 d_Residual = 60.0 * System.Math.Pow(10.0, i_Decimals)
                 d_PiEqDeg = Floor(d_Residual * Abs(d_Angle) + 0.5) / d_Residual + 0.1 / d_Residual
                 Call DMS(d_PiEqDeg, i_Degrees, i_Minutes, d_Residual)
-                s_AngStr = i_Degrees & " " & i_Minutes + d_Residual / 60
+                s_AngStr = i_Degrees & " " & (i_Minutes + d_Residual / 60).ToString("F" & i_Decimals)
             Case AngleFormat.DMMSS
                 d_PiEqDeg = Floor(3600.0 * Abs(d_Angle) + 0.5) / 3600.0 + 0.00001
                 Call DMS(d_PiEqDeg, i_Degrees, i_Minutes, d_Residual)
@@ -1177,7 +1177,7 @@ Partial Public Class AstroTBox
         sDateTime.Hour = Floor(d * 24)
         d = d * 24 - sDateTime.Hour
         sDateTime.Minute = Floor(d * 60)
-        sDateTime.Seconds = d * 60 - sDateTime.Minute
+        sDateTime.Seconds = (d * 60 - sDateTime.Minute) * 60
 
         CalendarDate = sDateTime
         sDateTime = Nothing
