@@ -153,9 +153,7 @@ Partial Public Class LatLonBox
         Get
             me_CoOrd.Degrees = CType(p_GetValue(CDbl(txtD.Text)), Integer)
             me_CoOrd.Minutes = CInt(txtM.Text)
-            ' Seconds are read as a whole number here, so any fraction typed in txtS is rounded
-            ' away.
-            me_CoOrd.Seconds = CInt(txtS.Text)
+            me_CoOrd.SecondsDec = CDbl(txtS.Text)
             Return me_CoOrd.DegreesDec_R
         End Get
         Set(ByVal Value As Double)
@@ -181,7 +179,7 @@ Partial Public Class LatLonBox
     <Browsable(False)> Public Property MinutesDec() As Double
         Get
             me_CoOrd.Minutes = CInt(txtM.Text)
-            me_CoOrd.Seconds = CInt(txtS.Text)
+            me_CoOrd.SecondsDec = CDbl(txtS.Text)
             Return me_CoOrd.MinutesDec
         End Get
         Set(ByVal Value As Double)
@@ -202,7 +200,7 @@ Partial Public Class LatLonBox
     End Property
     <Browsable(False)> Public Property SecondsDec() As Double
         Get
-            me_CoOrd.Seconds = CInt(txtS.Text)
+            me_CoOrd.SecondsDec = CDbl(txtS.Text)
             Return me_CoOrd.SecondsDec
         End Get
         Set(ByVal Value As Double)
