@@ -85,6 +85,8 @@ Friend Class scListView
                         Case Else
                             MyBase.WndProc(m)
                     End Select
+                Else
+                    MyBase.WndProc(m)
                 End If
 
             Case WM_HSCROLL
