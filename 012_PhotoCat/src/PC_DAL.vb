@@ -970,10 +970,10 @@ Public Class PC_DAL
 		Dim xmlResults, xmlVals As New XmlDocument
 		Dim m_Cmd As IDbCommand
 		Dim s_Return As String
-		' The previous search's rows are cleared unless an owner search was just saved. In that
-		' case PC_OwnerSearch already holds this search's owners under mi_SearchID, and deleting
-		' them would empty the search.
-		If mi_SearchID <> -1 And Not mb_HasDoneKeywords Then
+		' The previous search's rows are cleared unless an owner search was just saved and a
+		' search is about to run. In that case PC_OwnerSearch already holds this search's owners
+		' under mi_SearchID, and deleting them would empty the search.
+		If mi_SearchID <> -1 And (Not mb_HasDoneKeywords Or s_SQL = "CloseSearch") Then
 			Dim s_Keywords As String = "DELETE FROM PC_SearchResults WHERE SearchID = " & mi_SearchID
 			m_Cmd = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_Keywords)
 			p_DoCommand(m_Cmd)
@@ -1032,6 +1032,9 @@ Public Class PC_DAL
 			p_DoSearch = xmlResults.OuterXml
 			' Cleared so the next search deletes this search's rows first.
 			mb_HasDoneKeywords = False
+		Else
+			mb_HasDoneKeywords = False
+			mi_SearchID = -1
 		End If
 	End Function
 
