@@ -198,6 +198,7 @@ Public Module PC_Main
 				e_Notify = Nothing
 			End If
 		End If
+		e_Key.Close()
 		e_Key = Nothing
 	End Sub
 
