@@ -184,6 +184,7 @@ Public Class PhotoCat
                     Dim lo_AppKey As RegistryKey
                     lo_AppKey = Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat")
                     lo_AppKey.SetValue("LastForm", lo_OldSender.Name)
+                    lo_AppKey.Close()
                     lo_AppKey = Nothing
                 End If
 
@@ -307,6 +308,7 @@ Public Class PhotoCat
             sender.Checked = True
         End If
         lo_AppKey.SetValue("ShowCameraData", ls_ShowCamData)
+        lo_AppKey.Close()
         lo_AppKey = Nothing
 
         'Pass option to sub-forms: 
@@ -337,6 +339,7 @@ Public Class PhotoCat
             sender.Checked = True
         End If
         lo_AppKey.SetValue("ShowCustomData", ls_ShowCustomData)
+        lo_AppKey.Close()
         lo_AppKey = Nothing
 
         'Pass option to sub-forms: 
@@ -365,6 +368,7 @@ Public Class PhotoCat
             sender.Checked = True
         End If
         lo_AppKey.SetValue("ShowDiskCatalogue", ls_ShowDiskCatalogue)
+        lo_AppKey.Close()
         lo_AppKey = Nothing
 
         'Disk Catalogue applies to Search
@@ -392,6 +396,7 @@ Public Class PhotoCat
             lo_AppKey.SetValue("ShowHelpAtStartup", "yes")
             sender.Checked = True
         End If
+        lo_AppKey.Close()
         lo_AppKey = Nothing
     End Sub
 
@@ -408,6 +413,7 @@ Public Class PhotoCat
             sender.Checked = True
         End If
         lo_AppKey.SetValue("UseImageSubjects", ls_UseIS)
+        lo_AppKey.Close()
         lo_AppKey = Nothing
 
         'Pass option to sub-forms: 
@@ -574,6 +580,7 @@ Public Class PhotoCat
         End Select
 
         ' The splash stays visible until the last window has been reopened.
+        lo_AppKey.Close()
         lo_AppKey = Nothing
 
         'Release the SplashScreen information box
@@ -605,6 +612,7 @@ Public Class PhotoCat
         mnuOptions_DiskCatalogue.Checked = (ls_ShowDiskCatalogue = "yes")
 
         'Release resources.
+        lo_SpectraKey.Close()
         lo_SpectraKey = Nothing
 
         'Launch the help screen for new users
