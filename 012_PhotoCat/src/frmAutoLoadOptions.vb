@@ -92,6 +92,7 @@ Public Class frmAutoLoadOptions
         ' CreateSubKey opens the key or creates it.
         With Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat")
             .SetValue("LastAutoLoadFolder", ms_ImageDir)
+            .Close()
         End With
 
         dsImageDir.InitialFolder = ms_ImageDir
@@ -111,6 +112,7 @@ Public Class frmAutoLoadOptions
             Else
                 dsImageDir.InitialFolder = s_Dir
             End If
+            .Close()
         End With
 
         dgImageFiles.AddColumn(500, "Image File", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "IFile", "")
