@@ -215,7 +215,7 @@ Public Class frmCameraData
         ofdMain.CheckPathExists = True
 
         ' This opens the key, creating it if absent.
-        Dim e_Reg As RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(ms_RegKey)
+        Using e_Reg As RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(ms_RegKey)
         Dim e_Notify As AF_Notify
 
         'Get the Nikon map file if required 
@@ -276,7 +276,7 @@ Public Class frmCameraData
 
         End If
 
-        e_Reg = Nothing
+        End Using
 
     End Sub
 
