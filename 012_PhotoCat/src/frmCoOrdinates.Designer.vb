@@ -8,10 +8,10 @@ Partial Class frmCoOrdinates
         If disposing Then
             If Not (components Is Nothing) Then
                 components.Dispose()
-                If Not (me_DAL Is Nothing) Then
-                    me_DAL.Detach()
-                    me_DAL = Nothing
-                End If
+            End If
+            If Not (me_DAL Is Nothing) Then
+                me_DAL.Detach()
+                me_DAL = Nothing
             End If
         End If
         MyBase.Dispose(disposing)
