@@ -576,6 +576,7 @@ Partial Public Class frmCtgMain
                     Me.me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Image_Update, o_XML.InnerXml, s_Params, Nothing)
                 End If
             Catch ex As Exception
+                b_Return = False
                 MessageBox.Show(ex.Message)
             End Try
 
@@ -607,8 +608,8 @@ Partial Public Class frmCtgMain
             o_XML = Nothing
 
             ' enable portfolio
-            Me.gbPortfolio.Enabled = True
-            Me.btnSetWP.Enabled = True
+            Me.gbPortfolio.Enabled = Not Me.mb_IsNew
+            Me.btnSetWP.Enabled = Not Me.mb_IsNew
             Me.btnRefresh.Enabled = Not Me.mb_IsNew
         End If
 
