@@ -48,6 +48,7 @@ Public Class frmHelpCards
         Controller.Notify(NewNotify)
 
         NewNotify = Nothing
+        regCatalog.Close()
         regCatalog = Nothing
 
     End Sub
@@ -81,6 +82,7 @@ Public Class frmHelpCards
         Dim ls_Val As String
         ' A missing value defaults to "yes". Any value other than "yes" leaves the box unchecked.
         ls_Val = regCatalog.GetValue("ShowHelpAtStartup", "yes")
+        regCatalog.Close()
         chkShowAtStartup.Checked = (ls_Val = "yes")
 
         regCatalog = Nothing
