@@ -588,6 +588,7 @@ Partial Public Class frmPTBox
         Dim s_Val As String
 
         s_Val = CType(e_REGDir.GetValue("FocusDistances", ""), String)
+        e_REGDir.Close()
         e_REGDir = Nothing
 
         If s_Val.Length = 0 Then
@@ -629,6 +630,7 @@ Partial Public Class frmPTBox
         Dim s_Val As String
 
         s_Val = CType(e_REGDir.GetValue("fStops", ""), String)
+        e_REGDir.Close()
 
         e_REGDir = Nothing
 
@@ -681,6 +683,7 @@ Partial Public Class frmPTBox
         Dim e_REGDir As Microsoft.Win32.RegistryKey
         e_REGDir = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\PTB")
         e_REGDir.SetValue("FocusDistances", s_Val)
+        e_REGDir.Close()
         e_REGDir = Nothing
 
     End Sub
@@ -706,6 +709,7 @@ Partial Public Class frmPTBox
         Dim e_REGDir As Microsoft.Win32.RegistryKey
         e_REGDir = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\PTB")
         e_REGDir.SetValue("fStops", s_Val)
+        e_REGDir.Close()
         e_REGDir = Nothing
 
     End Sub
