@@ -48,6 +48,7 @@ Partial Public Class frmPTBox
 		If IsNumeric(txtGMTDeviation.Text) Then
 			loReg.SetValue("GMT", txtGMTDeviation.Text)
 		End If
+		loReg.Close()
 		loReg = Nothing
 
 		Dim loNotify As AF_Notify = New AF_Notify(Me, Me)
@@ -225,6 +226,7 @@ Partial Public Class frmPTBox
 		txtGMTDeviation.Text = loReg.GetValue("GMT", "0")
 		llbLat.DegreesDec = loReg.GetValue("Latitude", "0")
 		llbLon.DegreesDec = loReg.GetValue("Longitude", "0")
+		loReg.Close()
 		loReg = Nothing
 
 	End Sub 'frmPTBox_Load
