@@ -4,9 +4,11 @@ Partial Class frmReleaseDetails
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
-            If Not (components Is Nothing) Then
+            If Not (Me.me_DAL Is Nothing) Then
                 Me.me_DAL.Detach()
                 Me.me_DAL = Nothing
+            End If
+            If Not (components Is Nothing) Then
                 components.Dispose()
             End If
         End If
