@@ -36,10 +36,10 @@ Public Class frmReleaseDetails
         Dim ls_xml As String, ls_response As String
         Dim lc_connectionDetails As AppFrame.AF_DAL.clsConnectionDetails
 
-        ' mi_CopyNum still holds the shown entry's copy number, which the write below uses.
-        dgReleaseDetails.RemoveItem(dgReleaseDetails.SelectedIndex)
+        ' The copy number is read from the selected grid row before that row is removed.
+        ls_xml = "<Data ImageNum=""" + txtINum.Text + """ CopyNum=""" + CStr(CInt(dgReleaseDetails.CellText(-2, mci_colIdx_RD_CopyNum))) + """ />"
 
-        ls_xml = "<Data ImageNum=""" + txtINum.Text + """ CopyNum=""" + CStr(mi_CopyNum) + """ />"
+        dgReleaseDetails.RemoveItem(dgReleaseDetails.SelectedIndex)
 
         me_DAL.DataWrite(81, ls_xml, ls_response, lc_connectionDetails)
         If dgReleaseDetails.Rows > 0 Then
@@ -48,6 +48,7 @@ Public Class frmReleaseDetails
             txtNotes.Text = ""
             txtCopyNum.Text = ""
         End If
+        mi_RDRow = dgReleaseDetails.SelectedIndex
     End Sub
 
     Private Sub btnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.Click
@@ -98,6 +99,7 @@ Public Class frmReleaseDetails
                 ' Select the appended last row before p_SetEntry so the fields show the saved
                 ' entry.
                 dgReleaseDetails.SelectedIndex = dgReleaseDetails.Rows - 1
+                mi_RDRow = dgReleaseDetails.SelectedIndex
                 p_SetEntry()
             Else
                 ' Updates the row last clicked, which may differ from the current selection.
