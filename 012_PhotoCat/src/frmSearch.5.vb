@@ -65,8 +65,12 @@ Partial Public Class frmSearch
 		Dim s_SQL As String
 		
 		[of].LoadData(me_CustomDatasets, False)
-		If [of].ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+		If [of].ShowDialog() <> Windows.Forms.DialogResult.OK Then
+			[of].Dispose()
+			Exit Sub
+		End If
 		o_XMLIn.LoadXml([of].SelectedData)
+		[of].Dispose()
 		
 		' The chosen dataset is in the first child of the returned XML's root. Only the first
 		' value of that dataset is used for both the text and the CDID.
@@ -551,8 +555,16 @@ ExitProc:
 		' Spread leftover space across the gaps between thumbnails. Continuing the example: (750 -
 		' 6 * 100) \ 5 = 30 units between columns. The divisor is the gap count, one less than the
 		' images per row or column.
-		mi_RowPadding = (i_PageHeight - (mi_ImagesPerCol * tnvResults.ThumbnailSize)) \ (mi_ImagesPerCol - 1)
-		mi_ColPadding = (i_PageWidth - (mi_ImagesPerRow * tnvResults.ThumbnailSize)) \ (mi_ImagesPerRow - 1)
+		If mi_ImagesPerCol > 1 Then
+			mi_RowPadding = (i_PageHeight - (mi_ImagesPerCol * tnvResults.ThumbnailSize)) \ (mi_ImagesPerCol - 1)
+		Else
+			mi_RowPadding = 0
+		End If
+		If mi_ImagesPerRow > 1 Then
+			mi_ColPadding = (i_PageWidth - (mi_ImagesPerRow * tnvResults.ThumbnailSize)) \ (mi_ImagesPerRow - 1)
+		Else
+			mi_ColPadding = 0
+		End If
 		mi_NumTNVImages = tnvResults.ImageCount
 		mi_ImagesPrinted = 0
 		
@@ -588,6 +600,7 @@ ExitProc:
                 ' Save As with their current images copied in.
                 If mi_PFID < -1 Then
                     p_PFSaveAS(True, False)
+                    If mb_PFHasChanged Then d_Result = DialogResult.Cancel
                 Else
                     p_PFSave(mi_PFID, s_PFName)
                 End If
