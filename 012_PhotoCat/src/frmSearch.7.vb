@@ -68,7 +68,8 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
           Controller.Notify(X_Notify)
 
           X_Notify = Nothing
-        Catch
+        Catch ex As Exception
+          MessageBox.Show(ex.Message, "Attach To Logbook", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
       End If
     End If
@@ -200,6 +201,8 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
     e.HasMorePages = (mi_ImagesPrinted < mi_NumTNVImages)
 
     l_Font.Dispose()
+    l_SF.Dispose()
+    l_Pen.Dispose()
   End Sub
 
 
@@ -333,6 +336,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
               End If
             End With
           End If
+          rkSub.Close()
           rkSub = Nothing
         End If
 
@@ -359,6 +363,12 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
             s_Val = .Bottom & "," & .Top & "," & .Left & "," & .Right
           End With
           rkSub.SetValue("Margins", s_Val)
+          rkSub.Close()
+        ElseIf System.Globalization.RegionInfo.CurrentRegion.IsMetric And Type.GetType("Mono.Runtime") Is Nothing Then
+          me_PageSettings.Margins.Bottom = CInt(Math.Round(me_PageSettings.Margins.Bottom / 2.54))
+          me_PageSettings.Margins.Top = CInt(Math.Round(me_PageSettings.Margins.Top / 2.54))
+          me_PageSettings.Margins.Left = CInt(Math.Round(me_PageSettings.Margins.Left / 2.54))
+          me_PageSettings.Margins.Right = CInt(Math.Round(me_PageSettings.Margins.Right / 2.54))
         End If
 
       Case 4
