@@ -355,6 +355,7 @@ Partial Public Class frmCtgMain
                 End If
             End If
         End If
+        lo_Reg.Close()
         lo_Reg = Nothing
 
         txtIPath.Focus()

@@ -396,6 +396,7 @@ Partial Public Class frmCtgMain
         tcMain.Visible = (tcMain.TabPages.Count > 0)
         ' Mono leaves the page that takes the place of a removed selected page hidden.
         If tcMain.Visible Then tcMain.SelectedTab.Show()
+        key.Close()
         key = Nothing
     End Sub
 

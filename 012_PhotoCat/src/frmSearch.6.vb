@@ -675,6 +675,7 @@ Partial Public Class frmSearch
             tcDataTrees.TabPages.Remove(tpSubjects)
         End If
 
+        lo_RegKey.Close()
         lo_RegKey = Nothing
 
         hpMain.HelpNamespace = System.IO.Path.GetDirectoryName(Application.ExecutablePath) & "\Help\PhotoCat.chm"
