@@ -414,8 +414,8 @@ Partial Public Class frmCtgMain
                     Controller.Notify(lo_Notification)
                     lo_Notification = Nothing
 
-                Catch
-                    '---Must have failed the insert.
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "Attach To Logbook", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             End If
