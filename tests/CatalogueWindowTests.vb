@@ -552,6 +552,8 @@ Public Class CatalogueWindowTests
                                         Press("btnNew")(f)
                                         Press("btnSave", "txtNotes", s_Notes)(f)
                                      Next
+                                     ' New, then Delete with the saved second copy still selected.
+                                     Press("btnNew")(f)
                                      Press("btnDelete")(f)
                                      Press("btnClose")(f)
                                   End Sub)

@@ -20,6 +20,14 @@ Public Class DataComboTests
    End Sub
 
    <Fact>
+   Public Sub ScrollToSelectsItsRowWhenAnEarlierRowShowsTheSameText()
+      Dim l_Combo = NewCombo()
+      l_Combo.AddItem("<Data><CmrID>9</CmrID><CmrDsc>F100</CmrDsc></Data>", -1, "", False)
+      l_Combo.ScrollTo("CmrID", "9")
+      Assert.Equal("9", l_Combo.ItemData("CmrID"))
+   End Sub
+
+   <Fact>
    Public Sub ScrollToAMissingValueKeepsTheSelection()
       Dim l_Combo = NewCombo()
       l_Combo.ScrollTo("CmrID", "42")

@@ -818,6 +818,11 @@ Public Class SearchTests
       AddImage("Alpha")
       Open()
       SearchAll()
+      ' Yes, then the Save As dialog cancelled: nothing is saved, so the window stays.
+      mo_Answers.Enqueue({"Yes"})
+      mo_Answers.Enqueue({"Cancel"})
+      mo_Search.Close()
+      Assert.Single(mo_Main.MdiChildren)
       mo_Answers.Enqueue({"Cancel"})
       mo_Search.Close()
       Assert.Single(mo_Main.MdiChildren)
