@@ -355,6 +355,7 @@ Partial Public Class frmCtgMain
                 End If
             End If
         End If
+        lo_Reg.Close()
         lo_Reg = Nothing
 
         txtIPath.Focus()
@@ -413,8 +414,8 @@ Partial Public Class frmCtgMain
                     Controller.Notify(lo_Notification)
                     lo_Notification = Nothing
 
-                Catch
-                    '---Must have failed the insert.
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "Attach To Logbook", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             End If
