@@ -1,5 +1,5 @@
 ' Test helper: a new catalogue database, as the README makes one, for the data tests.
-'   Dim s_File = Catalogue.NewFile()                 ' a new SQLite file from 012_PhotoCat/src/PhotoCat.sql
+'   Dim s_File = Catalogue.NewFile()                 ' a new SQLite file from PhotoCat/PhotoCat.sql
 '   Dim s_Params = Catalogue.DBParams(s_File)        ' <Params Provider="Jet" ... DataBase="file" ... />,
 '                                                    ' as frmDataSources gives it: for New XX_DAL(s_Params),
 '                                                    ' DataWords.DBParams and the like
