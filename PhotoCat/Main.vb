@@ -119,7 +119,7 @@ Partial Public Class frmCtgMain
                             ' put the tab page back in if necessary
                             If me_CustomDatasets.ChildNodes.Count = 0 Then
                                 ' need to retrieve the xml structures that are about to be shown
-                                Dim sXML As String = me_DAL.DataRead(16, "")
+                                Dim sXML As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSets_List, "")
                                 me_CustomDatasets.LoadXml(sXML)
                                 AF_Utils.SetXMLAttribute(me_CustomDatasets.ChildNodes(0), "DSType", 1)
                                 PC_Main.CustomData_LoadFields(me_CustomDatasets, dpCustomData, me_DAL, True)

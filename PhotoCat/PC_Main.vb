@@ -141,7 +141,7 @@ Public Module PC_Main
 				e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
 				e_Doc = New XmlDocument
 				If i_ExportSource <> frmExportOptions.ExportSourceOptions.ES_Thumbnail Then
-					s_XML = e_DAL.DataRead(37, "<Data ImageNum=""" & s_ImageNum & """ />")
+					s_XML = e_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Image_Read, "<Data ImageNum=""" & s_ImageNum & """ />")
 					e_Doc.LoadXml(s_XML)
 					s_Path = GetXMLText(e_Doc.ChildNodes(0).ChildNodes(0), "ImagePath", False, "", "")
 					s_Vol = GetXMLText(e_Doc.ChildNodes(0).ChildNodes(0), "ImageVolume", False, "", "")
@@ -214,7 +214,7 @@ Public Module PC_Main
 			s_Label = GetXMLText(o_Node, "Label", False, "", "")
 			e_DataPanel.AddField(DataPanel.DataPanel.DP_FieldTypes.DP_FT_DataCombo, s_CDSID, s_Label, b_AllowUpdate)
 			s_XML = "<Data CDSID=""" & s_CDSID & """ />"
-			s_List = e_DAL.DataRead(12, s_XML)
+			s_List = e_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_List, s_XML)
 			e_DataPanel.LoadDDData(s_CDSID, s_List, "CDID", "DataValue", False)
 		Next
 

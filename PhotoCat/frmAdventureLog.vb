@@ -46,7 +46,7 @@ Public Class frmAdventureLog
         Dim l_XMLDom As XmlDocument
 
         l_XML_IN = "<Data LBID=""" & mi_LBID & """ EntryNum=""" & mi_LBEEntryNum & """ />"
-        l_XML_OUT = me_DAL.DataRead(56, l_XML_IN)
+        l_XML_OUT = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_LBE_Images_List, l_XML_IN)
 
         l_XMLDom = New XmlDocument
         l_XMLDom.LoadXml(l_XML_OUT)
@@ -163,7 +163,7 @@ Public Class frmAdventureLog
         dgLBEntries.AddColumn(120, "When", "dd MMM yyyy HH:mm", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "EntryDate", "")
         dgLBEntries.AddColumn(319, "Notes", "", HorizontalAlignment.Left, DataGrid.DataGrid.DG_ColEditOptions.DG_CE_None, "Notes", "")
 
-        _XML_OUT = me_DAL.DataRead(47, "")
+        _XML_OUT = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_LB_List, "")
         ' Loading the combo sets up the log books. Selecting one runs
         ' dcLogBooks_SelectedIndexChanged, which loads the summary, the entries and the
         ' thumbnails.
@@ -210,7 +210,7 @@ Public Class frmAdventureLog
 
 
         Try
-            me_DAL.DataWrite(54, l_XML_IN, l_XML_OUT, Nothing)
+            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LBE_Image_Remove, l_XML_IN, l_XML_OUT, Nothing)
         Catch ex As Exception
             'Ignore any errors
         End Try
@@ -231,7 +231,7 @@ Public Class frmAdventureLog
 
             l_XML_IN = "<Data LBID=""" & mi_LBID & """ />"
 
-            me_DAL.DataWrite(49, l_XML_IN, l_XML_OUT, Nothing)
+            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LB_Remove, l_XML_IN, l_XML_OUT, Nothing)
             tnvImages.Clear()
             dgLBEntries.Clear()
 
@@ -269,7 +269,7 @@ Public Class frmAdventureLog
             AF_Utils.SetXMLAttribute(l_XMLDoc.ChildNodes(0), "Name", l_Inputbox.InputText)
             AF_Utils.SetXMLAttribute(l_XMLDoc.ChildNodes(0), "Notes", "")
 
-            me_DAL.DataWrite(50, l_XMLDoc.ChildNodes(0).OuterXml, l_XML_OUT, Nothing)
+            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LB_Save, l_XMLDoc.ChildNodes(0).OuterXml, l_XML_OUT, Nothing)
 
             l_XMLDoc.LoadXml(l_XML_OUT)
             If l_XMLDoc.ChildNodes(0).HasChildNodes Then
@@ -295,7 +295,7 @@ Public Class frmAdventureLog
         ' The request is built before any p_SetEntry call because mi_LBEEntryNum still holds the
         ' deleted entry's number here; p_SetEntry would overwrite it with the next row's number.
         l_XML_IN = "<Data LBID=""" & mi_LBID & """ EntryNum=""" & mi_LBEEntryNum & """ />"
-        me_DAL.DataWrite(52, l_XML_IN, l_XML_OUT, Nothing)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LBE_Remove, l_XML_IN, l_XML_OUT, Nothing)
 
         If dgLBEntries.Rows > 0 Then
             p_SetEntry()
@@ -330,7 +330,7 @@ Public Class frmAdventureLog
         AF_Utils.SetXMLAttribute(l_DocXML.ChildNodes(0), "Notes", txtLBENotes.Text)
 
         ' InnerXml of the document is the root element, the same text as its OuterXml.
-        me_DAL.DataWrite(53, l_DocXML.InnerXml, l_XML_OUT, Nothing)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LBE_Save, l_DocXML.InnerXml, l_XML_OUT, Nothing)
 
         ' An EntryNum of -1 means the entry was never saved. The reply row becomes a new grid row,
         ' and p_SetEntry then takes the stored EntryNum from it, so later saves update that entry.
@@ -367,7 +367,7 @@ Public Class frmAdventureLog
 
         ' Only the Name is pushed back into the combo item, and not when the write refused it as
         ' a duplicate (LBID -1). Notes are kept on the server and reread on the next selection.
-        me_DAL.DataWrite(50, l_XMLDoc.OuterXml, l_XML_OUT, Nothing)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LB_Save, l_XMLDoc.OuterXml, l_XML_OUT, Nothing)
         l_XMLDoc.LoadXml(l_XML_OUT)
         If AF_Utils.GetXMLText(l_XMLDoc.ChildNodes(0), "LBID", True, "", "") <> "-1" Then dcLogBooks.ItemData("Name", -1) = txtPSName.Text
     End Sub
@@ -381,7 +381,7 @@ Public Class frmAdventureLog
         mi_LBID = dcLogBooks.ItemData("LBID", -1)
         'Load up the name / notes given the LBID (every Ps will have one)
         l_XML_IN = "<Data LBID=""" & mi_LBID & """ />"
-        l_XMLDoc.LoadXml(me_DAL.DataRead(48, l_XML_IN))
+        l_XMLDoc.LoadXml(me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_LB_Read, l_XML_IN))
         l_Name = AF_Utils.GetXMLText(l_XMLDoc.ChildNodes(0).ChildNodes(0), "Name", False, "", "")
         txtPSName.Text = l_Name
         txtNotes.Text = AF_Utils.GetXMLText(l_XMLDoc.ChildNodes(0).ChildNodes(0), "Notes", False, "", "")
@@ -391,7 +391,7 @@ Public Class frmAdventureLog
         gbLBDetails.Text = l_Name & " Details"
 
         'Load up the grid the all the LBEs having a LBID equal to the one just selected
-        l_XML_OUT = me_DAL.DataRead(51, l_XML_IN)
+        l_XML_OUT = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_LBE_List, l_XML_IN)
         dgLBEntries.LoadXML(l_XML_OUT, "", True, False)
 
         'Clears the LBEntries currently being edited

@@ -65,13 +65,13 @@ Public Class frmCameraData
 
             me_DAL = New PC_DAL(ms_RegKey)
 
-            Dim s_XML As String = me_DAL.DataRead(19, "")
+            Dim s_XML As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Film_List, "")
             dcFilm.LoadFromXML(s_XML, "MfrDsc,~ ,FilmDsc", False)
 
-            s_XML = me_DAL.DataRead(26, "")
+            s_XML = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_List, "")
             dcFilmSpeed.LoadFromXML(s_XML, "Description", False)
 
-            s_XML = me_DAL.DataRead(2, "")
+            s_XML = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Cameras_List, "")
             dcCameras.LoadFromXML(s_XML, "MfrDsc,~ ,CmrTypeDsc,~ ,SerialNo", False)
 
         End If
@@ -108,10 +108,10 @@ Public Class frmCameraData
             Dim ms_Message As String = "Film Speed " & ms_FSpeed & " is not in the data base. Do you wish to add it now?"
             If MessageBox.Show(ms_Message, "New Film Speed", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 Dim ms_Description As String = "<Data><Description>" & ms_FSpeed & "</Description></Data>"
-                me_DAL.DataWrite(25, ms_Description, "", Nothing)
+                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_Insert, ms_Description, "", Nothing)
 
                 ' The list is reloaded so the new speed has its FSpeedID and can be selected.
-                ms_Description = me_DAL.DataRead(26, "")
+                ms_Description = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmSpeed_List, "")
                 dcFilmSpeed.LoadFromXML(ms_Description, "Description", False)
                 dcFilmSpeed.ScrollTo("Description", ms_FSpeed)
                 Dim e_Notify As New AF_Notify(Me, Me)
@@ -124,7 +124,7 @@ Public Class frmCameraData
 		Dim e_Doc As XmlDocument
 		' The path is escaped so quotes or ampersands in the file name cannot break the attribute
 		' XML.
-		Dim ms_XML As String = me_DAL.DataRead(22, "<Data FileName=" & Chr(34) & System.Security.SecurityElement.Escape(lblDataFile.Text) & Chr(34) & " />")
+		Dim ms_XML As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmRoll_Read_ByFile, "<Data FileName=" & Chr(34) & System.Security.SecurityElement.Escape(lblDataFile.Text) & Chr(34) & " />")
 		e_Doc = New XmlDocument
 		e_Doc.LoadXml(ms_XML)
 
@@ -168,14 +168,14 @@ Public Class frmCameraData
 				' A new roll is written and then read back by file name to learn its FRollID.
 				' Later reads then take the update branch instead of creating a second roll.
 				If mi_FRollID = -1 Then
-					me_DAL.DataWrite(21, e_Doc.OuterXml, "", Nothing)
+					me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmRoll_Insert, e_Doc.OuterXml, "", Nothing)
 
-					Dim lms_XML As String = me_DAL.DataRead(22, "<Data FileName=" & Chr(34) & System.Security.SecurityElement.Escape(lblDataFile.Text) & Chr(34) & " />")
+					Dim lms_XML As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmRoll_Read_ByFile, "<Data FileName=" & Chr(34) & System.Security.SecurityElement.Escape(lblDataFile.Text) & Chr(34) & " />")
 					e_Doc.LoadXml(lms_XML)
 					mi_FRollID = AF_Utils.GetXMLText(e_Doc.ChildNodes(0).ChildNodes(0), "FRollID", False, "-1", "")
 				Else
 					AF_Utils.SetXMLAttribute(e_Doc.ChildNodes(0), "FRollID", CStr(mi_FRollID))
-					me_DAL.DataWrite(24, e_Doc.OuterXml, "", Nothing)
+					me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_FilmRoll_Update, e_Doc.OuterXml, "", Nothing)
 				End If
 
 				' This is set after both branches, so the frame carries the roll ID whether the

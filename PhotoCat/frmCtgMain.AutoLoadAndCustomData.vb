@@ -68,7 +68,7 @@ Partial Public Class frmCtgMain
 
         Try
             s_XML = "<Data PFID=""" & i_PFID & """ Index=""-1"" ><ImageNum>" & i_ImageNum & "</ImageNum></Data>"
-            me_DAL.DataWrite(72, s_XML, s_Result, Nothing)
+            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_AddImage, s_XML, s_Result, Nothing)
 
             ' The notification is sent only after DataWrite returns; an ignored duplicate sends
             ' none.
@@ -282,7 +282,7 @@ Partial Public Class frmCtgMain
 
                                 ' The reply must hold MaxImageNum on the first child of its root
                                 ' element, or the conversion below throws.
-                                s_Max = me_DAL.DataRead(45, "")
+                                s_Max = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Images_HighestNumber, "")
                                 Dim e_MaxXML As New Xml.XmlDocument
                                 e_MaxXML.LoadXml(s_Max)
                                 i_MaxImageNum = CInt(AF_Utils.GetXMLText(e_MaxXML.ChildNodes(0).ChildNodes(0), "MaxImageNum", False, "", ""))
@@ -424,7 +424,7 @@ Partial Public Class frmCtgMain
         Dim s_ImageCustomXML As String
 
         s_SearchXML = "<Data ImageNum=""" & s_ImageNum & """ />"
-        s_ImageCustomXML = me_DAL.DataRead(17, s_SearchXML)
+        s_ImageCustomXML = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomImageData_Read, s_SearchXML)
 
         dpCustomData.SetValues(s_ImageCustomXML)
 

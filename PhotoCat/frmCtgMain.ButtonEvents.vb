@@ -32,7 +32,7 @@ Partial Public Class frmCtgMain
             ' The portfolio list is fetched once and then reused. The flag below is cleared only
             ' after LoadXml succeeds, so a failed read is retried on the next click.
             If me_PortfolioList Is Nothing Then me_PortfolioList = New XmlDocument
-            me_PortfolioList.LoadXml(me_DAL.DataRead(76, ""))
+            me_PortfolioList.LoadXml(me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolios_List, ""))
             ' DSType is set on the root element of the cached list, so every later use of
             ' me_PortfolioList carries it.
             AF_Utils.SetXMLAttribute(me_PortfolioList.ChildNodes(0), "DSType", CStr(3)) '3 is used for selecting one portfolio.
@@ -145,7 +145,7 @@ Partial Public Class frmCtgMain
 
                     'Update the database
                     lsChangeSQL = "<Data CDSID=" & Chr(34) & lsCDSID & Chr(34) & " Label=" & Chr(34) & System.Security.SecurityElement.Escape(lfrm_Label.InputText) & Chr(34) & " CDSTypeID=" & Chr(34) & CStr(1) & Chr(34) & " />"
-                    me_DAL.DataWrite(15, lsChangeSQL, lsResponse)
+                    me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSet_Save, lsChangeSQL, lsResponse)
 
                     'Redraw the datset in the side list.
                     lo_Element = CType(me_CustomDatasets.ChildNodes(0).SelectSingleNode("//Label[../CDSID='" & lsCDSID & "']"), XmlElement)
@@ -190,7 +190,7 @@ Partial Public Class frmCtgMain
 
                 'Insert into the database.
                 lsSQLSafe = "<Data CDSID=" & Chr(34) & "-1" & Chr(34) & " Label=" & Chr(34) & System.Security.SecurityElement.Escape(lfrm_New.InputText) & Chr(34) & " CDSTypeID=" & Chr(34) & CStr(1) & Chr(34) & " />"
-                me_DAL.DataWrite(15, lsSQLSafe, lsResponse)
+                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSet_Save, lsSQLSafe, lsResponse)
 
                 'Extract the new ID.
                 lo_Response = New XmlDocument
@@ -265,7 +265,7 @@ Partial Public Class frmCtgMain
             If MessageBox.Show(lsMsg, "Remove Custom Data", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 
                 'Remove it from the DB and then the UI.
-                me_DAL.DataWrite(14, lo_DataDoc.OuterXml, lsResponse)
+                me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSet_Remove, lo_DataDoc.OuterXml, lsResponse)
                 Dim lsCDSID As String = AF_Utils.GetXMLText(lo_DataDoc.ChildNodes(0).ChildNodes(0), "CDSID", False)
                 ' RemoveChild on the root needs the match to be a direct Data child of that root.
                 lo_Element = CType(me_CustomDatasets.ChildNodes(0).SelectSingleNode("Data[CDSID='" & lsCDSID & "']"), XmlElement)
@@ -405,7 +405,7 @@ Partial Public Class frmCtgMain
                 Try
 
                     'Insert into the database.
-                    me_DAL.DataWrite(55, lsSQLSafe, lsResponse)
+                    me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_LBE_Image_Save, lsSQLSafe, lsResponse)
 
                     ' Message 11 goes out only if DataWrite returns. An exception skips the
                     ' notification.

@@ -159,7 +159,7 @@ Partial Public Class frmCtgMain
     Dim xml_DataStorage As New XmlDocument
     xml_DataStorage.LoadXml("<Data />")
     SetXMLAttribute(xml_DataStorage.ChildNodes(0), "BranchSQL", e.BranchSQL)
-    Dim str_Response As String = me_DAL.DataRead(39, xml_DataStorage.OuterXml)
+    Dim str_Response As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageCount_ForLocation, xml_DataStorage.OuterXml)
     xml_DataStorage.LoadXml(str_Response)
     Dim num_ImagesUsingLocation As Integer = GetXMLText(xml_DataStorage.ChildNodes(0).ChildNodes(0), "NumImages", False, "", "")
     If num_ImagesUsingLocation > 0 Then
@@ -198,7 +198,7 @@ Partial Public Class frmCtgMain
           SetXMLAttribute(xml_DataStorage.ChildNodes(0), "NewLcnID", e.NewOwnerID)
           ' Images are moved to NewLcnID through e.DBConnection, the connection the tree delete
           ' was given, and only after the user answers Yes.
-          me_DAL.DataWrite(63, xml_DataStorage.OuterXml, str_Response, e.DBConnection)
+          me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_Location_SetNew, xml_DataStorage.OuterXml, str_Response, e.DBConnection)
         Else
           e.Cancel = True
         End If
@@ -213,7 +213,7 @@ Partial Public Class frmCtgMain
     Dim xml_DataStorage As New XmlDocument
     xml_DataStorage.LoadXml("<Data />")
     SetXMLAttribute(xml_DataStorage.ChildNodes(0), "BranchSQL", e.SubTreeSQL)
-    Dim str_Response As String = me_DAL.DataRead(39, xml_DataStorage.OuterXml)
+    Dim str_Response As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageCount_ForLocation, xml_DataStorage.OuterXml)
     xml_DataStorage.LoadXml(str_Response)
     Dim num_ImagesUsingLocation As Integer = GetXMLText(xml_DataStorage.ChildNodes(0).ChildNodes(0), "NumImages", False, "", "")
     ' A sub-tree delete offers no move; any image still using a location in it cancels the delete.
@@ -275,7 +275,7 @@ Partial Public Class frmCtgMain
     xml_DataStorage.LoadXml("<Data />")
     SetXMLAttribute(xml_DataStorage.ChildNodes(0), "BranchSQL", e.BranchSQL)
     SetXMLAttribute(xml_DataStorage.ChildNodes(0), "TreeID", str_TreeID)
-    Dim str_Response As String = me_DAL.DataRead(40, xml_DataStorage.OuterXml)
+    Dim str_Response As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageCount_ForMVCD, xml_DataStorage.OuterXml)
     xml_DataStorage.LoadXml(str_Response)
     Dim num_ImagesWithTopic As Integer = GetXMLText(xml_DataStorage.ChildNodes(0).ChildNodes(0), "NumImages", False, "", "")
     If num_ImagesWithTopic > 0 Then
@@ -301,7 +301,7 @@ Partial Public Class frmCtgMain
         SetXMLAttribute(xml_DataStorage.ChildNodes(0), "TreeID", str_TreeID)
         ' Links between images and this branch are written away only after Yes, on the tree's own
         ' connection; No cancels the delete.
-        me_DAL.DataWrite(41, xml_DataStorage.OuterXml, str_Response, e.DBConnection)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageMVCD_Remove, xml_DataStorage.OuterXml, str_Response, e.DBConnection)
       Else
         e.Cancel = True
       End If
@@ -323,7 +323,7 @@ Partial Public Class frmCtgMain
     xml_DataStorage.LoadXml("<Data />")
     SetXMLAttribute(xml_DataStorage.ChildNodes(0), "BranchSQL", e.SubTreeSQL)
     SetXMLAttribute(xml_DataStorage.ChildNodes(0), "TreeID", str_TreeID)
-    Dim str_Response As String = me_DAL.DataRead(40, xml_DataStorage.OuterXml)
+    Dim str_Response As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageCount_ForMVCD, xml_DataStorage.OuterXml)
     xml_DataStorage.LoadXml(str_Response)
     Dim num_ImagesWithTopic As Integer = GetXMLText(xml_DataStorage.ChildNodes(0).ChildNodes(0), "NumImages", False, "", "")
     If num_ImagesWithTopic > 0 Then
@@ -347,7 +347,7 @@ Partial Public Class frmCtgMain
         xml_DataStorage.LoadXml("<Data />")
         SetXMLAttribute(xml_DataStorage.ChildNodes(0), "BranchSQL", e.SubTreeSQL)
         SetXMLAttribute(xml_DataStorage.ChildNodes(0), "TreeID", str_TreeID)
-        me_DAL.DataWrite(41, xml_DataStorage.OuterXml, str_Response, e.DBConnection)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageMVCD_Remove, xml_DataStorage.OuterXml, str_Response, e.DBConnection)
       Else
         e.Cancel = True
       End If
@@ -368,7 +368,7 @@ Partial Public Class frmCtgMain
     xml_DataStorage.LoadXml("<Data />")
     SetXMLAttribute(xml_DataStorage.ChildNodes(0), "BranchSQL", e.SubTreeSQL)
     SetXMLAttribute(xml_DataStorage.ChildNodes(0), "TreeID", str_TreeID)
-    Dim str_Response As String = me_DAL.DataRead(40, xml_DataStorage.OuterXml)
+    Dim str_Response As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageCount_ForMVCD, xml_DataStorage.OuterXml)
     xml_DataStorage.LoadXml(str_Response)
     Dim num_ImagesWithTopic As Integer = GetXMLText(xml_DataStorage.ChildNodes(0).ChildNodes(0), "NumImages", False, "", "")
     If num_ImagesWithTopic > 0 Then
@@ -392,7 +392,7 @@ Partial Public Class frmCtgMain
         xml_DataStorage.LoadXml("<Data />")
         SetXMLAttribute(xml_DataStorage.ChildNodes(0), "BranchSQL", e.SubTreeSQL)
         SetXMLAttribute(xml_DataStorage.ChildNodes(0), "TreeID", str_TreeID)
-        me_DAL.DataWrite(41, xml_DataStorage.OuterXml, str_Response, e.DBConnection)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_ImageMVCD_Remove, xml_DataStorage.OuterXml, str_Response, e.DBConnection)
       Else
         e.Cancel = True
       End If
@@ -520,7 +520,7 @@ Partial Public Class frmCtgMain
     Dim xml_DataStorage As String = "<Data CDSID=""" & e.ID & """ />"
     dataForm.LoadData(xml_DataStorage)
     If dataForm.ShowDialog = DialogResult.OK Then
-      Dim dialogData As String = me_DAL.DataRead(12, xml_DataStorage)
+      Dim dialogData As String = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomData_List, xml_DataStorage)
       ' The panel is reloaded from the database only when the dialog returns OK.
       dpCustomData.LoadDDData(e.ID, dialogData, "CDID", "DataValue", False)
 

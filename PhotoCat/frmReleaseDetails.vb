@@ -41,7 +41,7 @@ Public Class frmReleaseDetails
 
         dgReleaseDetails.RemoveItem(dgReleaseDetails.SelectedIndex)
 
-        me_DAL.DataWrite(81, ls_xml, ls_response, lc_connectionDetails)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_RD_Remove, ls_xml, ls_response, lc_connectionDetails)
         If dgReleaseDetails.Rows > 0 Then
             p_SetEntry()
         Else
@@ -82,7 +82,7 @@ Public Class frmReleaseDetails
         xmlDoc.ChildNodes(0).AppendChild(ln_CopyNumElement)
         ln_CopyNumElement = Nothing
 
-        me_DAL.DataWrite(82, xmlDoc.OuterXml, ls_response, lc_connectionDetails)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_RD_Save, xmlDoc.OuterXml, ls_response, lc_connectionDetails)
 
         lxmlDoc_response = New XmlDocument
         lxmlDoc_response.LoadXml(ls_response)
@@ -138,6 +138,6 @@ Public Class frmReleaseDetails
         txtTitle.Text = Title
 
         ls_xml = "<Data ImageNum=""" + CStr(ImageNum) + """ />"
-        dgReleaseDetails.LoadXML(me_DAL.DataRead(80, ls_xml), "", True, False)
+        dgReleaseDetails.LoadXML(me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_RD_List, ls_xml), "", True, False)
     End Sub
 End Class

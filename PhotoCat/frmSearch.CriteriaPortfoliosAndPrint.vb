@@ -315,7 +315,7 @@ Partial Public Class frmSearch
 		Dim s_ImageNum As String
 		Dim s_Data As String
 		
-		s_Data = me_DAL.DataRead(95, "<Data Sequence=""" & i_Sequence & """ />")
+		s_Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Thumbnails_Load, "<Data Sequence=""" & i_Sequence & """ />")
 		o_XMLIn.LoadXml(s_Data)
 		
         o_Notify = New AF_Notify(Me, Me)
@@ -389,7 +389,7 @@ Partial Public Class frmSearch
 		AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "Notes", dgPortfolios.CellText(dgPortfolios.FindItem("PFID", CStr(i_PFID), False), 3))
 		AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "PFID", CStr(i_PFID))
 		AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "PFDsc", s_PFName)
-		me_DAL.DataWrite(74, o_PFData.OuterXml, s_Data)
+		me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Save, o_PFData.OuterXml, s_Data)
 		dgPortfolios.CellText(mi_PFRowIdx, 2) = CStr(dgResults.Rows)
 		mb_IsNewSearch = False
 		mb_PFHasChanged = False
@@ -460,7 +460,7 @@ Partial Public Class frmSearch
 					AF_Utils.SetXMLAttribute(o_PFData.ChildNodes(0), "Rename", "Y")
 				End If
 				
-				me_DAL.DataWrite(74, o_PFData.OuterXml, s_Data)
+				me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Save, o_PFData.OuterXml, s_Data)
 				o_PFData.LoadXml(s_Data)
 				s_NewPFID = AF_Utils.GetXMLText(o_PFData.ChildNodes(0), "PFID", True)
 				

@@ -289,7 +289,7 @@ Partial Public Class frmSearch
 
         ' The owner list is written to the database before the search runs, because the EXISTS
         ' clause below reads those rows back from PC_OwnerSearch.
-        me_DAL.DataWrite(67, s_Owners.ToString, s_Error, Nothing)
+        me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_OwnerSearch_Save, s_Owners.ToString, s_Error, Nothing)
 
         o_DiffOwners.Clear()
         o_DiffOwners = Nothing
@@ -337,7 +337,7 @@ Partial Public Class frmSearch
                     If Not PC_Main.gb_IsRegistered And CDbl(s_Value) > 100 Then
                         Controller.Notify(e_Notify)
                     Else
-                        s_XML = me_DAL.DataRead(37, "<Data ImageNum=""" & s_Value & """ />")
+                        s_XML = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Image_Read, "<Data ImageNum=""" & s_Value & """ />")
 
                         e_XML.LoadXml(s_XML)
 
@@ -401,7 +401,7 @@ Partial Public Class frmSearch
         Dim s_ImageNum As String
 
         'Get list of filenames
-        s_XML = me_DAL.DataRead(43, "")
+        s_XML = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Images_ListByPath, "")
 
         'Create an XML document from the response which contains a list of image files
         e_XML = New XmlDocument
@@ -563,7 +563,7 @@ Partial Public Class frmSearch
             ' This full statement, ordering included, is also passed on to p_LoadThumbnails.
             ms_SearchSQL = ms_SearchSQL & " ORDER BY PC_Images.ImageNum"
 
-            s_XML = me_DAL.DataRead(83, ms_SearchSQL)
+            s_XML = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Search, ms_SearchSQL)
             dgResults.LoadXML(s_XML, "", True, False)
 
             e_XML = New XmlDocument
@@ -681,7 +681,7 @@ Partial Public Class frmSearch
         s_Word = s_Word.ToUpper
 
         s_Key = "<Data IndexWord=""" & s_Word & """ />"
-        s_XML = Me.me_DAL.DataRead(46, s_Key)
+        s_XML = Me.me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_KeywordOwners_List, s_Key)
         e_XML.LoadXml(s_XML)
         s_IDList = (GetXMLText(e_XML.ChildNodes.Item(0).ChildNodes.Item(0), "WordOwners", False, "", ""))
 

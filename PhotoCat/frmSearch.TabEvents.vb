@@ -206,7 +206,7 @@ Partial Public Class frmSearch
             Dim ls_Results As String
 
             ls_XML = "<Data PFID=""" & li_PFID & """ />"
-            me_DAL.DataWrite(73, ls_XML, ls_Results)
+            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Delete, ls_XML, ls_Results)
 
             ' If the deleted portfolio is the one on show, the results are cleared and nothing is
             ' marked as on show.
@@ -371,7 +371,7 @@ Partial Public Class frmSearch
 
         End If
 
-        ls_Results = me_DAL.DataRead(75, ls_XML_DataIN)
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_Show, ls_XML_DataIN)
 
         dgResults.LoadXML(ls_Results, "", True)
 
@@ -506,7 +506,7 @@ Partial Public Class frmSearch
 
         'Close the Search Object
         mb_AbortSearch = True
-        me_DAL.DataRead(83, "CloseSearch")
+        me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Search, "CloseSearch")
 
         me_DAL.Detach()
         me_DAL = Nothing
@@ -556,41 +556,41 @@ Partial Public Class frmSearch
         'Set up Cameras Data Grid Control:
         dgCameras.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CmrID")
         dgCameras.AddColumn(250, "Camera", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrDsc,~ ,CmrTypeDsc,~ , SerialNo")
-        ls_Results = me_DAL.DataRead(2, "")
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Cameras_List, "")
         dgCameras.LoadXML(ls_Results, "", True)
 
         'Set up Creators Data Grid Control:
         dgCreators.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "CreatorID")
         dgCreators.AddColumn(171, "Creator", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "Name")
-        ls_Results = me_DAL.DataRead(5, "")
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Creators_List, "")
         dgCreators.LoadXML(ls_Results, "", True)
 
         'Set up Film Types Data Grid Control:
         dgFilm.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "FilmID")
         dgFilm.AddColumn(250, "Film", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrDsc,~ ,FilmDsc")
-        ls_Results = me_DAL.DataRead(19, "")
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Film_List, "")
         dgFilm.LoadXML(ls_Results, "", True)
 
         'Set up Lenses Data Grid Control:
         dgLens.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "LensID")
         dgLens.AddColumn(250, "Lens", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrDsc,~ ,FocalLength,~mm f,fSMin,~-,fSMax")
-        ls_Results = me_DAL.DataRead(58, "")
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Lens_List, "")
         dgLens.LoadXML(ls_Results, "", True)
 
         'Set up Strobes Data Grid Control:
         dgStrobes.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "StrobeID")
         dgStrobes.AddColumn(250, "Strobe", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "MfrDsc,~ ,StrobeTypeDsc,~ ,SerialNo")
-        ls_Results = me_DAL.DataRead(88, "")
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_Strobes_List, "")
         dgStrobes.LoadXML(ls_Results, "", True)
 
         'Set up the DropDownCombo Fields for Aperture:
-        ls_Results = me_DAL.DataRead(32, "")
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_fStop_List, "")
         ' One read feeds both aperture combos.
         dcfStopsA.LoadFromXML(ls_Results, "fSDsc", False)
         dcfStopsB.LoadFromXML(ls_Results, "fSDsc", False)
 
         'Set up the DropDownCombo Fields for ShutterSpeed:
-        ls_Results = me_DAL.DataRead(85, "")
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_SSpeeds_List, "")
         dcSSFrom.LoadFromXML(ls_Results, "SSDsc", False)
         dcSSTo.LoadFromXML(ls_Results, "SSDsc", False)
 
@@ -604,7 +604,7 @@ Partial Public Class frmSearch
         dgPortfolios.AddColumn(340, "Portfolios", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "PFDsc")
         dgPortfolios.AddColumn(47, "Images", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "NumImages")
         dgPortfolios.AddColumn(0, "", "", HorizontalAlignment.Left, DG_ColEditOptions.DG_CE_None, "Notes")
-        ls_Results = me_DAL.DataRead(76, "")
+        ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolios_List, "")
         dgPortfolios.LoadXML(ls_Results, "", True)
 
         dtLocations.LoadData("PC_", "Locations", me_DAL.DBParams)
@@ -652,7 +652,7 @@ Partial Public Class frmSearch
         ls_Sel = CStr(lo_RegKey.GetValue("ShowCustomData", "no"))
         If ls_Sel = "yes" Then
             'Load the Definitions from the Database & Display the 'Custom Data' Pane: 
-            ls_Results = me_DAL.DataRead(16, "")
+            ls_Results = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSets_List, "")
             me_CustomDatasets.LoadXml(ls_Results)
             ' The dataset root is marked DSType 1 before the fields are built from it.
             SetXMLAttribute(me_CustomDatasets.ChildNodes(0), "DSType", CStr(1))
@@ -714,7 +714,7 @@ Partial Public Class frmSearch
 
         Try
 
-            me_DAL.DataWrite(72, ls_Sql, ls_Results)
+            me_DAL.DataWrite(PC_DAL.PC_ProcessIdentifiers.PC_PI_PFolio_AddImage, ls_Sql, ls_Results)
             p_AddImage(mi_PFDestID, False)
 
         Catch 'PK Error:
