@@ -23,7 +23,7 @@ Partial Public Class frmNewTree
 
         If strError.Length > 0 Then
             Dim objNotify As AF_Notify = New AF_Notify(Me, Me)
-            objNotify.Message = 3
+            objNotify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
             ' The messages are fixed text without quotes or angle brackets, so they fit into the
             ' attribute unescaped.
             objNotify.Params = "<Data Interval=""2"" Beep=""Y"" Text=""" & strError & """ />"

@@ -60,14 +60,14 @@ Partial Public Class frmCtgMain
         End Try
 
         Select Case Msg.Message
-            Case 17
+            Case PC_Main.PC_NotifyMessages.PC_NM_SetImageNum
                 'Code to comply with the inclusion of an Image Browser - refer to form level notification handler
                 'in frmMain
 
                 txtINum.Text = AF_Utils.GetXMLText(oNode.ChildNodes(0), "ImageNum", True, "", "")
                 p_LoadFormData(txtINum.Text, 0, frmOverwriteOptions.OverwriteOptions.OWO_Always)
 
-            Case 16
+            Case PC_Main.PC_NotifyMessages.PC_NM_PortFolio_ListChange
                 Dim iPFID As Integer, sDelState As String
                 iPFID = AF_Utils.GetXMLText(oNode.ChildNodes(0), "PFID", True, "0", "")
                 sDelState = AF_Utils.GetXMLText(oNode.ChildNodes(0), "Delete", True, "n", "")
@@ -83,14 +83,14 @@ Partial Public Class frmCtgMain
                 ' This is set for every portfolio message, whether or not it was a delete.
                 mb_NeedPortfolioListGen = True
 
-            Case 13
+            Case PC_Main.PC_NotifyMessages.PC_NM_NewLookupData
                 Dim eDataType As frmGeneralDataMaint.GeneralDataMaintenanceTypes
                 eDataType = CInt(AF_Utils.GetXMLText(oNode.ChildNodes(0), "DataType", True, "0", ""))
                 Select Case eDataType
                     Case frmGeneralDataMaint.GeneralDataMaintenanceTypes.GDM_FilmSpeeds
                         p_ReloadDC(dcASA, 26, "Description", "FSpeedID")
                 End Select
-            Case 4
+            Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_OptionChange
 
                 Dim sOption As String = AF_Utils.GetXMLText(oNode.ChildNodes(0), "Option", True, "", "")
                 Dim sValue As String = AF_Utils.GetXMLText(oNode.ChildNodes(0), "Value", True, "", "")

@@ -189,13 +189,13 @@ Public Class PhotoCat
                 End If
 
 
-            Case 5
+            Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_StatusChange
                 'Set parent's command button Enable state(s)
                 Dim ls_PPOn As String = AppFrame.AF_Utils.GetXMLText(lo_XMLDoc1.ChildNodes(0), "PPOn", True, "?")
                 ' "?" marks a missing PPOn, which leaves the button as it was.
                 If ls_PPOn <> "?" Then btnPrintPreview.Enabled = (ls_PPOn = "yes")
 
-            Case 17 '{AppFrame.AF_Utils.Message.OpenCtgMain}
+            Case PC_Main.PC_NotifyMessages.PC_NM_SetImageNum '{AppFrame.AF_Utils.Message.OpenCtgMain}
                 ' The catalogue window is created on demand, then the message is passed on to it.
                 If me_CtgMain Is Nothing Then
                     me_CtgMain = New frmCtgMain
@@ -208,29 +208,29 @@ Public Class PhotoCat
                 me_CtgMain.Refresh()
                 me_CtgMain.Notify(msgBlock)
 
-            Case 16 '{AppFrame.AF_Utils.Message.Get_Image}
+            Case PC_Main.PC_NotifyMessages.PC_NM_PortFolio_ListChange '{AppFrame.AF_Utils.Message.Get_Image}
                 If Not me_CtgMain Is Nothing Then
                     me_CtgMain.Notify(msgBlock)
                 End If
 
-            Case 7 '{AppFrame.AF_Utils.Message.LoadNewData}
+            Case PC_Main.PC_NotifyMessages.PC_NM_CustomData_NewField '{AppFrame.AF_Utils.Message.LoadNewData}
                 'Handled by search
                 If Not me_Search Is Nothing Then
                     ' A message that came from the search window is never sent back to it.
                     If Not (lo_OldSender Is me_Search) Then me_Search.Notify(msgBlock)
                 End If
 
-            Case 9 '{AppFrame.AF_Utils.Message.StartProgressBar}
+            Case PC_Main.PC_NotifyMessages.PC_NM_CustomData_NewValues '{AppFrame.AF_Utils.Message.StartProgressBar}
                 If Not me_Search Is Nothing Then
                     If Not (lo_OldSender Is me_Search) Then me_Search.Notify(msgBlock)
                 End If
 
-            Case 8 '{AppFrame.AF_Utils.Message.StopProgressBar}
+            Case PC_Main.PC_NotifyMessages.PC_NM_CustomData_RemoveField '{AppFrame.AF_Utils.Message.StopProgressBar}
                 If Not me_Search Is Nothing Then
                     If Not (lo_OldSender Is me_Search) Then me_Search.Notify(msgBlock)
                 End If
 
-            Case 10 '{AppFrame.AF_Utils.Message.SetParamDateRange}
+            Case PC_Main.PC_NotifyMessages.PC_NM_ImageFile_Changed '{AppFrame.AF_Utils.Message.SetParamDateRange}
                 If Not me_Search Is Nothing Then me_Search.Notify(msgBlock)
             Case PC_Main.PC_NotifyMessages.PC_NM_Portfolio_AddingImage
                 If Not me_Search Is Nothing Then me_Search.Notify(msgBlock)

@@ -118,7 +118,7 @@ Public Class frmAdventureLog
         End Try
 
         Select Case e_Msg.Message
-            Case 11
+            Case PC_Main.PC_NotifyMessages.PC_NM_LBE_AddingImage
                 mi_LBID_Refresh = CInt(AF_Utils.GetXMLText(l_XMLDoc.ChildNodes(0), "LBID", True, "", ""))
                 mi_EntryNum_Refresh = CInt(AF_Utils.GetXMLText(l_XMLDoc.ChildNodes(0), "EntryNum", True, "", ""))
                 If mi_EntryNum_Refresh = mi_LBEEntryNum And mi_LBID_Refresh = mi_LBID Then btnRefresh.Visible = True
@@ -134,7 +134,7 @@ Public Class frmAdventureLog
     Private Sub frmAdventureLog_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.GotFocus
         Dim l_Msg As New AF_Notify(Me, Me)
 
-        l_Msg.Message = 1
+        l_Msg.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_FormActivated
         Controller.Notify(l_Msg)
 
         l_Msg = Nothing
@@ -150,7 +150,7 @@ Public Class frmAdventureLog
         Dim l_Msg As New AF_Notify(Me, Me)
         Dim _XML_OUT As String
 
-        l_Msg.Message = 2
+        l_Msg.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_GetWindowSize
         Controller.Notify(l_Msg)
 
         ' Controller.Notify must fill pObject with the saved size before this line.
@@ -190,7 +190,7 @@ Public Class frmAdventureLog
         If Not Controller Is Nothing Then
 
             l_Notify = New AF_Notify(Me, Me)
-            l_Notify.Message = 17
+            l_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_SetImageNum
             l_Notify.Params = "<Data ImageNum=""" & mi_ImageNum & """ />"
 
             Controller.Notify(l_Notify)

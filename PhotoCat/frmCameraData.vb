@@ -115,7 +115,7 @@ Public Class frmCameraData
                 dcFilmSpeed.LoadFromXML(ms_Description, "Description", False)
                 dcFilmSpeed.ScrollTo("Description", ms_FSpeed)
                 Dim e_Notify As New AF_Notify(Me, Me)
-                e_Notify.Message = 13
+                e_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_NewLookupData
                 e_Notify.Params = "<Data DataType=" & Chr(34) & CStr(4) & Chr(34) & " />"
                 Controller.Notify(e_Notify)
             End If
@@ -228,7 +228,7 @@ Public Class frmCameraData
             If ms_NikonMapFile.Length = 0 Then
 
                 e_Notify = New AF_Notify(Me, Me)
-                e_Notify.Message = 3
+                e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
                 e_Notify.Params = "<Data Text=" & Chr(34) & "Select the Nikon Data map file!" & Chr(34) & " Interval=" & Chr(34) & "5" & Chr(34) & " Beep=" & Chr(34) & "N" & Chr(34) & " />"
                 Controller.Notify(e_Notify)
                 e_Notify = Nothing
@@ -256,7 +256,7 @@ Public Class frmCameraData
         If v_OK Then
 
             e_Notify = New AF_Notify(Me, Me)
-            e_Notify.Message = 3
+            e_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
             e_Notify.Params = "<Data Text=" & Chr(34) & "Select the Nikon Data file!" & Chr(34) & " Interval=" & Chr(34) & "5" & Chr(34) & " Beep=" & Chr(34) & "N" & Chr(34) & " />"
             Controller.Notify(e_Notify)
             e_Notify = Nothing

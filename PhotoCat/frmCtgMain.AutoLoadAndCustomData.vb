@@ -73,7 +73,7 @@ Partial Public Class frmCtgMain
             ' The notification is sent only after DataWrite returns; an ignored duplicate sends
             ' none.
             a_Notify = New AppFrame.AF_Notify(Me, Me)
-            a_Notify.Message = 15
+            a_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_Portfolio_AddingImage
             a_Notify.Params = "<Data PFID=""" & i_PFID & """ ImageNum=""" & i_ImageNum & """ />"
             Controller.Notify(a_Notify)
             a_Notify = Nothing
@@ -380,7 +380,7 @@ Partial Public Class frmCtgMain
 
 
                 a_Notify = New AF_Notify(Me, Me)
-                a_Notify.Message = 3
+                a_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
 
                 ' Reached after a full run, an abort or a caught exception, so files logged up to
                 ' that point are always shown.

@@ -80,7 +80,7 @@ Partial Public Class frmCtgMain
 
             '---Already loading, so abort it.
             Dim lo_Notification As New AF_Notify(Me, Me)
-            lo_Notification.Message = 3
+            lo_Notification.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
             lo_Notification.Params = "<Data Interval=""2"" Beep=""Y"" Text=""Auto Load aborted!"" />"
             Controller.Notify(lo_Notification)
             lo_Notification = Nothing
@@ -99,7 +99,7 @@ Partial Public Class frmCtgMain
 
             epMain.SetError(tcTrees, "No Location selected")
             Dim lo_Notification As New AF_Notify(Me, Me)
-            lo_Notification.Message = 3
+            lo_Notification.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
             lo_Notification.Params = "<Data Interval=""2"" Beep=""Y"" Text=""Select A Location!"" />"
             Controller.Notify(lo_Notification)
             lo_Notification = Nothing
@@ -214,7 +214,7 @@ Partial Public Class frmCtgMain
 
                 '---Send out a notification.
                 Dim lo_Notification As New AF_Notify(Me, Me)
-                lo_Notification.Message = 7
+                lo_Notification.Message = PC_Main.PC_NotifyMessages.PC_NM_CustomData_NewField
 
                 ' lo_Response is reused for the notification. SetXMLAttribute lets the document
                 ' escape the label.
@@ -276,7 +276,7 @@ Partial Public Class frmCtgMain
 
                 '---Send out a notification.
                 Dim lo_Notification As New AF_Notify(Me, Me)
-                lo_Notification.Message = 8
+                lo_Notification.Message = PC_Main.PC_NotifyMessages.PC_NM_CustomData_RemoveField
 
                 lo_DataDoc.LoadXml("<Data />")
                 AF_Utils.SetXMLAttribute(lo_DataDoc.ChildNodes(0), "CDSID", lsCDSID)
@@ -369,7 +369,7 @@ Partial Public Class frmCtgMain
     Private Sub btnLogBook_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLogBook.Click
 
         Dim lo_Notification As New AF_Notify(Me, Me)
-        lo_Notification.Message = 12
+        lo_Notification.Message = PC_Main.PC_NotifyMessages.PC_NM_LBE_Current
         lo_Notification.Params = ""
         Controller.Notify(lo_Notification)
 
@@ -409,7 +409,7 @@ Partial Public Class frmCtgMain
 
                     ' Message 11 goes out only if DataWrite returns. An exception skips the
                     ' notification.
-                    lo_Notification.Message = 11
+                    lo_Notification.Message = PC_Main.PC_NotifyMessages.PC_NM_LBE_AddingImage
                     lo_Notification.Params = lsSQLSafe
                     Controller.Notify(lo_Notification)
                     lo_Notification = Nothing

@@ -76,7 +76,7 @@ Partial Public Class frmCtgMain
                         b_Return = False
                         Dim o_Notify As AppFrame.AF_Notify
                         o_Notify = New AppFrame.AF_Notify(Me, Me)
-                        o_Notify.Message = 3
+                        o_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
                         o_Notify.Params = "<Data Text=""No more images"" Interval=""2"" Beep=""Y"" />"
                         Controller.Notify(o_Notify)
                         o_Notify = Nothing
@@ -136,7 +136,7 @@ Partial Public Class frmCtgMain
                         b_Return = False
                         Dim o_Notify As AppFrame.AF_Notify
                         o_Notify = New AppFrame.AF_Notify(Me, Me)
-                        o_Notify.Message = 3
+                        o_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
                         o_Notify.Params = "<Data Text=""Unregistered limit exceeded!"" Interval=""2"" Beep=""Y"" />"
                         Controller.Notify(o_Notify)
                         o_Notify = Nothing
@@ -433,7 +433,7 @@ Partial Public Class frmCtgMain
         If Not b_SaveGood Then
             Dim o_Notify As AppFrame.AF_Notify
             o_Notify = New AppFrame.AF_Notify(Me, Me)
-            o_Notify.Message = 3
+            o_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
             o_Notify.Params = "<Data Text=""Image information is invalid or incomplete!"" Interval=""2"" Beep=""Y"" />"
             Controller.Notify(o_Notify)
             o_Notify = Nothing
@@ -587,7 +587,7 @@ Partial Public Class frmCtgMain
                 Me.ms_ImagePath_Hold = Me.txtIPath.Text
                 Dim o_Notify As AppFrame.AF_Notify
                 o_Notify = New AppFrame.AF_Notify(Me, Me)
-                o_Notify.Message = 10
+                o_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_ImageFile_Changed
                 o_Notify.Params = "<Data />"
                 Controller.Notify(o_Notify)
                 o_Notify = Nothing

@@ -250,7 +250,7 @@ Partial Public Class frmCtgMain
     Dim moN As AppFrame.AF_Notify
     moN = New AppFrame.AF_Notify(Me, Me)
     With moN
-      .Message = 18
+      .Message = PC_Main.PC_NotifyMessages.PC_NM_TreeData_Changed
       ' The search window reads Tree as the name of the tree that changed, as "Subjects".
       .Params = "<Data Tree=""" & sender.DataName & """ />"
     End With
@@ -413,7 +413,7 @@ Partial Public Class frmCtgMain
         Dim moN As AppFrame.AF_Notify
         moN = New AppFrame.AF_Notify(Me, Me)
         With moN
-          .Message = 3
+          .Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
           .Params = "<Data Text=""Invalid date"" Interval=""2"" Beep=""Y"" />"
         End With
         Controller.Notify(moN)
@@ -470,7 +470,7 @@ Partial Public Class frmCtgMain
     If sender.Text.Length = 0 Then
       e.Cancel = True
       Dim ntfView As New AppFrame.AF_Notify(Me, Me)
-      ntfView.Message = 3
+      ntfView.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
       Select Case sender.Name
         Case "txtRating"
           str = "rating"
@@ -527,7 +527,7 @@ Partial Public Class frmCtgMain
       Dim moN As AppFrame.AF_Notify
       moN = New AppFrame.AF_Notify(Me, Me)
       With moN
-        .Message = 9
+        .Message = PC_Main.PC_NotifyMessages.PC_NM_CustomData_NewValues
         .Params = "<Data CDSID=""" & e.ID & """ />"
       End With
       Controller.Notify(moN)

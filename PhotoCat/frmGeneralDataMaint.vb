@@ -238,7 +238,7 @@ Public Class frmGeneralDataMaint
             Msg = New AppFrame.AF_Notify(Me, Me)
             ' Tells the controller chain that the list for i_GDMType may have changed. The type is
             ' sent as its numeric enum value.
-            Msg.Message = 13
+            Msg.Message = PC_Main.PC_NotifyMessages.PC_NM_NewLookupData
             Msg.Params = "<Data DataType=""" & i_GDMType & """ />"
             Controller.Notify(Msg)
             Msg = Nothing
@@ -970,7 +970,7 @@ Public Class frmGeneralDataMaint
                     ' The controller chain is told that the f-stop list may have changed, as
                     ' p_NewDropDownItem tells it for the other lists.
                     Dim Msg As New AppFrame.AF_Notify(Me, Me)
-                    Msg.Message = 13
+                    Msg.Message = PC_Main.PC_NotifyMessages.PC_NM_NewLookupData
                     Msg.Params = "<Data DataType=""" & GeneralDataMaintenanceTypes.GDM_fStops & """ />"
                     Controller.Notify(Msg)
 

@@ -52,7 +52,7 @@ Partial Public Class frmPTBox
 		loReg = Nothing
 
 		Dim loNotify As AF_Notify = New AF_Notify(Me, Me)
-		loNotify.Message = 3
+		loNotify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
 		loNotify.Params = "<Data Text=""Calculating. Please wait ..."" Interval=""0"" Beep=""N"" />"
 		Controller.Notify(loNotify)
 
@@ -160,7 +160,7 @@ Partial Public Class frmPTBox
 			lsOn = "no"
 		End If
 		loNotify = New AF_Notify(Me, Me)
-		loNotify.Message = 1
+		loNotify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_FormActivated
 		loNotify.Params = "<Data PPOn=""" & lsOn & """ />"
 		Me.Controller.Notify(loNotify)
 
@@ -171,7 +171,7 @@ Partial Public Class frmPTBox
 	Private Sub frmPTBox_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 
 		Dim loNotify As AF_Notify = New AF_Notify(Me, Me)
-		loNotify.Message = 2
+		loNotify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_GetWindowSize
 		Me.Controller.Notify(loNotify)
 		' Message 2 returns the form size in pObject.
 		Me.Size = CType(loNotify.pObject, Size)

@@ -31,7 +31,7 @@ Partial Public Class frmPTBox
         ' Only message 0 whose Command is "PrintPreview" starts print preview; every other message
         ' is ignored.
         Select Case e_Msg.Message
-            Case 0
+            Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_DoCommand
                 ls_command = GetXMLText(xDoc.ChildNodes(0), "Command", True, "", "")
 
                 Select Case ls_command

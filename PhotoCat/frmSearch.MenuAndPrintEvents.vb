@@ -34,7 +34,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
     X_Notify = New AppFrame.AF_Notify(Me, Me)
     ' Message 12 asks the controller for the current logbook entry. If none is returned, nothing
     ' happens.
-    X_Notify.Message = 12
+    X_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_LBE_Current
     X_Notify.Params = ""
     Controller.Notify(X_Notify)
     If Not X_Notify.pObject Is Nothing Then
@@ -63,7 +63,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
 
           ' Message 11 is sent only after the write succeeds, and it carries the same XML that was
           ' written.
-          X_Notify.Message = 11
+          X_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_LBE_AddingImage
           X_Notify.Params = s_XML
           Controller.Notify(X_Notify)
 
@@ -99,7 +99,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
     Catch
       '<Data Text="Already exists!" Interval="2" Beep="Y"/>
       Dim X_Notify As New AppFrame.AF_Notify(Me, Me)
-      X_Notify.Message = 3
+      X_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
       X_Notify.Params = "<Data Text=""Already exists!"" Interval=""2"" Beep=""Y"" />"
       Controller.Notify(X_Notify)
       X_Notify = Nothing
@@ -128,7 +128,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
   Private Sub mnuShowInMain_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuShowInMain.Click
     If Not Controller Is Nothing Then
       Dim X_Notify As New AppFrame.AF_Notify(Me, Me)
-      X_Notify.Message = 17
+      X_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_SetImageNum
       X_Notify.Params = "<Data ImageNum=""" & dgResults.CellText(-2, 0) & """ />"
 
       Controller.Notify(X_Notify)
@@ -268,7 +268,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
     If e.Button = MouseButtons.Right Then
       Dim X_Notify As New AppFrame.AF_Notify(Me, Me)
       ' Message 12 asks for the current logbook entry. With none returned, attaching is disabled.
-      X_Notify.Message = 12
+      X_Notify.Message = PC_Main.PC_NotifyMessages.PC_NM_LBE_Current
       X_Notify.Params = ""
       Controller.Notify(X_Notify)
       mnuLBEAttach.Enabled = (Not X_Notify.pObject Is Nothing)
@@ -283,7 +283,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
     ' valid date.
     If sender.Text.Length > 0 AndAlso Not IsDate(sender.text) Then
       Dim X_Notify As New AppFrame.AF_Notify(Me, Me)
-      X_Notify.Message = 3
+      X_Notify.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
       X_Notify.Params = "<Data Text=""Invalid date"" Interval=""2"" Beep=""Y"" />"
       Controller.Notify(X_Notify)
       X_Notify = Nothing
@@ -300,15 +300,15 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
     End Try
 
     Select Case e_Msg.Message
-      Case 15
+      Case PC_Main.PC_NotifyMessages.PC_NM_Portfolio_AddingImage
         Dim s_PFID As Object
         s_PFID = AppFrame.AF_Utils.GetXMLText(xmlTemp.ChildNodes(0), "PFID", True, "", "")
         p_AddImage(CInt(s_PFID), True)
 
-      Case 10
+      Case PC_Main.PC_NotifyMessages.PC_NM_ImageFile_Changed
         mb_DCNeedsRefresh = True
 
-      Case 14
+      Case PC_Main.PC_NotifyMessages.PC_NM_PageSetup
         'One centimetre in hundredths of an inch
         Dim defaultMargin As Object = 39.37007874015748
         If me_PageSettings Is Nothing Then
@@ -371,7 +371,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
           me_PageSettings.Margins.Right = CInt(Math.Round(me_PageSettings.Margins.Right / 2.54))
         End If
 
-      Case 4
+      Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_OptionChange
         '<Data Option="ShowDiskCatalogue" Value="yes" />
         Dim s_Option As String
         Dim s_Value As String
@@ -423,7 +423,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
 
         End Select
 
-      Case 7
+      Case PC_Main.PC_NotifyMessages.PC_NM_CustomData_NewField
         ' Until the custom data is shown nothing of it is loaded; showing it reads it all.
         If me_CustomDatasets.ChildNodes.Count = 0 Then Exit Select
         Dim DataNode, xmlData As XmlElement
@@ -450,7 +450,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
         DataNode = Nothing
         xmlData = Nothing
 
-      Case 8
+      Case PC_Main.PC_NotifyMessages.PC_NM_CustomData_RemoveField
         If me_CustomDatasets.ChildNodes.Count = 0 Then Exit Select
         Dim s_CDSID As String
         Dim xmlTemp2 As XmlElement
@@ -464,7 +464,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
 
         dpCustomData.RemoveField(s_CDSID)
 
-      Case 9
+      Case PC_Main.PC_NotifyMessages.PC_NM_CustomData_NewValues
         Dim s_CDSID As String
         Dim s_DDLook As String
         '<Data CDSID=""/>
@@ -474,7 +474,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
 
         dpCustomData.LoadDDData(s_CDSID, s_DDLook, "CDID", "DataValue", False)
 
-      Case 18
+      Case PC_Main.PC_NotifyMessages.PC_NM_TreeData_Changed
         Dim s_Tree As String
         s_Tree = AppFrame.AF_Utils.GetXMLText(xmlTemp.ChildNodes(0), "Tree", True, "", "")
         ' This only marks the tree for refresh. Other values of Tree are ignored.
@@ -485,7 +485,7 @@ Partial Public Class frmSearch : Inherits AppFrame.AF_TemplateForm
           mb_LocationsNeedsRefresh = True
         End If
 
-      Case 0
+      Case AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_DoCommand
         Dim s_Command As String
         s_Command = AppFrame.AF_Utils.GetXMLText(xmlTemp.ChildNodes(0), "Command", True, "", "")
         ' PrintPreview is the only command handled here.

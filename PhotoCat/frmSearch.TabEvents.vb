@@ -230,7 +230,7 @@ Partial Public Class frmSearch
             End If
 
             Dim lo_Note As New AF_Notify(Me, Me)
-            lo_Note.Message = 16
+            lo_Note.Message = PC_Main.PC_NotifyMessages.PC_NM_PortFolio_ListChange
             lo_Note.Params = "<Params Delete=""Y"" PFID=""" & li_PFID & """ />"
             Controller.Notify(lo_Note)
             lo_Note = Nothing
@@ -359,7 +359,7 @@ Partial Public Class frmSearch
         Else
 
             Dim lo_Not As New AF_Notify(Me, Me)
-            lo_Not.Message = 3
+            lo_Not.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
             lo_Not.Params = "<Data Interval=""5"" " & _
                         "Text=""Un-registered search limited to image numbers &lt;= " & _
                         100 & "!"" " & _
@@ -525,7 +525,7 @@ Partial Public Class frmSearch
         'Need to know whether there is anything on the Portfolio to prevent a crash when printing 
         'via the PrintPreview function, when there is a print preview dialog open and nothing in the PrintPreview
         Dim lo_Note As New AF_Notify(Me, Me)
-        lo_Note.Message = 1
+        lo_Note.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_FormActivated
         Dim ls_PPOn As String
         If gb_IsRegistered And dgResults.Rows > 0 Then
             ls_PPOn = "yes"
@@ -547,7 +547,7 @@ Partial Public Class frmSearch
         Dim ls_Results As String
 
         lo_Note = New AF_Notify(Me, Me)
-        lo_Note.Message = 2
+        lo_Note.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_GetWindowSize
         Controller.Notify(lo_Note)
         ' Message 2 returns the form size in pObject, so Controller.Notify must run before the
         ' size is read.
@@ -720,7 +720,7 @@ Partial Public Class frmSearch
         Catch 'PK Error:
 
             Dim lo_Note As New AF_Notify(Me, Me)
-            lo_Note.Message = 3
+            lo_Note.Message = AppFrame.AF_Notify.AF_NotifyMessages.AF_NM_Message
             lo_Note.Params = "<Data Text=""Already exists!"" Interval=""2"" Beep=""Y"" />"
             Controller.Notify(lo_Note)
             lo_Note = Nothing
