@@ -974,11 +974,11 @@ Public Class PC_DAL
 		' search is about to run. In that case PC_OwnerSearch already holds this search's owners
 		' under mi_SearchID, and deleting them would empty the search.
 		If mi_SearchID <> -1 And (Not mb_HasDoneKeywords Or s_SQL = "CloseSearch") Then
-			Dim s_Keywords As String = "DELETE FROM PC_SearchResults WHERE SearchID = " & mi_SearchID
-			m_Cmd = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_Keywords)
+			Dim s_DeleteSQL As String = "DELETE FROM PC_SearchResults WHERE SearchID = " & mi_SearchID
+			m_Cmd = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_DeleteSQL)
 			p_DoCommand(m_Cmd)
-			s_Keywords = "DELETE FROM PC_OwnerSearch WHERE SearchID = " & mi_SearchID
-			m_Cmd = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_Keywords)
+			s_DeleteSQL = "DELETE FROM PC_OwnerSearch WHERE SearchID = " & mi_SearchID
+			m_Cmd = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_DeleteSQL)
 			p_DoCommand(m_Cmd)
 		End If
 		If s_SQL <> "CloseSearch" Then
@@ -1450,11 +1450,11 @@ Public Class PC_DAL
 		xmlVals.LoadXml(vals)
 		If mi_SearchID <> -1 Then
 			'Delete search results from last search
-			Dim s_Keywords As String = "DELETE FROM PC_SearchResults WHERE SearchID = " & mi_SearchID
-			Dim m_Cmd As IDbCommand = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_Keywords)
+			Dim s_DeleteSQL As String = "DELETE FROM PC_SearchResults WHERE SearchID = " & mi_SearchID
+			Dim m_Cmd As IDbCommand = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_DeleteSQL)
 			p_DoCommand(m_Cmd)
-			s_Keywords = "DELETE FROM PC_OwnerSearch WHERE SearchID = " & mi_SearchID
-			m_Cmd = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_Keywords)
+			s_DeleteSQL = "DELETE FROM PC_OwnerSearch WHERE SearchID = " & mi_SearchID
+			m_Cmd = GetCmd(PC_ProcessStepIndentifiers.PC_PSI_PassThrough, s_DeleteSQL)
 			p_DoCommand(m_Cmd)
 		End If
 		'Start a new owner search

@@ -451,7 +451,7 @@ Public Class PhotoCat
         Dim ls_Arg As String
         Dim lo_Args() As String
         Dim lo_Test As Object
-        Dim lo_SpectraKey As RegistryKey
+        Dim lo_OptionsKey As RegistryKey
         Dim lo_AppKey As RegistryKey
 
         'Set the initial form size, then check the screen size.
@@ -587,33 +587,33 @@ Public Class PhotoCat
         lo_About.Dispose()
         lo_About = Nothing
 
-        lo_SpectraKey = Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\Options")
+        lo_OptionsKey = Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\Options")
 
         Dim ls_ShowHelp As String
         ' Missing values give first-run defaults: help at startup is on, and every other option is
         ' off.
-        ls_ShowHelp = CStr(lo_SpectraKey.GetValue("ShowHelpAtStartup", "yes"))
+        ls_ShowHelp = CStr(lo_OptionsKey.GetValue("ShowHelpAtStartup", "yes"))
         mnuOptions_SHAS.Checked = (ls_ShowHelp = "yes")
 
         Dim ls_ShowCameraData As String
-        ls_ShowCameraData = CStr(lo_SpectraKey.GetValue("ShowCameraData", "no"))
+        ls_ShowCameraData = CStr(lo_OptionsKey.GetValue("ShowCameraData", "no"))
         mnuOptions_CameraData.Checked = (ls_ShowCameraData = "yes")
 
         Dim ls_ShowCustomData As String
-        ls_ShowCustomData = CStr(lo_SpectraKey.GetValue("ShowCustomData", "no"))
+        ls_ShowCustomData = CStr(lo_OptionsKey.GetValue("ShowCustomData", "no"))
         mnuOptions_CustomData.Checked = (ls_ShowCustomData = "yes")
 
         Dim ls_UseSubjects As String
-        ls_UseSubjects = CStr(lo_SpectraKey.GetValue("UseImageSubjects", "no"))
+        ls_UseSubjects = CStr(lo_OptionsKey.GetValue("UseImageSubjects", "no"))
         mnuOptions_Subjects.Checked = (ls_UseSubjects = "yes")
 
         Dim ls_ShowDiskCatalogue As String
-        ls_ShowDiskCatalogue = CStr(lo_SpectraKey.GetValue("ShowDiskCatalogue", "no"))
+        ls_ShowDiskCatalogue = CStr(lo_OptionsKey.GetValue("ShowDiskCatalogue", "no"))
         mnuOptions_DiskCatalogue.Checked = (ls_ShowDiskCatalogue = "yes")
 
         'Release resources.
-        lo_SpectraKey.Close()
-        lo_SpectraKey = Nothing
+        lo_OptionsKey.Close()
+        lo_OptionsKey = Nothing
 
         'Launch the help screen for new users
         If mnuOptions_SHAS.Checked Then

@@ -232,7 +232,7 @@ Partial Public Class frmCtgMain
     Private Sub frmCtgMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim _Data As String
         Dim key As Microsoft.Win32.RegistryKey
-        Dim _ShowCD As String
+        Dim _OptionValue As String
         Dim O_Node As Xml.XmlNode
         Dim O_XMLDoc As Xml.XmlDocument
         Dim n_TreeID As Integer
@@ -354,13 +354,13 @@ Partial Public Class frmCtgMain
         ' CreateSubKey opens the key for writing under LocalMachine and creates it if it is
         ' absent.
         key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Conquest\PhotoCat\Options")
-        _ShowCD = key.GetValue("ShowCameraData", "no")
+        _OptionValue = key.GetValue("ShowCameraData", "no")
         ' ShowCameraData and ShowCustomData hide their pages only when the value is exactly "no".
         ' Subjects are used only when UseImageSubjects is exactly "yes", and a missing value means
         ' "no" for all three.
-        If _ShowCD = "no" Then tcMain.TabPages.Remove(me_tpCameraData)
-        _ShowCD = key.GetValue("ShowCustomData", "no")
-        If _ShowCD = "no" Then
+        If _OptionValue = "no" Then tcMain.TabPages.Remove(me_tpCameraData)
+        _OptionValue = key.GetValue("ShowCustomData", "no")
+        If _OptionValue = "no" Then
             tcMain.TabPages.Remove(me_tpCustomData)
         Else
             _Data = me_DAL.DataRead(PC_DAL.PC_ProcessIdentifiers.PC_PI_CustomDataSets_List, Nothing)
@@ -369,8 +369,8 @@ Partial Public Class frmCtgMain
             PC_Main.CustomData_LoadFields(me_CustomDatasets, dpCustomData, me_DAL, True)
             p_CustomDataButtons_Set()
         End If
-        _ShowCD = key.GetValue("UseImageSubjects", "no")
-        If _ShowCD = "yes" Then
+        _OptionValue = key.GetValue("UseImageSubjects", "no")
+        If _OptionValue = "yes" Then
             mvdtSubjects.LoadTree("PC_", "Subjects", me_DAL.DBParams, "Category", "Subject", "ID", "Label")
             mb_SubjectsLoaded = True
         Else
