@@ -518,18 +518,16 @@ Public MustInherit Class AF_DAL
                 da.Fill(ds, "Data")
             Catch ex As OleDb.OleDbException
                 '0.84.8
-                Dim oeErr As OleDb.OleDbException = CType(ex, OleDb.OleDbException)
-                Throw (oeErr)
+                Throw ex
             End Try
             Try
                 'Now get the XML
                 GetData = ds.GetXml
             Catch ex As Exception
                 '0.84.8
-                Dim exErr As Exception = CType(ex, Exception)
                 'Can't get data returned RS
                 GetData = ""
-                Throw (exErr)
+                Throw ex
             End Try
             da = Nothing
             ds = Nothing
