@@ -376,8 +376,7 @@ Imports AppFrame.AF_Utils
         ' The grid is cleared only when the tree delete succeeds. On failure both are left as
         ' they were.
         If Me.dtMain.Delete Then
-            Me.dgMain.Clear()
-            Me.me_xmlData.LoadXml("<Data />")
+            Me.ClearSelected()
         Else
             Delete = False
         End If
