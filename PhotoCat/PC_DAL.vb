@@ -1030,12 +1030,11 @@ Public Class PC_DAL
 				SetXMLAttribute(xmlResults.ChildNodes(0), "MaxSequence", i_MaxSeq.ToString)
 			End If
 			p_DoSearch = xmlResults.OuterXml
-			' Cleared so the next search deletes this search's rows first.
-			mb_HasDoneKeywords = False
 		Else
-			mb_HasDoneKeywords = False
 			mi_SearchID = -1
 		End If
+		' Cleared so the next search deletes this search's rows first.
+		mb_HasDoneKeywords = False
 	End Function
 
 	''' <summary>
