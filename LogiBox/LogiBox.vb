@@ -81,15 +81,15 @@ Public Class LogiBox
             b_CanInsert = i_Start <= i_Stop
 
             If b_CanInsert Then
-                i_Start = Max(0, i_SelStart - 1)
-                i_Stop = Min(s_Text.Length, i_SelStart + 1)
+                i_Start = Max(0, i_SelStart - 2)
+                i_Stop = Min(s_Text.Length, i_SelStart + 2)
                 s_Sub = s_Text.Substring(i_Start, i_Stop - i_Start)
                 b_CanInsert = s_Sub.IndexOf("AND") = -1
             End If
 
             If b_CanInsert Then
-                i_Start = Max(0, i_SelStart)
-                i_Stop = Min(s_Text.Length, i_SelStart)
+                i_Start = Max(0, i_SelStart - 1)
+                i_Stop = Min(s_Text.Length, i_SelStart + 1)
                 s_Sub = s_Text.Substring(i_Start, i_Stop - i_Start)
                 b_CanInsert = s_Sub.IndexOf("OR") = -1
             End If

@@ -97,4 +97,24 @@ Public Class LogiBoxTests
       End Try
    End Sub
 
+   ' A click between the letters of an operator leaves the operator buttons on, but they put
+   ' nothing there.
+   <Fact>
+   Public Sub NoOperatorGoesInsideAnother()
+      Dim l_Box = NewBox(LogiBox.LogiBox.LB_Modes.LB_MD_Advanced)
+      Dim l_Text = TextBox(l_Box)
+      Try
+         Press(l_Box, "btnOR")
+         l_Box.AddExpression("Taken on Velvia", "", "FilmID = 1")
+         Dim s_Text = l_Text.Text
+         ClickAt(l_Text, s_Text.IndexOf(" OR ") + 2)
+         Press(l_Box, "btnAND")
+         ClickAt(l_Text, s_Text.IndexOf(" AND ") + 2)
+         Press(l_Box, "btnOR")
+         Assert.Equal(s_Text, l_Text.Text)
+      Finally
+         l_Box.FindForm().Dispose()
+      End Try
+   End Sub
+
 End Class
