@@ -214,13 +214,12 @@ Public Class LogiBox
                             (Not i_PosOR = -1) And i_PosOR - i_Pos <= 4
             Loop
 
-            ' With only the OR found, the selection runs from the first operator to the end of the
-            ' second: start 4, length 8 + 2 - 4 = 6, covering "AND OR".
+            ' The selection runs from the first operator to the end of the nearer one after it.
+            ' With only the OR found: start 4, length 8 + 2 - 4 = 6, covering "AND OR".
             If b_Mismatch Then
-                If Not i_PosAND = -1 Then
+                If Not i_PosAND = -1 And (i_PosOR = -1 Or i_PosAND < i_PosOR) Then
                     i_Len = i_PosAND + 3 - i_Len
-                End If
-                If Not i_PosOR = -1 Then
+                ElseIf Not i_PosOR = -1 Then
                     i_Len = i_PosOR + 2 - i_Len
                 End If
                 rtbMain.SelectionStart = i_Pos - 1

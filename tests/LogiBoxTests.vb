@@ -26,9 +26,10 @@ Public Class LogiBoxTests
       CType(Box.Controls.Find(Button, True)(0), Button).PerformClick()
    End Sub
 
-   Private Sub ClickAt(ByVal Text As RichTextBox, ByVal CharIndex As Integer)
+   ' DX moves the click right of the character's left edge; 0 clicks on the edge itself.
+   Private Sub ClickAt(ByVal Text As RichTextBox, ByVal CharIndex As Integer, Optional ByVal DX As Integer = 2)
       Dim l_Pt = Text.GetPositionFromCharIndex(CharIndex)
-      Dim l_Args As New MouseEventArgs(MouseButtons.Left, 1, l_Pt.X + 2, l_Pt.Y + 3, 0)
+      Dim l_Args As New MouseEventArgs(MouseButtons.Left, 1, l_Pt.X + DX, l_Pt.Y + 3, 0)
       For Each l_Name In {"OnMouseDown", "OnMouseUp"}
          GetType(Control).GetMethod(l_Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Text, {l_Args})
       Next
@@ -112,6 +113,23 @@ Public Class LogiBoxTests
          ClickAt(l_Text, s_Text.IndexOf(" AND ") + 2)
          Press(l_Box, "btnOR")
          Assert.Equal(s_Text, l_Text.Text)
+      Finally
+         l_Box.FindForm().Dispose()
+      End Try
+   End Sub
+
+   <Fact>
+   Public Sub CheckSelectsTwoOperatorsInARowBeforeALaterOne()
+      Dim l_Box = NewBox(LogiBox.LogiBox.LB_Modes.LB_MD_Advanced)
+      Dim l_Text = TextBox(l_Box)
+      Try
+         Press(l_Box, "btnAND")
+         l_Box.AddExpression("Taken on Velvia", "", "FilmID = 1")
+         ClickAt(l_Text, l_Text.Text.IndexOf("{Taken with"), 0)
+         Press(l_Box, "btnOR")
+         Press(l_Box, "btnCheckSyntax")
+         Assert.Equal("Consecutive Operators", l_Box.Controls.Find("lblMessage", True)(0).Text)
+         Assert.Equal("AND  OR", l_Text.SelectedText)
       Finally
          l_Box.FindForm().Dispose()
       End Try
