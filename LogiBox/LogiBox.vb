@@ -477,8 +477,8 @@ Public Class LogiBox
             b_Result = False
         Else
             i_Pos = s_Text.LastIndexOf("{", rtbMain.SelectionStart - 1)
-            i_PosEnd = s_Text.IndexOf("}", i_Pos)
-            b_Result = i_Pos < rtbMain.SelectionStart And i_PosEnd >= rtbMain.SelectionStart
+            i_PosEnd = s_Text.IndexOf("}", i_Pos + 1)
+            b_Result = i_Pos > -1 And i_Pos < rtbMain.SelectionStart And i_PosEnd >= rtbMain.SelectionStart
         End If
 
         p_IsInExpression = b_Result

@@ -135,4 +135,22 @@ Public Class LogiBoxTests
       End Try
    End Sub
 
+   ' Between the opening parenthesis and the first expression the caret is outside every
+   ' expression, so the operators come back on.
+   <Fact>
+   Public Sub AClickBeforeTheFirstExpressionAllowsOperators()
+      Dim l_Box = NewBox(LogiBox.LogiBox.LB_Modes.LB_MD_Advanced)
+      Dim l_Text = TextBox(l_Box)
+      Try
+         l_Text.SelectAll()
+         Press(l_Box, "btnParenthesis")
+         ClickAt(l_Text, 8)
+         Assert.False(l_Box.Controls.Find("btnAND", True)(0).Enabled)
+         ClickAt(l_Text, 1, 0)
+         Assert.True(l_Box.Controls.Find("btnAND", True)(0).Enabled)
+      Finally
+         l_Box.FindForm().Dispose()
+      End Try
+   End Sub
+
 End Class
