@@ -333,7 +333,8 @@ Public Class LogiBox
 
     ''' <summary>
     ''' Walks left from i_StartPos and stops at a "{", or a "(" with no unmatched ")" met on the
-    ''' way, but only at or before i_MinCheck. i_LSPos receives the index of that character.
+    ''' way, or at the first character, but only at or before i_MinCheck. i_LSPos receives the
+    ''' index of that character.
     ''' </summary>
     Private Sub p_FindLeftSide(ByVal i_StartPos As Integer, ByVal i_MinCheck As Integer, ByRef i_LSPos As Integer)
 
@@ -361,7 +362,7 @@ Public Class LogiBox
             End If
 
             b_Done = s_Char = "{" And i_ParenthCount = 0 Or _
-                        i_Idx = 0
+                        i_Idx = 1
             b_Done = b_Done Or i_ParenthCount = 0 And s_Char = "("
             b_Done = b_Done And i_Idx - 1 <= i_MinCheck
             If Not b_Done Then

@@ -153,4 +153,27 @@ Public Class LogiBoxTests
       End Try
    End Sub
 
+   ' An operator put before the first expression, then dragged over from the start: the
+   ' selection grows to the expression after it.
+   <Fact>
+   Public Sub ADragOverALeadingOperatorSelectsUpToTheNextExpression()
+      Dim l_Box = NewBox(LogiBox.LogiBox.LB_Modes.LB_MD_Advanced)
+      Dim l_Text = TextBox(l_Box)
+      Dim l_WndProc = GetType(TextBoxBase).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+      Try
+         ClickAt(l_Text, 0, 0)
+         Press(l_Box, "btnAND")
+         Dim l_From = l_Text.GetPositionFromCharIndex(0)
+         Dim l_To = l_Text.GetPositionFromCharIndex(4)
+         For Each l_Msg In {Message.Create(l_Text.Handle, &H201, New IntPtr(1), New IntPtr((l_From.Y + 3) << 16 Or l_From.X)),
+                            Message.Create(l_Text.Handle, &H200, New IntPtr(1), New IntPtr((l_To.Y + 3) << 16 Or l_To.X)),
+                            Message.Create(l_Text.Handle, &H202, IntPtr.Zero, New IntPtr((l_To.Y + 3) << 16 Or l_To.X))}
+            l_WndProc.Invoke(l_Text, {l_Msg})
+         Next
+         Assert.Equal(" AND {Taken at f8 or narrower}", l_Text.SelectedText)
+      Finally
+         l_Box.FindForm().Dispose()
+      End Try
+   End Sub
+
 End Class
