@@ -550,8 +550,13 @@ Imports System.Xml
 
     End Sub
     Public Sub Clear()
+        Dim smd_Sub As PictureBox
         Me.lvwMain.Items.Clear()
         Me.me_Items.Clear()
+        For Each smd_Sub In Me.me_DDControls
+            Me.Controls.Remove(smd_Sub)
+        Next
+        Me.me_DDControls.Clear()
         Me.mi_SelectedCol = -1
         Me.lvwMain.Refresh()
         Me.lvwMain.Reset()

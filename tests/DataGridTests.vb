@@ -138,4 +138,15 @@ Public Class DataGridTests
       Assert.Equal(2, me_Grid.SelectedIndex)
    End Sub
 
+   ' The drop-down arrows, one per row of the drop-down column, leave with the rows.
+   <Fact>
+   Public Sub ReloadingOrClearingTakesTheOldArrowsAway()
+      Dim f_Arrows As Func(Of Integer) = Function() me_Grid.Controls.OfType(Of PictureBox)().Count(Function(p) p.Name <> "pbDD")
+      Assert.Equal(3, f_Arrows())
+      me_Grid.LoadXML(mcs_Films)
+      Assert.Equal(3, f_Arrows())
+      me_Grid.Clear()
+      Assert.Equal(0, f_Arrows())
+   End Sub
+
 End Class
