@@ -81,15 +81,15 @@ Public Class LogiBox
             b_CanInsert = i_Start <= i_Stop
 
             If b_CanInsert Then
-                i_Start = Max(0, i_SelStart - 1)
-                i_Stop = Min(s_Text.Length, i_SelStart + 1)
+                i_Start = Max(0, i_SelStart - 2)
+                i_Stop = Min(s_Text.Length, i_SelStart + 2)
                 s_Sub = s_Text.Substring(i_Start, i_Stop - i_Start)
                 b_CanInsert = s_Sub.IndexOf("AND") = -1
             End If
 
             If b_CanInsert Then
-                i_Start = Max(0, i_SelStart)
-                i_Stop = Min(s_Text.Length, i_SelStart)
+                i_Start = Max(0, i_SelStart - 1)
+                i_Stop = Min(s_Text.Length, i_SelStart + 1)
                 s_Sub = s_Text.Substring(i_Start, i_Stop - i_Start)
                 b_CanInsert = s_Sub.IndexOf("OR") = -1
             End If
@@ -214,13 +214,12 @@ Public Class LogiBox
                             (Not i_PosOR = -1) And i_PosOR - i_Pos <= 4
             Loop
 
-            ' With only the OR found, the selection runs from the first operator to the end of the
-            ' second: start 4, length 8 + 2 - 4 = 6, covering "AND OR".
+            ' The selection runs from the first operator to the end of the nearer one after it.
+            ' With only the OR found: start 4, length 8 + 2 - 4 = 6, covering "AND OR".
             If b_Mismatch Then
-                If Not i_PosAND = -1 Then
+                If Not i_PosAND = -1 And (i_PosOR = -1 Or i_PosAND < i_PosOR) Then
                     i_Len = i_PosAND + 3 - i_Len
-                End If
-                If Not i_PosOR = -1 Then
+                ElseIf Not i_PosOR = -1 Then
                     i_Len = i_PosOR + 2 - i_Len
                 End If
                 rtbMain.SelectionStart = i_Pos - 1
@@ -334,7 +333,8 @@ Public Class LogiBox
 
     ''' <summary>
     ''' Walks left from i_StartPos and stops at a "{", or a "(" with no unmatched ")" met on the
-    ''' way, but only at or before i_MinCheck. i_LSPos receives the index of that character.
+    ''' way, or at the first character, but only at or before i_MinCheck. i_LSPos receives the
+    ''' index of that character.
     ''' </summary>
     Private Sub p_FindLeftSide(ByVal i_StartPos As Integer, ByVal i_MinCheck As Integer, ByRef i_LSPos As Integer)
 
@@ -362,7 +362,7 @@ Public Class LogiBox
             End If
 
             b_Done = s_Char = "{" And i_ParenthCount = 0 Or _
-                        i_Idx = 0
+                        i_Idx = 1
             b_Done = b_Done Or i_ParenthCount = 0 And s_Char = "("
             b_Done = b_Done And i_Idx - 1 <= i_MinCheck
             If Not b_Done Then
@@ -478,8 +478,8 @@ Public Class LogiBox
             b_Result = False
         Else
             i_Pos = s_Text.LastIndexOf("{", rtbMain.SelectionStart - 1)
-            i_PosEnd = s_Text.IndexOf("}", i_Pos)
-            b_Result = i_Pos < rtbMain.SelectionStart And i_PosEnd >= rtbMain.SelectionStart
+            i_PosEnd = s_Text.IndexOf("}", i_Pos + 1)
+            b_Result = i_Pos > -1 And i_Pos < rtbMain.SelectionStart And i_PosEnd >= rtbMain.SelectionStart
         End If
 
         p_IsInExpression = b_Result
