@@ -156,7 +156,8 @@ Public Class DataImage
             ' Initial capacity is the raw pixel size plus 10%, e.g. 32 bpp at 640x480 gives 4 *
             ' 480 * 640 * 1.1 = 1,351,680 bytes.
             i_IEBufferSize = System.Drawing.Image.GetPixelFormatSize(me_Image.PixelFormat) / 8 * me_Image.Height * me_Image.Width * 1.1
-            If Not me_DataStream Is Nothing Then
+            ' A stored thumbnail's image is still read from its stream, so that one stays open.
+            If Not me_DataStream Is Nothing And Not mb_StoredTN Then
                 me_DataStream.Close()
                 me_DataStream = Nothing
             End If
@@ -479,9 +480,9 @@ Public Class DataImage
             img.Save(me_DataStream, System.Drawing.Imaging.ImageFormat.Bmp)
             me_Image.Dispose()
             me_Image = Nothing
+            ' Kept open, as in SetDataBytes, since the image is read from it. Unless a file load
+            ' re-encodes, these are the bytes GetDataBytes hands back.
             me_Image = System.Drawing.Image.FromStream(me_DataStream)
-            me_DataStream.Close()
-            me_DataStream = Nothing
             mb_StoredTN = True
         End If
         ' The canvas owns its image, so the old one is disposed before the new render is handed

@@ -127,6 +127,22 @@ Public Class DataImageTests
    End Sub
 
    <Fact>
+   Public Sub ADrawnThumbnailGivesTheBytesItIsDrawnFrom()
+      Dim l_DI = NewImage()
+      Try
+         ' As the thumbnail viewer shows a record: the data, then the angle, which draws it.
+         l_DI.Thumbnail = True
+         l_DI.SetDataBytes(Jpeg(120, 90))
+         l_DI.RotationAngle = 0
+         Using l_Stored = Image.FromStream(New MemoryStream(Convert.FromBase64String(l_DI.GetDataBytes())))
+            Assert.Equal(l_DI.Image.Size, l_Stored.Size)
+         End Using
+      Finally
+         l_DI.FindForm().Dispose()
+      End Try
+   End Sub
+
+   <Fact>
    Public Sub MissingFileIsReportedNotThrown()
       Dim l_DI = NewImage()
       Dim l_Report As String = Nothing
