@@ -261,7 +261,7 @@ Public Class DW_DAL
                     End If
                 End If
                 ' GetCmd reads Prefix and IndexWord as attributes of this element.
-                s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " IndexWord=" & """" & s_IndexWord & """" & " />"
+                s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " IndexWord=" & """" & System.Security.SecurityElement.Escape(s_IndexWord) & """" & " />"
                 cmd = GetCmd(DW_SubProcessIdentifiers.DW_SPI_WordIndex_Read, s_SearchVal)
                 s_Return = GetData(cmd, ConnectionDetails)
                 xmlReturn.LoadXml(s_Return)
@@ -275,7 +275,7 @@ Public Class DW_DAL
                     s_WordOwners = Convert.ToBase64String(byteWordOwners)
                     s_Metaphone = p_Metaphone(s_IndexWord, 6)
 
-                    s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " IndexWord=" & """" & s_IndexWord & """" _
+                    s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " IndexWord=" & """" & System.Security.SecurityElement.Escape(s_IndexWord) & """" _
                         & " Metaphone=" & """" & s_Metaphone & """"
                     s_SearchVal &= " WordOwners=" & """" & s_WordOwners & """ />"
                     cmd = GetCmd(DW_SubProcessIdentifiers.DW_SPI_WordIndex_Insert, s_SearchVal)
@@ -331,7 +331,7 @@ Public Class DW_DAL
                     End Select
                     ' A word with no owners left is deleted rather than stored with an empty list.
                     If wordOwners.Length = 0 Then
-                        s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " IndexWord=" & """" & s_IndexWord & """" & " />"
+                        s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " IndexWord=" & """" & System.Security.SecurityElement.Escape(s_IndexWord) & """" & " />"
                         cmd = GetCmd(DW_SubProcessIdentifiers.DW_SPI_WordIndex_Delete, s_SearchVal)
                         s_Return = GetData(cmd, ConnectionDetails)
                         xmlReturn.LoadXml(s_Return)
@@ -351,7 +351,7 @@ Public Class DW_DAL
                         ' The phonetic code is recomputed from the word on every update, at length
                         ' 6.
                         s_Metaphone = p_Metaphone(s_IndexWord, 6)
-                        s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " IndexWord=" & """" & s_IndexWord & """" _
+                        s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " IndexWord=" & """" & System.Security.SecurityElement.Escape(s_IndexWord) & """" _
                             & " Metaphone=" & """" & s_Metaphone & """"
                         s_SearchVal &= " WordOwners=" & """" & s_WordOwners & """ />"
                         cmd = GetCmd(DW_SubProcessIdentifiers.DW_SPI_WordIndex_Update, s_SearchVal)
@@ -370,7 +370,7 @@ Public Class DW_DAL
                     s_Return = GetData(cmd, ConnectionDetails)
                 Else
                     s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " OwnerID=" & """" & owner_ID & """" _
-                        & " WordsToStop=" & """" & s_Exceptions_Increment & """" & " StopWordsToIndex=" & """" & s_StopWords_Increment & """ />"
+                        & " WordsToStop=" & """" & System.Security.SecurityElement.Escape(s_Exceptions_Increment) & """" & " StopWordsToIndex=" & """" & System.Security.SecurityElement.Escape(s_StopWords_Increment) & """ />"
                     cmd = GetCmd(DW_SubProcessIdentifiers.DW_SPI_WordIndex_ExcUpdate, s_SearchVal)
                     s_Return = GetData(cmd, ConnectionDetails)
                 End If
@@ -378,7 +378,7 @@ Public Class DW_DAL
                 ' When no row exists yet, one is inserted only if at least one list has words.
                 If s_StopWords_Increment.Length > 0 Or s_Exceptions_Increment.Length > 0 Then
                     s_SearchVal = "<Data Prefix=" & """" & s_Prefix & """" & " OwnerID=" & """" & owner_ID & """" _
-                        & " WordsToStop=" & """" & s_Exceptions_Increment & """" & " StopWordsToIndex=" & """" & s_StopWords_Increment & """ />"
+                        & " WordsToStop=" & """" & System.Security.SecurityElement.Escape(s_Exceptions_Increment) & """" & " StopWordsToIndex=" & """" & System.Security.SecurityElement.Escape(s_StopWords_Increment) & """ />"
                     cmd = GetCmd(DW_SubProcessIdentifiers.DW_SPI_WordIndex_ExcInsert, s_SearchVal)
                     s_Return = GetData(cmd, ConnectionDetails)
                 End If

@@ -82,6 +82,22 @@ Public Class DataWordsTests
       End Try
    End Sub
 
+   <Fact>
+   Public Sub AReindexKeepsWordsWithAnAmpersand()
+      Dim s_File = Catalogue.NewFile()
+      Try
+         ' The reindex (process 2) as a serialized document, its words escaped in it.
+         Dim l_DAL As New DataWords.DW_DAL(Catalogue.DBParams(s_File))
+         l_DAL.DataWrite(2, "<Data Prefix=""PC_"" OwnerID=""6"" HadExceptions=""no"">" &
+                            "<Word Text=""R&amp;D"" Process=""Index"" Exceptions=""0""/>" &
+                            "<Word Text=""AT&amp;T"" Process=""Remove"" Exceptions=""1""/></Data>", "")
+         Assert.Equal("R&D:6", Index(s_File))
+         Assert.Equal("AT&T", Catalogue.Table(s_File, "SELECT WordsToStop FROM PC_DWKeywordsExceptions WHERE OwnerID = 6").Rows(0)(0))
+      Finally
+         IO.File.Delete(s_File)
+      End Try
+   End Sub
+
    Public Sub Dispose() Implements IDisposable.Dispose
       For Each l_Form In mo_Forms
          l_Form.Dispose()
