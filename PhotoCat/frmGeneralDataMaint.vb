@@ -1008,7 +1008,7 @@ Public Class frmGeneralDataMaint
                 s_Mfr = dgGeneralData.CellText(e.Row, mci_colIdx_L_MfrDsc)
 
                 p_NewDropDownItem(e, GeneralDataMaintenanceTypes.GDM_LensTypes, _
-                                    "<Data MfrID=""" & CStr(i_MfrIDLens) & """ MfrDsc=""" & s_Mfr & """ />", _
+                                    "<Data MfrID=""" & CStr(i_MfrIDLens) & """ MfrDsc=""" & System.Security.SecurityElement.Escape(s_Mfr) & """ />", _
                                     PC_DAL.PC_ProcessIdentifiers.PC_PI_LensTypes_ForMfr_List, _
                                     mci_colIdx_L_LTDsc, _
                                     "LensTypeID", mcs_Format_LensType)
