@@ -779,6 +779,10 @@ Public Class frmGeneralDataMaint
                         xmlNode.InnerText = s_Low
                         xmlNode = xmlCurr.SelectSingleNode("FocalLengthMax")
                         xmlNode.InnerText = s_High
+                        ' The grid takes them too: GridRowIsForNew reads the grid, where a focal
+                        ' length left untyped still shows mcs_TNDH.
+                        dgGeneralData.CellText(i_DataRow, "FocalLengthMin") = s_Low
+                        dgGeneralData.CellText(i_DataRow, "FocalLengthMax") = s_High
 
                         Select Case DGStatus
                             Case DG_ItemStatus.DG_IS_IsModified

@@ -56,4 +56,29 @@ Public Class GeneralDataMaintTests
       IO.File.Delete(l_DataBase)
    End Sub
 
+   <Fact>
+   Public Sub ANewLensTypeWithOneFocalLengthIsSavedAsAFixedLens()
+      Licences.Grant(GetType(DataCombo.DataCombo), GetType(DataGrid.DataGrid))
+      Dim l_DataBase = Catalogue.NewFile()
+      Catalogue.Run(l_DataBase, "INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Nikon'); INSERT INTO PC_fStops(fSDsc) VALUES('1.8'), ('22')")
+      Using l_Registry As New StartTests.TestRegistry(l_DataBase)
+         Dim l_Form As New frmGeneralDataMaint(Nothing, frmGeneralDataMaint.GeneralDataMaintenanceTypes.GDM_LensTypes)
+         l_Form.LoadData("<Data MfrID=""1"" MfrDsc=""Nikon"" />")
+         l_Form.Show()
+         Dim l_Grid = CType(l_Form.Controls.Find("dgGeneralData", True)(0), DataGrid.DataGrid)
+         CType(l_Form.Controls.Find("btnNew", True)(0), Button).PerformClick()
+         ' Only the maximum focal length typed; both f-stops chosen.
+         l_Grid.CellText(0, "FocalLengthMax") = "50"
+         For Each s_Cell In {"fSIDMin=1", "fSMin=1.8", "fSIDMax=2", "fSMax=22"}
+            l_Grid.CellText(0, s_Cell.Split("="c)(0)) = s_Cell.Split("="c)(1)
+         Next
+         CType(l_Form.Controls.Find("btnOK", True)(0), Button).PerformClick()
+
+         Assert.Equal({"1 50 50 1 2"}, Catalogue.Table(l_DataBase, "SELECT MfrID, FocalLengthMin, FocalLengthMax, fSIDMin, fSIDMax FROM PC_LensTypes").Rows.Cast(Of DataRow).
+                      Select(Function(r) String.Join(" ", r.ItemArray)))
+         l_Form.Dispose()
+      End Using
+      IO.File.Delete(l_DataBase)
+   End Sub
+
 End Class
