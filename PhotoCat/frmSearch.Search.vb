@@ -356,10 +356,10 @@ Partial Public Class frmSearch
             End If
 
             ' DoEvents lets the abort control's handler run and set mb_AbortSearch during a long
-            ' load.
+            ' load. The flag stays set until the outermost level, so every level stops.
             System.Windows.Forms.Application.DoEvents()
             If mb_AbortSearch = True Then
-                p_DoAbort()
+                If e_TreeNodes Is tvwDiskCatalogue.Nodes Then p_DoAbort()
                 Exit For
             End If
         Next

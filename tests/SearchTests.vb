@@ -637,6 +637,30 @@ Public Class SearchTests
    End Sub
 
    <Fact>
+   Public Sub AbortInAFolderStopsTheWholeDiskCatalogueDisplay()
+      AddImage("Alpha", "ImagePath=C:\Italy\a.jpg")
+      AddImage("Beta", "ImagePath=C:\Italy\b.jpg")
+      AddImage("Gamma", "ImagePath=C:\Spain\c.jpg")
+      Options("ShowDiskCatalogue", "yes")
+      Open()
+      CType(S("tcMain"), TabControl).SelectedTab = CType(S("tpResults"), TabPage)
+      CType(S("tcResults"), TabControl).SelectedTab = CType(S("tpDiskCat"), TabPage)
+      CType(S("tvwDiskCatalogue"), TreeView).Nodes(0).Checked = True
+      ' The display says "Un-registered" on entering each level: the tree, the disk, then
+      ' Italy, whose images are loading when Abort is pressed.
+      Dim i_Levels = 0
+      mo_Spy.OnMessage = Sub(m)
+                            If Not m.Params.Contains("Un-registered") Then Exit Sub
+                            i_Levels += 1
+                            If i_Levels = 3 Then Click("btnAbortSearch")
+                         End Sub
+      Click("btnDCDisplay")
+
+      Assert.Equal("1", Rows("dgResults"))
+      Assert.Single(mo_Spy.Messages, Function(m) m.Contains("Image load aborted!"))
+   End Sub
+
+   <Fact>
    Public Sub ExportWritesTheResultsAndListsTheFailures()
       AddImage("Alpha")
       AddImage("Beta", "ImagePath=")
