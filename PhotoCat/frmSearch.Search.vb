@@ -735,13 +735,13 @@ Partial Public Class frmSearch
             i_Depth = 1
         Else
 
-            ' The walk climbs from the start branch toward the volume root, comparing each node's
-            ' text with the path segment at that depth. On a match the segments below it are added
-            ' under it. With no match the loop leaves i_Depth at 0 and e_Branch at the volume
-            ' root, so the +1 below adds from segment 1 under the root.
+            ' The walk climbs from the start branch toward the volume root, comparing the folders
+            ' from the volume down to each node with the path's segments to that depth. On a match
+            ' the segments below it are added under it. With no match the loop leaves i_Depth at 0
+            ' and e_Branch at the volume root, so the +1 below adds from segment 1 under the root.
             For i_Depth = i_MaxDepth To 1 Step -1
                 'Look in required branch
-                If i_Depth <= i_CatDepth AndAlso s_Dirs(i_Depth) = e_Branch.Text Then
+                If i_Depth <= i_CatDepth AndAlso String.Join("\", s_Dirs, 1, i_Depth) = String.Join("\", s_DirPath, 1, i_Depth) Then
                     Exit For
                 End If
 
