@@ -423,12 +423,13 @@ Partial Public Class frmSearch
 
                 ' The list must arrive grouped by volume and drive, and within that by folder. A
                 ' new volume node is made only when either value differs from the previous row,
-                ' and a folder branch only when the directory differs. On the first row
-                ' s_LastDrive is Nothing, which never equals a one-character drive, so a volume
-                ' node always exists before any image is added.
+                ' and a folder branch when the directory differs or the volume node is new. On the
+                ' first row s_LastDrive is Nothing, which never equals a one-character drive, so a
+                ' volume node always exists before any image is added.
                 If s_ImageVol <> s_LastVol Or s_ImageDrive <> s_LastDrive Then
                     s_LastVol = s_ImageVol
                     s_LastDrive = s_ImageDrive
+                    s_LastPath = Nothing
                     e_Node = tvwDiskCatalogue.Nodes.Add(s_ImageVol & " (" & s_ImageDrive & ":)")
                     ' IMG=0 marks a container node, and p_DiskCatalogue_DisplayThumbNails recurses
                     ' into these instead of loading them.

@@ -637,13 +637,15 @@ Public Class SearchTests
    End Sub
 
    <Fact>
-   Public Sub TheDiskCatalogueFilesSameNamedFoldersUnderTheirOwnParents()
+   Public Sub TheDiskCatalogueFilesSameNamedFoldersUnderTheirOwnParentsAndDisks()
       AddImage("Alpha", "ImagePath=C:\2004\Italy\a.jpg")
       AddImage("Beta", "ImagePath=C:\2005\Italy\b.jpg")
+      AddImage("Gamma", "ImagePath=C:\2005\Italy\c.jpg;ImageVolume=DISK2")
       Options("ShowDiskCatalogue", "yes")
       Open()
       Assert.Equal({"DISK1 (C:)", "DISK1 (C:)\2004", "DISK1 (C:)\2004\Italy", "DISK1 (C:)\2004\Italy\a.jpg: 1, Alpha, 0",
-                    "DISK1 (C:)\2005", "DISK1 (C:)\2005\Italy", "DISK1 (C:)\2005\Italy\b.jpg: 2, Beta, 0"},
+                    "DISK1 (C:)\2005", "DISK1 (C:)\2005\Italy", "DISK1 (C:)\2005\Italy\b.jpg: 2, Beta, 0",
+                    "DISK2 (C:)", "DISK2 (C:)\2005", "DISK2 (C:)\2005\Italy", "DISK2 (C:)\2005\Italy\c.jpg: 3, Gamma, 0"},
                    AllNodes(CType(S("tvwDiskCatalogue"), TreeView).Nodes).Select(Function(n) n.FullPath).OrderBy(Function(p) p))
    End Sub
 
