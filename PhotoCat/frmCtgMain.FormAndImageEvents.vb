@@ -90,11 +90,12 @@ Partial Public Class frmCtgMain
                 End If
                 ' The first pass looks for a lens whose range equals the recorded range, so a zoom
                 ' is matched by its own limits. With no space in the focal length, min and max
-                ' equal the length and only a fixed lens matches.
+                ' equal the length and only a fixed lens matches. An empty focal length matches
+                ' no lens.
                 For n_Idx = 0 To dcLens.Items.Count - 1
                     n_min = dcLens.ItemData("FocalLengthMin", n_Idx)
                     n_max = dcLens.ItemData("FocalLengthMax", n_Idx)
-                    If CInt(s_FLmin) = n_min And CInt(s_FLMax) = n_max Then
+                    If s_FLen.Length > 0 AndAlso (CInt(s_FLmin) = n_min And CInt(s_FLMax) = n_max) Then
                         n_ID = dcLens.ItemData("LensID", n_Idx)
                         Exit For
                     End If
@@ -106,7 +107,7 @@ Partial Public Class frmCtgMain
                     For n_Idx = 0 To dcLens.Items.Count - 1
                         n_min = dcLens.ItemData("FocalLengthMin", n_Idx)
                         n_max = dcLens.ItemData("FocalLengthMax", n_Idx)
-                        If CInt(s_FLen) >= n_min And CInt(s_FLen) <= n_max Then
+                        If s_FLen.Length > 0 AndAlso (CInt(s_FLen) >= n_min And CInt(s_FLen) <= n_max) Then
                             n_ID = dcLens.ItemData("LensID", n_Idx)
                             Exit For
                         End If

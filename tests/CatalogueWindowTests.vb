@@ -693,6 +693,45 @@ Public Class CatalogueWindowTests
    End Sub
 
    <Fact>
+   Public Sub CameraDataWithNoFocalLengthLeavesTheLensAsItWas()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Kodak'), ('Nikon'); INSERT INTO PC_Films(MfrID, FilmDsc, FSpeedID) VALUES(1, 'Tri-X', 6);" &
+                    "INSERT INTO PC_CameraTypes(MfrID, CmrTypeDsc) VALUES(2, 'F5'); INSERT INTO PC_Cameras(CmrTypeID, SerialNo) VALUES(1, '3021'); INSERT INTO PC_fStops(fSDsc) VALUES('8');" &
+                    "INSERT INTO PC_LensTypes(MfrID, FocalLengthMin, FocalLengthMax, fSIDMin, fSIDMax) VALUES(2, 50, 50, 1, 1); INSERT INTO PC_Lenses(LensTypeID, SerialNo) VALUES(1, '5512')")
+      ' The roll's one frame has focal length code 0, which the map does not list.
+      Dim s_Map = IO.Path.Combine(ms_Folder, "Nikon.map")
+      Using l_Map As New IO.BinaryWriter(IO.File.Create(s_Map))
+         For Each s_Value In {"1/125", "8", "Program", "Spot", "Normal", "50", "400"}
+            l_Map.Write(1) : l_Map.Write(CByte(1)) : l_Map.Write(s_Value)
+         Next
+      End Using
+      Dim s_Roll = IO.Path.Combine(ms_Folder, "Roll.nkn")
+      Using l_Roll As New IO.BinaryWriter(IO.File.Create(s_Roll))
+         l_Roll.Write(New Byte(5) {}) : l_Roll.Write(CUInt(1083334200)) : l_Roll.Write("Tri-X") : l_Roll.Write(New Byte(9) {})
+         l_Roll.Write(New Byte() {1, 0, 0, 0, 0, 1, 0, 0, 1, 1, 1, 1, 1, 0, 0, 0})
+      End Using
+      Registry.LocalMachine.CreateSubKey(mcs_RegKey).SetValue("NikonMapFile", s_Map)
+      Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options").SetValue("ShowCameraData", "yes")
+      Open(True)
+      Enter("txtINum", "new")
+      Answer("Select the Nikon Data file", Sub(f)
+                                               Descendants(f).OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) And c.Text = "").Text = s_Roll
+                                               Press("Open")(f)
+                                            End Sub)
+      Answer("frmCameraData", Sub(f)
+                                 CType(f.Controls.Find("dgFrames", True)(0), DataGrid.DataGrid).SelectedIndex = 0
+                                 Press("btnOK")(f)
+                              End Sub)
+      Answer("New Shutter Speed", Press("Yes"))
+      Dim i_Lens = C(Of DataCombo.DataCombo)("dcLens").SelectedIndex
+      C(Of Button)("btnSelectData").PerformClick()
+
+      Assert.Empty(mo_Answers)
+      Assert.Equal("", C(Of Control)("txtFLength").Text)
+      Assert.Equal(i_Lens, C(Of DataCombo.DataCombo)("dcLens").SelectedIndex)
+      Assert.Equal("1/125 8", CStr(C(Of DataCombo.DataCombo)("dcSSpeed").ItemData("SSDsc", -1)) & " " & CStr(C(Of DataCombo.DataCombo)("dcfStop").ItemData("fSDsc", -1)))
+   End Sub
+
+   <Fact>
    Public Sub AbortStopsTheAutoLoadAfterTheImageInHand()
       Catalogue.Run(ms_File, mcs_Locations)
       Picture("a.jpg")
