@@ -779,6 +779,10 @@ Public Class frmGeneralDataMaint
                         xmlNode.InnerText = s_Low
                         xmlNode = xmlCurr.SelectSingleNode("FocalLengthMax")
                         xmlNode.InnerText = s_High
+                        ' The grid takes them too: GridRowIsForNew reads the grid, where a focal
+                        ' length left untyped still shows mcs_TNDH.
+                        dgGeneralData.CellText(i_DataRow, "FocalLengthMin") = s_Low
+                        dgGeneralData.CellText(i_DataRow, "FocalLengthMax") = s_High
 
                         Select Case DGStatus
                             Case DG_ItemStatus.DG_IS_IsModified
@@ -1008,7 +1012,7 @@ Public Class frmGeneralDataMaint
                 s_Mfr = dgGeneralData.CellText(e.Row, mci_colIdx_L_MfrDsc)
 
                 p_NewDropDownItem(e, GeneralDataMaintenanceTypes.GDM_LensTypes, _
-                                    "<Data MfrID=""" & CStr(i_MfrIDLens) & """ MfrDsc=""" & s_Mfr & """ />", _
+                                    "<Data MfrID=""" & CStr(i_MfrIDLens) & """ MfrDsc=""" & System.Security.SecurityElement.Escape(s_Mfr) & """ />", _
                                     PC_DAL.PC_ProcessIdentifiers.PC_PI_LensTypes_ForMfr_List, _
                                     mci_colIdx_L_LTDsc, _
                                     "LensTypeID", mcs_Format_LensType)

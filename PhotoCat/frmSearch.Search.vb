@@ -356,10 +356,10 @@ Partial Public Class frmSearch
             End If
 
             ' DoEvents lets the abort control's handler run and set mb_AbortSearch during a long
-            ' load.
+            ' load. The flag stays set until the outermost level, so every level stops.
             System.Windows.Forms.Application.DoEvents()
             If mb_AbortSearch = True Then
-                p_DoAbort()
+                If e_TreeNodes Is tvwDiskCatalogue.Nodes Then p_DoAbort()
                 Exit For
             End If
         Next
@@ -423,12 +423,13 @@ Partial Public Class frmSearch
 
                 ' The list must arrive grouped by volume and drive, and within that by folder. A
                 ' new volume node is made only when either value differs from the previous row,
-                ' and a folder branch only when the directory differs. On the first row
-                ' s_LastDrive is Nothing, which never equals a one-character drive, so a volume
-                ' node always exists before any image is added.
+                ' and a folder branch when the directory differs or the volume node is new. On the
+                ' first row s_LastDrive is Nothing, which never equals a one-character drive, so a
+                ' volume node always exists before any image is added.
                 If s_ImageVol <> s_LastVol Or s_ImageDrive <> s_LastDrive Then
                     s_LastVol = s_ImageVol
                     s_LastDrive = s_ImageDrive
+                    s_LastPath = Nothing
                     e_Node = tvwDiskCatalogue.Nodes.Add(s_ImageVol & " (" & s_ImageDrive & ":)")
                     ' IMG=0 marks a container node, and p_DiskCatalogue_DisplayThumbNails recurses
                     ' into these instead of loading them.
@@ -735,13 +736,13 @@ Partial Public Class frmSearch
             i_Depth = 1
         Else
 
-            ' The walk climbs from the start branch toward the volume root, comparing each node's
-            ' text with the path segment at that depth. On a match the segments below it are added
-            ' under it. With no match the loop leaves i_Depth at 0 and e_Branch at the volume
-            ' root, so the +1 below adds from segment 1 under the root.
+            ' The walk climbs from the start branch toward the volume root, comparing the folders
+            ' from the volume down to each node with the path's segments to that depth. On a match
+            ' the segments below it are added under it. With no match the loop leaves i_Depth at 0
+            ' and e_Branch at the volume root, so the +1 below adds from segment 1 under the root.
             For i_Depth = i_MaxDepth To 1 Step -1
                 'Look in required branch
-                If i_Depth <= i_CatDepth AndAlso s_Dirs(i_Depth) = e_Branch.Text Then
+                If i_Depth <= i_CatDepth AndAlso String.Join("\", s_Dirs, 1, i_Depth) = String.Join("\", s_DirPath, 1, i_Depth) Then
                     Exit For
                 End If
 

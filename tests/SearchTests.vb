@@ -637,6 +637,43 @@ Public Class SearchTests
    End Sub
 
    <Fact>
+   Public Sub TheDiskCatalogueFilesSameNamedFoldersUnderTheirOwnParentsAndDisks()
+      AddImage("Alpha", "ImagePath=C:\2004\Italy\a.jpg")
+      AddImage("Beta", "ImagePath=C:\2005\Italy\b.jpg")
+      AddImage("Gamma", "ImagePath=C:\2005\Italy\c.jpg;ImageVolume=DISK2")
+      Options("ShowDiskCatalogue", "yes")
+      Open()
+      Assert.Equal({"DISK1 (C:)", "DISK1 (C:)\2004", "DISK1 (C:)\2004\Italy", "DISK1 (C:)\2004\Italy\a.jpg: 1, Alpha, 0",
+                    "DISK1 (C:)\2005", "DISK1 (C:)\2005\Italy", "DISK1 (C:)\2005\Italy\b.jpg: 2, Beta, 0",
+                    "DISK2 (C:)", "DISK2 (C:)\2005", "DISK2 (C:)\2005\Italy", "DISK2 (C:)\2005\Italy\c.jpg: 3, Gamma, 0"},
+                   AllNodes(CType(S("tvwDiskCatalogue"), TreeView).Nodes).Select(Function(n) n.FullPath).OrderBy(Function(p) p))
+   End Sub
+
+   <Fact>
+   Public Sub AbortInAFolderStopsTheWholeDiskCatalogueDisplay()
+      AddImage("Alpha", "ImagePath=C:\Italy\a.jpg")
+      AddImage("Beta", "ImagePath=C:\Italy\b.jpg")
+      AddImage("Gamma", "ImagePath=C:\Spain\c.jpg")
+      Options("ShowDiskCatalogue", "yes")
+      Open()
+      CType(S("tcMain"), TabControl).SelectedTab = CType(S("tpResults"), TabPage)
+      CType(S("tcResults"), TabControl).SelectedTab = CType(S("tpDiskCat"), TabPage)
+      CType(S("tvwDiskCatalogue"), TreeView).Nodes(0).Checked = True
+      ' The display says "Un-registered" on entering each level: the tree, the disk, then
+      ' Italy, whose images are loading when Abort is pressed.
+      Dim i_Levels = 0
+      mo_Spy.OnMessage = Sub(m)
+                            If Not m.Params.Contains("Un-registered") Then Exit Sub
+                            i_Levels += 1
+                            If i_Levels = 3 Then Click("btnAbortSearch")
+                         End Sub
+      Click("btnDCDisplay")
+
+      Assert.Equal("1", Rows("dgResults"))
+      Assert.Single(mo_Spy.Messages, Function(m) m.Contains("Image load aborted!"))
+   End Sub
+
+   <Fact>
    Public Sub ExportWritesTheResultsAndListsTheFailures()
       AddImage("Alpha")
       AddImage("Beta", "ImagePath=")
