@@ -348,7 +348,7 @@ Partial Public Class frmSearch
                         s_Title = GetXMLText(e_XML.ChildNodes.Item(0).ChildNodes.Item(0), "Title", False, "", "")
                         s_Rating = GetXMLText(e_XML.ChildNodes.Item(0).ChildNodes.Item(0), "Rating", False, "", "")
 
-                        s_XML = "<Data ImageNum=""" & s_Value & """ Title=""" & s_Title & """ Rating=""" & s_Rating & """ />"
+                        s_XML = "<Data ImageNum=""" & s_Value & """ Title=""" & System.Security.SecurityElement.Escape(s_Title) & """ Rating=""" & s_Rating & """ />"
 
                         dgResults.AddItem(s_XML, DataGrid.DataGrid.DG_ItemStructure.DG_IS_XML_Attributes, DataGrid.DataGrid.DG_ItemStatus.DG_IS_NoChange, True)
                     End If

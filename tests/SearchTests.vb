@@ -674,6 +674,18 @@ Public Class SearchTests
    End Sub
 
    <Fact>
+   Public Sub TheDiskCatalogueDisplaysATitleWithAnAmpersand()
+      AddImage("Tom & Jerry", "ImagePath=C:\Photos\a.jpg")
+      Options("ShowDiskCatalogue", "yes")
+      Open()
+      CType(S("tcMain"), TabControl).SelectedTab = CType(S("tpResults"), TabPage)
+      CType(S("tcResults"), TabControl).SelectedTab = CType(S("tpDiskCat"), TabPage)
+      CType(S("tvwDiskCatalogue"), TreeView).Nodes(0).Checked = True
+      Click("btnDCDisplay")
+      Assert.Equal("1", Rows("dgResults"))
+   End Sub
+
+   <Fact>
    Public Sub ExportWritesTheResultsAndListsTheFailures()
       AddImage("Alpha")
       AddImage("Beta", "ImagePath=")
