@@ -648,11 +648,9 @@ Public Class CatalogueWindowTests
       Assert.Contains("18 <Data Tree=""Subjects"" />", l_Listener.Messages)
    End Sub
 
-   <Fact>
-   Public Sub CameraDataFromANikonDataFileFillsTheFrameAndAddsTheNewLookups()
-      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Kodak'), ('Nikon'); INSERT INTO PC_Films(MfrID, FilmDsc, FSpeedID) VALUES(1, 'Tri-X', 6);" &
-                    "INSERT INTO PC_CameraTypes(MfrID, CmrTypeDsc) VALUES(2, 'F5'); INSERT INTO PC_Cameras(CmrTypeID, SerialNo) VALUES(1, '3021')")
-      ' The map: one code (1) in each of its seven sections; the roll: 1 May 2004 00:10, one frame.
+   ' The Nikon map (one code, 1, in each of its seven sections), named in the registry, and a roll
+   ' of 1 May 2004 00:10 with one frame of the given codes; returns the roll's path.
+   Private Function NikonFiles(ByVal by_Frame As Byte()) As String
       Dim s_Map = IO.Path.Combine(ms_Folder, "Nikon.map")
       Using l_Map As New IO.BinaryWriter(IO.File.Create(s_Map))
          For Each s_Value In {"1/125", "8", "Program", "Spot", "Normal", "50", "400"}
@@ -662,11 +660,19 @@ Public Class CatalogueWindowTests
       Dim s_Roll = IO.Path.Combine(ms_Folder, "Roll.nkn")
       Using l_Roll As New IO.BinaryWriter(IO.File.Create(s_Roll))
          l_Roll.Write(New Byte(5) {}) : l_Roll.Write(CUInt(1083334200)) : l_Roll.Write("Tri-X") : l_Roll.Write(New Byte(9) {})
-         l_Roll.Write(New Byte() {1, 0, 0, 0, 0, 1, 0, 0, 1, 1, 1, 1, 1, 1, 0, 0})
+         l_Roll.Write(by_Frame)
       End Using
       Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey)
          l_Key.SetValue("NikonMapFile", s_Map)
       End Using
+      Return s_Roll
+   End Function
+
+   <Fact>
+   Public Sub CameraDataFromANikonDataFileFillsTheFrameAndAddsTheNewLookups()
+      Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Kodak'), ('Nikon'); INSERT INTO PC_Films(MfrID, FilmDsc, FSpeedID) VALUES(1, 'Tri-X', 6);" &
+                    "INSERT INTO PC_CameraTypes(MfrID, CmrTypeDsc) VALUES(2, 'F5'); INSERT INTO PC_Cameras(CmrTypeID, SerialNo) VALUES(1, '3021')")
+      Dim s_Roll = NikonFiles(New Byte() {1, 0, 0, 0, 0, 1, 0, 0, 1, 1, 1, 1, 1, 1, 0, 0})
       Using l_Key = Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options")
          l_Key.SetValue("ShowCameraData", "yes")
       End Using
@@ -698,18 +704,7 @@ Public Class CatalogueWindowTests
                     "INSERT INTO PC_CameraTypes(MfrID, CmrTypeDsc) VALUES(2, 'F5'); INSERT INTO PC_Cameras(CmrTypeID, SerialNo) VALUES(1, '3021'); INSERT INTO PC_fStops(fSDsc) VALUES('8');" &
                     "INSERT INTO PC_LensTypes(MfrID, FocalLengthMin, FocalLengthMax, fSIDMin, fSIDMax) VALUES(2, 50, 50, 1, 1); INSERT INTO PC_Lenses(LensTypeID, SerialNo) VALUES(1, '5512')")
       ' The roll's one frame has focal length code 0, which the map does not list.
-      Dim s_Map = IO.Path.Combine(ms_Folder, "Nikon.map")
-      Using l_Map As New IO.BinaryWriter(IO.File.Create(s_Map))
-         For Each s_Value In {"1/125", "8", "Program", "Spot", "Normal", "50", "400"}
-            l_Map.Write(1) : l_Map.Write(CByte(1)) : l_Map.Write(s_Value)
-         Next
-      End Using
-      Dim s_Roll = IO.Path.Combine(ms_Folder, "Roll.nkn")
-      Using l_Roll As New IO.BinaryWriter(IO.File.Create(s_Roll))
-         l_Roll.Write(New Byte(5) {}) : l_Roll.Write(CUInt(1083334200)) : l_Roll.Write("Tri-X") : l_Roll.Write(New Byte(9) {})
-         l_Roll.Write(New Byte() {1, 0, 0, 0, 0, 1, 0, 0, 1, 1, 1, 1, 1, 0, 0, 0})
-      End Using
-      Registry.LocalMachine.CreateSubKey(mcs_RegKey).SetValue("NikonMapFile", s_Map)
+      Dim s_Roll = NikonFiles(New Byte() {1, 0, 0, 0, 0, 1, 0, 0, 1, 1, 1, 1, 1, 0, 0, 0})
       Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options").SetValue("ShowCameraData", "yes")
       Open(True)
       Enter("txtINum", "new")
