@@ -668,6 +668,18 @@ Public Class CatalogueWindowTests
       Return s_Roll
    End Function
 
+   ' The answers that pick the roll's file and its first frame.
+   Private Sub AnswerWithTheRoll(ByVal s_Roll As String)
+      Answer("Select the Nikon Data file", Sub(f)
+                                               Descendants(f).OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) And c.Text = "").Text = s_Roll
+                                               Press("Open")(f)
+                                            End Sub)
+      Answer("frmCameraData", Sub(f)
+                                 CType(f.Controls.Find("dgFrames", True)(0), DataGrid.DataGrid).SelectedIndex = 0
+                                 Press("btnOK")(f)
+                              End Sub)
+   End Sub
+
    <Fact>
    Public Sub CameraDataFromANikonDataFileFillsTheFrameAndAddsTheNewLookups()
       Catalogue.Run(ms_File, mcs_Locations & "; INSERT INTO PC_Manufacturers(MfrDsc) VALUES('Kodak'), ('Nikon'); INSERT INTO PC_Films(MfrID, FilmDsc, FSpeedID) VALUES(1, 'Tri-X', 6);" &
@@ -678,14 +690,7 @@ Public Class CatalogueWindowTests
       End Using
       Open(True)
       Enter("txtINum", "new")
-      Answer("Select the Nikon Data file", Sub(f)
-                                               Descendants(f).OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) And c.Text = "").Text = s_Roll
-                                               Press("Open")(f)
-                                            End Sub)
-      Answer("frmCameraData", Sub(f)
-                                 CType(f.Controls.Find("dgFrames", True)(0), DataGrid.DataGrid).SelectedIndex = 0
-                                 Press("btnOK")(f)
-                              End Sub)
+      AnswerWithTheRoll(s_Roll)
       Answer("New Shutter Speed", Press("Yes"))
       Answer("New fStop", Press("Yes"))
       C(Of Button)("btnSelectData").PerformClick()
@@ -708,14 +713,7 @@ Public Class CatalogueWindowTests
       Registry.LocalMachine.CreateSubKey(mcs_RegKey & "\Options").SetValue("ShowCameraData", "yes")
       Open(True)
       Enter("txtINum", "new")
-      Answer("Select the Nikon Data file", Sub(f)
-                                               Descendants(f).OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) And c.Text = "").Text = s_Roll
-                                               Press("Open")(f)
-                                            End Sub)
-      Answer("frmCameraData", Sub(f)
-                                 CType(f.Controls.Find("dgFrames", True)(0), DataGrid.DataGrid).SelectedIndex = 0
-                                 Press("btnOK")(f)
-                              End Sub)
+      AnswerWithTheRoll(s_Roll)
       Answer("New Shutter Speed", Press("Yes"))
       Dim i_Lens = C(Of DataCombo.DataCombo)("dcLens").SelectedIndex
       C(Of Button)("btnSelectData").PerformClick()
