@@ -649,16 +649,21 @@ Public Class SearchTests
                    AllNodes(CType(S("tvwDiskCatalogue"), TreeView).Nodes).Select(Function(n) n.FullPath).OrderBy(Function(p) p))
    End Sub
 
-   <Fact>
-   Public Sub AbortInAFolderStopsTheWholeDiskCatalogueDisplay()
-      AddImage("Alpha", "ImagePath=C:\Italy\a.jpg")
-      AddImage("Beta", "ImagePath=C:\Italy\b.jpg")
-      AddImage("Gamma", "ImagePath=C:\Spain\c.jpg")
+   ' The window opened with the disk catalogue on show, and its first disk ticked whole.
+   Private Sub TickTheWholeDiskCatalogue()
       Options("ShowDiskCatalogue", "yes")
       Open()
       CType(S("tcMain"), TabControl).SelectedTab = CType(S("tpResults"), TabPage)
       CType(S("tcResults"), TabControl).SelectedTab = CType(S("tpDiskCat"), TabPage)
       CType(S("tvwDiskCatalogue"), TreeView).Nodes(0).Checked = True
+   End Sub
+
+   <Fact>
+   Public Sub AbortInAFolderStopsTheWholeDiskCatalogueDisplay()
+      AddImage("Alpha", "ImagePath=C:\Italy\a.jpg")
+      AddImage("Beta", "ImagePath=C:\Italy\b.jpg")
+      AddImage("Gamma", "ImagePath=C:\Spain\c.jpg")
+      TickTheWholeDiskCatalogue()
       ' The display says "Un-registered" on entering each level: the tree, the disk, then
       ' Italy, whose images are loading when Abort is pressed.
       Dim i_Levels = 0
@@ -676,11 +681,7 @@ Public Class SearchTests
    <Fact>
    Public Sub TheDiskCatalogueDisplaysATitleWithAnAmpersand()
       AddImage("Tom & Jerry", "ImagePath=C:\Photos\a.jpg")
-      Options("ShowDiskCatalogue", "yes")
-      Open()
-      CType(S("tcMain"), TabControl).SelectedTab = CType(S("tpResults"), TabPage)
-      CType(S("tcResults"), TabControl).SelectedTab = CType(S("tpDiskCat"), TabPage)
-      CType(S("tvwDiskCatalogue"), TreeView).Nodes(0).Checked = True
+      TickTheWholeDiskCatalogue()
       Click("btnDCDisplay")
       Assert.Equal("1", Rows("dgResults"))
    End Sub
