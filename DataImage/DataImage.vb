@@ -208,6 +208,9 @@ Public Class DataImage
     Public Function RefreshImage(ByVal s_Path As String, _
         Optional ByVal b_ReportError As Boolean = True) As Boolean
 
+        ' A control that has never held a picture has no size yet, and takes Medium, the size
+        ' dialog's default.
+        If mi_ScreenSize = DI_ScreenSizes.DI_SS_NoneSelected Then Return p_RefreshImage(s_Path, DI_ScreenSizes.Medium, b_ReportError)
         Return p_RefreshImage(s_Path, mi_ScreenSize, b_ReportError)
     End Function
     Public Function SelectImageSize() As DI_ScreenSizes

@@ -142,6 +142,17 @@ Public Class DataImageTests
       End Try
    End Sub
 
+   ' As the catalogue loads a typed path: a control that has never held a picture still loads it.
+   <Fact>
+   Public Sub APathAloneLoadsOnANewControl()
+      Dim l_DI = NewImage()
+      Try
+         Assert.True(l_DI.RefreshImage(MakeJpeg(), False))
+      Finally
+         l_DI.FindForm().Dispose()
+      End Try
+   End Sub
+
    <Fact>
    Public Sub MissingFileIsReportedNotThrown()
       Dim l_DI = NewImage()
