@@ -404,12 +404,12 @@ Imports System.Xml
         If clear Then Me.Clear()
         Dim x_Node As XmlNode
         Dim xnl_Nodes As XmlNodeList
-        ' Rows come from the first child node of the document. With no filter every child becomes
-        ' a row, otherwise the XPath filter is evaluated from that node.
+        ' Rows come from the document's root element. With no filter every child becomes a row,
+        ' otherwise the XPath filter is evaluated from that node.
         If filter.Length = 0 Then
-            xnl_Nodes = e_XML.ChildNodes(0).ChildNodes
+            xnl_Nodes = e_XML.DocumentElement.ChildNodes
         Else
-            xnl_Nodes = e_XML.ChildNodes(0).SelectNodes(filter)
+            xnl_Nodes = e_XML.DocumentElement.SelectNodes(filter)
         End If
         For Each x_Node In xnl_Nodes
             If b_AsAttributes Then

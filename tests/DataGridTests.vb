@@ -64,6 +64,9 @@ Public Class DataGridTests
       Assert.Equal("5", me_Grid.CellText(2, "MfrID"))
       Assert.Equal("30 Jan 2005", me_Grid.CellText(2, "Bought"))
       Assert.Equal(3, me_Grid.GetXML().SelectNodes("Data/Row").Count)
+      ' A document that opens with an XML declaration gives the same rows.
+      me_Grid.LoadXML("<?xml version=""1.0""?>" & mcs_Films)
+      Assert.Equal(3, me_Grid.Rows)
    End Sub
 
    <Fact>
