@@ -505,8 +505,8 @@ Public Class DataImage
         If me_Image Is Nothing Then Return
         l_Width1 = me_ScreenSizes(mi_ScreenSize).xRes
         l_Height1 = me_ScreenSizes(mi_ScreenSize).yRes
-        ' For a quarter turn the bounds are swapped to test the picture, and the result is swapped
-        ' back for the dialog size.
+        ' For a quarter turn the bounds are swapped to test and scale the picture, and the result is
+        ' swapped back for the dialog size.
         If Math.Abs(mi_RotationAngle \ 90) = 1 Then
             l_Height = l_Height1
             l_Height1 = l_Width1
@@ -516,8 +516,8 @@ Public Class DataImage
             l_Width = me_Image.Width
             l_Height = me_Image.Height
         Else
-            l_XRatio = me_ScreenSizes(mi_ScreenSize).xRes / me_Image.Width
-            l_YRatio = me_ScreenSizes(mi_ScreenSize).yRes / me_Image.Height
+            l_XRatio = l_Width1 / me_Image.Width
+            l_YRatio = l_Height1 / me_Image.Height
             l_ImageRatio = System.Math.Min(l_XRatio, l_YRatio)
             l_Width = me_Image.Width * l_ImageRatio
             l_Height = me_Image.Height * l_ImageRatio

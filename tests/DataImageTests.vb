@@ -186,7 +186,8 @@ Public Class DataImageTests
                       Window.Close()
                    End Sub,
                    Sub() Press(l_DI, "Magnify"))
-         Assert.Equal(New Size(480, 640), l_Window)
+         ' The turned 640x480 picture is scaled to fit the chosen 640x480 screen.
+         Assert.Equal(New Size(360, 480), l_Window)
          Assert.NotNull(l_Shown)
       Finally
          l_DI.FindForm().Dispose()
