@@ -509,13 +509,15 @@ Imports System.Xml
         ' over 17-pixel rows gives 8 here, where the Resize handler's integer division gives 7.
         Me.mi_VisibleRows = CInt((Me.lvwMain.Height - mci_HeaderHeight) / (r_Rect.Bottom - r_Rect.Top))
         If Me.me_DDControls.Count > Me.mi_VisibleRows * Me.mi_NumDropDownCols Then
-            'Kill the last row of dropdowns...
-            Dim smd_Sub As PictureBox = CType(Me.me_DDControls.Item(Me.me_DDControls.Count - 1), PictureBox)
-            Me.me_DDControls.Remove(smd_Sub)
-            Me.Controls.Remove(smd_Sub)
-            smd_Sub = CType(Me.me_DDControls.Item(Me.me_DDControls.Count - 1), PictureBox)
-            Me.me_DDControls.Remove(smd_Sub)
-            Me.Controls.Remove(smd_Sub)
+            'Kill the last row of dropdowns, one for each drop-down column...
+            Dim smd_Sub As PictureBox
+            Dim I_DD As Integer
+            For I_DD = 1 To Me.mi_NumDropDownCols
+                smd_Sub = CType(Me.me_DDControls.Item(Me.me_DDControls.Count - 1), PictureBox)
+                Me.me_DDControls.Remove(smd_Sub)
+                Me.Controls.Remove(smd_Sub)
+                smd_Sub.Dispose()
+            Next
             smd_Sub = Nothing
         End If
         ' Drop-down arrows are created only while every row fits on one page. Each new row gets
@@ -555,6 +557,7 @@ Imports System.Xml
         Me.me_Items.Clear()
         For Each smd_Sub In Me.me_DDControls
             Me.Controls.Remove(smd_Sub)
+            smd_Sub.Dispose()
         Next
         Me.me_DDControls.Clear()
         Me.mi_SelectedCol = -1

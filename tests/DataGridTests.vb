@@ -152,4 +152,14 @@ Public Class DataGridTests
       Assert.Equal(0, f_Arrows())
    End Sub
 
+   ' A grid shrunk to two rows loses the third row's arrow, one for its one drop-down column,
+   ' when the next row is added.
+   <Fact>
+   Public Sub AGridShrunkToFewerRowsKeepsAnArrowForEachRowThatFits()
+      Dim l_Row As Integer = CType(me_Grid.Controls("lvwMain"), ListView).GetItemRect(0).Height
+      me_Grid.Height = 20 + 2 * l_Row + 1
+      me_Grid.AddItem("<Data><FilmDsc>HP5</FilmDsc><MfrID>8</MfrID><MfrDsc>Ilford</MfrDsc></Data>", DG_ItemStructure.DG_IS_XML_Nodes)
+      Assert.Equal(2, me_Grid.Controls.OfType(Of PictureBox)().Count(Function(p) p.Name <> "pbDD"))
+   End Sub
+
 End Class
