@@ -141,15 +141,19 @@ Public Class DataGridTests
       Assert.Equal(2, me_Grid.SelectedIndex)
    End Sub
 
+   ' The drop-down arrows on the grid, leaving out its hidden template.
+   Private Function p_Arrows() As Integer
+      Return me_Grid.Controls.OfType(Of PictureBox)().Count(Function(p) p.Name <> "pbDD")
+   End Function
+
    ' The drop-down arrows, one per row of the drop-down column, leave with the rows.
    <Fact>
    Public Sub ReloadingOrClearingTakesTheOldArrowsAway()
-      Dim f_Arrows As Func(Of Integer) = Function() me_Grid.Controls.OfType(Of PictureBox)().Count(Function(p) p.Name <> "pbDD")
-      Assert.Equal(3, f_Arrows())
+      Assert.Equal(3, p_Arrows())
       me_Grid.LoadXML(mcs_Films)
-      Assert.Equal(3, f_Arrows())
+      Assert.Equal(3, p_Arrows())
       me_Grid.Clear()
-      Assert.Equal(0, f_Arrows())
+      Assert.Equal(0, p_Arrows())
    End Sub
 
    ' A grid shrunk to two rows loses the third row's arrow, one for its one drop-down column,
@@ -159,7 +163,7 @@ Public Class DataGridTests
       Dim l_Row As Integer = CType(me_Grid.Controls("lvwMain"), ListView).GetItemRect(0).Height
       me_Grid.Height = 20 + 2 * l_Row + 1
       me_Grid.AddItem("<Data><FilmDsc>HP5</FilmDsc><MfrID>8</MfrID><MfrDsc>Ilford</MfrDsc></Data>", DG_ItemStructure.DG_IS_XML_Nodes)
-      Assert.Equal(2, me_Grid.Controls.OfType(Of PictureBox)().Count(Function(p) p.Name <> "pbDD"))
+      Assert.Equal(2, p_Arrows())
    End Sub
 
 End Class
